@@ -1,0 +1,52 @@
+Partial Class MainForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ETB_Redo As TD.SandBar.ButtonItem
+    Friend WithEvents ETB_Cut As TD.SandBar.ButtonItem
+    Friend WithEvents ETB_Copy As TD.SandBar.ButtonItem
+    Friend WithEvents ETB_Paste As TD.SandBar.ButtonItem
+    Friend WithEvents ETB_Delete As TD.SandBar.ButtonItem
+    Friend WithEvents ETB_CommentSelection As TD.SandBar.ButtonItem
+    Friend WithEvents ETB_UncommentSelection As TD.SandBar.ButtonItem
+    Friend WithEvents ETB_Find As TD.SandBar.ButtonItem
+    Friend WithEvents ETB_Replace As TD.SandBar.ButtonItem
+    Friend WithEvents ETB_ToggleBookmark As TD.SandBar.ButtonItem
+    Friend WithEvents ETB_JumpToNextBookmark As TD.SandBar.ButtonItem
+    Friend WithEvents ETB_ClearAllBookmarks As TD.SandBar.ButtonItem
+    Friend WithEvents ETB_FoldAll As TD.SandBar.ButtonItem
+    Friend WithEvents EB_UnfoldAll As TD.SandBar.ButtonItem
+    Friend WithEvents ETB_FoldAtDefinition As TD.SandBar.ButtonItem
+    Friend WithEvents MnuCreateRegion As TD.SandBar.MenuButtonItem
+    Friend WithEvents MnuCompileCurrent As TD.SandBar.MenuButtonItem
+    Friend WithEvents MnuGotoLine As TD.SandBar.MenuButtonItem
+    Friend WithEvents MnuViewbackgroundCompiler As TD.SandBar.MenuButtonItem
+    Friend WithEvents DCBackgroundCompiler As TDBackgroundCompiler
+    Friend WithEvents StatusBar1 As TD.SandBar.StatusBar
+    Friend WithEvents Status As TD.SandBar.StatusBarItem
+    Friend WithEvents PositionBar As TD.SandBar.StatusBarItem
+    Friend WithEvents BackgroundCompilerStatusIcon As TD.SandBar.StatusBarItem
+    Friend WithEvents BackgroundCompilerImages As System.Windows.Forms.ImageList
+    Friend WithEvents MnuConvertToJungleIde As TD.SandBar.MenuButtonItem
+    Friend WithEvents MnuDuplicate As TD.SandBar.MenuButtonItem
+    Friend WithEvents MnuCalc As TD.SandBar.MenuButtonItem
+    Friend WithEvents MnuManageRepairModules As TD.SandBar.MenuButtonItem
+    Friend WithEvents MnuDebug As TD.SandBar.MenuBarItem
+    Friend WithEvents MnuDebugContinue As TD.SandBar.MenuButtonItem
+    Friend WithEvents MnuDebugStep As TD.SandBar.MenuButtonItem
+    Friend WithEvents MnuDebugStepInto As TD.SandBar.MenuButtonItem
+    Friend WithEvents MnuDebugStepOutside As TD.SandBar.MenuButtonItem
+    Friend WithEvents MnuDebugKillApp As TD.SandBar.MenuButtonItem
+    Friend WithEvents MnuDebugOpenWindow As TD.SandBar.MenuButtonItem
+    Friend WithEvents DCSearchList As Search_Result_List
+    Friend WithEvents EditorImages As System.Windows.Forms.ImageList
+    Friend WithEvents MnuMaximizeEditor As TD.SandBar.MenuButtonItem
+    Friend WithEvents MnuMaximizeContextual As TD.SandBar.MenuButtonItem
+    Friend WithEvents ButNavigateBack As TD.SandBar.ButtonItem
+    Friend WithEvents ButNavigateForward As TD.SandBar.ButtonItem
+    Friend WithEvents MnuBulkDebugNavHistory As TD.SandBar.MenuButtonItem
+    Friend WithEvents MnuNavigation As TD.SandBar.MenuButtonItem
+    Friend WithEvents MnuNavigateBackwards As TD.SandBar.MenuButtonItem
+    Friend WithEvents MnuNavigateForward As TD.SandBar.MenuButtonItem
+    Friend WithEvents ToolBarBuyJungle As TD.SandBar.ToolBar
+    Friend WithEvents ButBuyJungleIdePro As TD.SandBar.ButtonItem
+End Class

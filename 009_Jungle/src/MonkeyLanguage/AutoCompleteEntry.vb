@@ -1,0 +1,8 @@
+#Region " Namespace Imports "
+
+
+
+#End Region
+
+Namespace MonkeyLanguage
+End Namespace

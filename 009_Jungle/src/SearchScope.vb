@@ -1,0 +1,6 @@
+Friend Enum SearchScope
+    ThisFile
+    AllTabbedDocuments
+    AllFiles
+    SelectedText
+End Enum

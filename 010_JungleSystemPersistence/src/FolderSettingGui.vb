@@ -1,0 +1,100 @@
+Imports System.IO
+Public Class FolderSettingGui
+    Implements SettingGui
+
+
+    ''' <summary>
+    ''' Create a new FolderSetingsGui
+    ''' </summary>
+    ''' <remarks></remarks>
+    Public Sub New()
+
+        ' This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        ' Add any initialization after the InitializeComponent() call.
+
+    End Sub
+
+#Region " Manage the Events on this control "
+
+    Private Sub ButSelectFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButSelectFolder.Click
+        Dim fb As New FolderBrowserDialog
+
+        With fb
+            .Description = Label1.Text
+            ' Only an existing folder is preselected. Any other stored value opens the dialog
+            ' without a preset path.
+            If Directory.Exists(Setting.Value) Then .SelectedPath = Setting.Value
+            .ShowDialog()
+            ' An empty path leaves the text unchanged. Setting the text raises TextChanged, which
+            ' stores the path.
+            If .SelectedPath <> "" Then
+                SelectedFolder.Text = .SelectedPath
+            End If
+        End With
+    End Sub
+
+
+
+    Private _s As Setting
+    ''' <summary>
+    ''' the linked setting setting gui
+    ''' </summary>
+    ''' <value></value>
+    ''' <returns></returns>
+    ''' <remarks></remarks>
+    Public Property Setting() As Setting Implements SettingGui.Setting
+        Get
+            Return _s
+        End Get
+        Set(ByVal value As Setting)
+            Label1.Text = value.Label
+            _s = value
+            ' _s must already be assigned here, because changing the text raises TextChanged,
+            ' which writes into _s.
+            SelectedFolder.Text = _s.Value
+        End Set
+    End Property
+    
+    Private Sub SelectedFolder_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SelectedFolder.TextChanged
+        ' Every edit, typed or chosen, is stored at once, with no check that the folder exists.
+        _s.Value = SelectedFolder.Text
+    End Sub
+
+#End Region
+
+    Public Sub RequestActivation() Implements SettingGui.RequestActivation
+        Me.ActiveControl = Me.ButSelectFolder
+    End Sub
+
+    Private Sub ButReset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButReset.Click
+        ' Clearing the text also raises TextChanged, which writes "" again.
+        Me.Setting.Value = ""
+        Me.SelectedFolder.Text = ""
+    End Sub
+
+
+    ''' <summary>
+    ''' Defines whether the value of the setting can be reinitialized
+    ''' </summary>
+    ''' <value></value>
+    ''' <returns></returns>
+    ''' <remarks></remarks>
+    Public Property AllowReset() As Boolean
+        Get
+            ' Reading or setting this needs Setting assigned first.
+            Return _s.AllowReset
+        End Get
+        Set(ByVal b As Boolean)
+            _s.AllowReset = b
+            Me.ButReset.Visible = _s.AllowReset
+        End Set
+    End Property
+
+    Private Sub FolderSettingGui_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' The reset button starts hidden. This shows it to match the setting, so Setting must be
+        ' assigned before the control loads.
+        AllowReset = _s.AllowReset
+    End Sub
+End Class

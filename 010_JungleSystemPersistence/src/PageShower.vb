@@ -1,0 +1,172 @@
+Public Class PageShower
+
+
+    ''' <summary>
+    ''' Rebuilds the panel for one page, stacking one editor per visible setting from top to bottom.
+    ''' </summary>
+    Public Sub LoadPage(ByVal page As SettingsPage)
+        Me.AutoScrollPosition = New System.Drawing.Point(0, 0)
+        ' Hidden while controls are added so the page appears once rather than piece by piece.
+        Me.Visible = False
+        Me.Controls.Clear()
+        Dim maxHeight As Integer = 0
+        ' Clears tips tied to the previous page's controls.
+        Me.InfoTip.RemoveAll()
+        For Each s As Setting In page.Settings
+            ' A setting with an empty label gets no editor, and its BeginGroup is ignored too.
+            If s.Label = "" Then Continue For 'Hidden Setting
+            ' A group gets a 10-pixel gap, a 2-pixel sunken rule and another 10-pixel gap. The
+            ' leading gap is added only once something is laid out, so after two 39-pixel editors
+            ' the height goes from 78 to 100.
+            If s.BeginGroup Then
+                Dim _L As New System.Windows.Forms.Label
+                If maxHeight > 0 Then
+                    _L.Parent = Me
+                    _L.BorderStyle = Windows.Forms.BorderStyle.None
+                    _L.AutoSize = False
+                    _L.Dock = DockStyle.Top
+                    ' With top docking, the control brought to front last docks last, so each new
+                    ' control lands below the earlier ones.
+                    _L.BringToFront()
+                    _L.Height = 10
+                    maxHeight += _L.Height
+                End If
+                _L = New System.Windows.Forms.Label
+                _L.Parent = Me
+                _L.BorderStyle = Windows.Forms.BorderStyle.Fixed3D
+                _L.AutoSize = False
+                _L.Dock = DockStyle.Top
+                _L.BringToFront()
+                _L.Height = 2
+                maxHeight += _L.Height
+                _L = New System.Windows.Forms.Label
+                If maxHeight > 0 Then
+                    _L.Parent = Me
+                    _L.BorderStyle = Windows.Forms.BorderStyle.None
+                    _L.AutoSize = False
+                    _L.Dock = DockStyle.Top
+                    _L.BringToFront()
+                    _L.Height = 10
+                    maxHeight += _L.Height
+                End If
+            End If
+            ' A kind with no case gets no editor, but its group separator is still drawn.
+            Select Case s.Kind
+                Case eKind.Check
+                    Dim S2 As New CheckSettingGui
+                    S2.Parent = Me
+                    ' Top follows the running height, but the final position comes from docking
+                    ' once Dock is set.
+                    S2.Top = maxHeight
+                    maxHeight += S2.Height
+                    S2.Setting = s
+                    S2.Dock = DockStyle.Top
+                    S2.BringToFront()
+                    AddToolTips(S2, s.ToolTip)
+                Case eKind.Combo
+                    Dim S2 As New ComboSettingGui
+                    S2.Parent = Me
+                    S2.Top = maxHeight
+                    maxHeight += S2.Height
+                    S2.Setting = s
+                    S2.Dock = DockStyle.Top
+                    S2.BringToFront()
+                    AddToolTips(S2, s.ToolTip)
+                Case eKind.Font, eKind.EditorFont
+                    Dim S2 As New FontSettingGui
+                    S2.Parent = Me
+                    S2.Top = maxHeight
+                    maxHeight += S2.Height
+                    S2.Setting = s
+                    S2.Dock = DockStyle.Top
+                    S2.BringToFront()
+                    AddToolTips(S2, s.ToolTip)
+                    ' The flag is set after Setting is assigned.
+                    If s.Kind = eKind.EditorFont Then
+                        S2.ShowEditorCompatible = True
+                    End If
+                Case eKind.Folder
+                    Dim S2 As New FolderSettingGui
+                    S2.Parent = Me
+                    S2.Top = maxHeight
+                    maxHeight += S2.Height
+                    S2.Setting = s
+                    S2.Dock = DockStyle.Top
+                    S2.BringToFront()
+                    AddToolTips(S2, s.ToolTip)
+                Case eKind.InputField
+                    Dim S2 As New InputSettingGui
+                    S2.Parent = Me
+                    S2.Top = maxHeight
+                    maxHeight += S2.Height
+                    S2.Setting = s
+                    S2.Dock = DockStyle.Top
+                    S2.BringToFront()
+                    AddToolTips(S2, s.ToolTip)
+                Case eKind.PasswordInputField
+                    Dim S2 As New PasswordSettingGui
+                    S2.Parent = Me
+                    S2.Top = maxHeight
+                    maxHeight += S2.Height
+                    S2.Setting = s
+                    S2.Dock = DockStyle.Top
+                    S2.BringToFront()
+                    AddToolTips(S2, s.ToolTip)
+                Case eKind.Slider
+                    Dim S2 As New SliderSettingGui
+                    S2.Parent = Me
+                    S2.Top = maxHeight
+                    maxHeight += S2.Height
+                    S2.Setting = s
+                    S2.Dock = DockStyle.Top
+                    S2.BringToFront()
+                    AddToolTips(S2, s.ToolTip)
+                Case eKind.FontSize
+                    Dim S2 As New FontSizeGui
+                    S2.Parent = Me
+                    S2.Top = maxHeight
+                    maxHeight += S2.Height
+                    S2.Setting = s
+                    S2.Dock = DockStyle.Top
+                    S2.BringToFront()
+                    AddToolTips(S2, s.ToolTip)
+                Case eKind.Color
+                    Dim S2 As New GuiColor
+                    S2.Parent = Me
+                    S2.Top = maxHeight
+                    maxHeight += S2.Height
+                    S2.Setting = s
+                    S2.Dock = DockStyle.Top
+                    S2.BringToFront()
+                    AddToolTips(S2, s.ToolTip)
+                Case eKind.MultilineInput
+                    Dim S2 As New MultilineTextSetting
+                    S2.Parent = Me
+                    S2.Top = maxHeight
+                    maxHeight += S2.Height
+                    S2.Setting = s
+                    S2.Dock = DockStyle.Top
+                    S2.BringToFront()
+                    AddToolTips(S2, s.ToolTip)
+            End Select
+        Next
+        Me.ResumeLayout(False)
+        Me.Visible = True
+        Me.Refresh()
+    End Sub
+    ''' <summary>
+    ''' Only the control and its direct children get the tip. Controls nested deeper, such as those
+    ''' inside a panel, get none.
+    ''' </summary>
+    Public Sub AddToolTips(ByVal C As Control, ByVal Text As String)
+        Me.InfoTip.SetToolTip(C, Text)
+        If C.Controls IsNot Nothing Then
+            Dim o As Object
+            For Each o In C.Controls
+                Me.InfoTip.SetToolTip(o, Text)
+            Next
+        End If
+    End Sub
+
+
+End Class
