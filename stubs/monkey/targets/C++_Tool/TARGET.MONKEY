@@ -1,0 +1,1 @@
+#TARGET_NAME="C++ Tool"

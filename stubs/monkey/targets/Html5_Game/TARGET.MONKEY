@@ -1,0 +1,1 @@
+#TARGET_NAME="Html5 Game"
