@@ -175,7 +175,7 @@ namespace QWhale.Syntax
 		public virtual void ReparseText() { }
 		public override void Update() => ReparseText();
 
-		/// <summary>The innermost node whose range holds the position (the root when none does).</summary>
+		/// <summary>The innermost node whose text, from its Position to its range's end, holds the position (the root when none does).</summary>
 		public ISyntaxNode GetNodeAt(Point position)
 		{
 			ISyntaxNode node = SyntaxTree.Root, found;
@@ -183,7 +183,7 @@ namespace QWhale.Syntax
 			{
 				found = null;
 				foreach (var c in node.Childs)
-					if (Common.Range.Contains(c.Range, position)) found = c;
+					if (Common.Range.Contains(new Common.Range(c.Position, c.Range.EndPoint), position)) found = c;
 				if (found != null) node = found;
 			} while (found != null);
 			return node;
