@@ -16,7 +16,6 @@ namespace QWhale.Syntax
 		Outline = 1,
 		SmartIndent = 2,
 		CodeCompletion = 4,
-		QuickInfo = 8,
 		Hilite = 64,
 		Parser = 512,
 		UseCores = 1024,
@@ -114,16 +113,20 @@ namespace QWhale.Syntax
 			source = Eof ? "" : Strings[0] ?? "";
 		}
 
+		/// <summary>Reads the next token that is not blank, moving on through the lines; -1 and Eof at the end.</summary>
 		public virtual int NextToken()
 		{
-			while (!Eof && currentPos >= source.Length)
+			do
 			{
-				if (lineIndex + 1 >= Strings.Count) { Eof = true; tokenPos = currentPos; break; }
-				source = Strings[++lineIndex] ?? "";
-				currentPos = 0;
-			}
-			if (Eof) return Token = -1;
-			Token = LexToken();
+				while (!Eof && currentPos >= source.Length)
+				{
+					if (lineIndex + 1 >= Strings.Count) { Eof = true; tokenPos = currentPos; break; }
+					source = Strings[++lineIndex] ?? "";
+					currentPos = 0;
+				}
+				if (Eof) return Token = -1;
+				Token = LexToken();
+			} while (TokenString.Trim().Length == 0);
 			TokenPosition = new Point(tokenPos, lineIndex);
 			return Token;
 		}

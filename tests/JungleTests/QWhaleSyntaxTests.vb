@@ -22,6 +22,14 @@ Public Class QWhaleSyntaxTests
         Assert.Equal("..KKKKK.I.Y.NNN.CCCCC", Colours(lx, state, "  local x = 1.5 !note"))
         Assert.Equal("..IIIIIYSSSSSSY", Colours(lx, state, "  print(""a\""b"")"))
         Assert.Equal("KKK", Colours(lx, state, "end"))
+
+        Dim p As New HarplLexer With {.Strings = {"Function Main", "  local x", "End"}}
+        p.ReparseText()
+        Dim fn = Assert.Single(p.SyntaxTree.Root.Childs)
+        Assert.Equal(New Point(13, 0), fn.Range.StartPoint)
+        Assert.Equal(New Point(3, 2), fn.Range.EndPoint)
+        Assert.Equal(1, p.Outline(New List(Of IRange)))
+        Assert.True(p.IsContentDivider(2))
     End Sub
 
     Private Const MonkeySource As String =

@@ -135,7 +135,7 @@ namespace QWhale.Syntax.Parsers
 		protected override int GetLexerStyle(int token) => (int)MonkeyLexerMap.StyleOf(token);
 
 		protected override bool IsValidToken(int token) =>
-			!(token == (int)CsLexerToken.Whitespace || token == (int)CsLexerToken.Comment || token == (int)CsLexerToken.PreProcessor
+			!(token == (int)CsLexerToken.Comment || token == (int)CsLexerToken.PreProcessor
 			  || token == (int)MonkeyLexerToken.MultiComment_Literal || token == (int)CsLexerToken.Illegal);
 
 		public override string GetSingleLineComment() => "'";
