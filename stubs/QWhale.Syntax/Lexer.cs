@@ -184,7 +184,7 @@ namespace QWhale.Syntax.Lexer
 			source = text ?? "";
 			currentPos = 0;
 			State = state;
-			if (colorData == null || colorData.Length < source.Length) colorData = new short[source.Length];
+			if (colorData == null || colorData.Length != source.Length) colorData = new short[source.Length];
 			while (currentPos < source.Length)
 			{
 				int style = GetLexerStyle(LexToken());

@@ -194,7 +194,9 @@ namespace QWhale.Syntax.Schemes
 			char c = source[currentPos];
 			if (c == preProcessor && preProcessor != '\0' && source.Substring(0, currentPos).Trim().Length == 0)
 			{
-				currentPos = source.Length;
+				// A directive takes the rest of its line; an INI section header ends at its ']'.
+				int end = c == '[' ? source.IndexOf(']', currentPos) : -1;
+				currentPos = end < 0 ? source.Length : end + 1;
 				return (int)CsLexerToken.PreProcessor;
 			}
 			if (c == ' ' || c == '\t') { LexSpace(); return (int)CsLexerToken.Whitespace; }
