@@ -7,7 +7,7 @@ using QWhale.Syntax.CodeCompletion;
 
 namespace QWhale.Syntax
 {
-	public enum CodeCompletionType { None, ListMembers, ParameterInfo }
+	public enum CodeCompletionType { None, ListMembers, ParameterInfo, QuickInfo }
 
 	public delegate void CodeCompletionEvent(object sender, CodeCompletionArgs e);
 	public delegate void ClosingEvent(object sender, ClosingEventArgs e);
