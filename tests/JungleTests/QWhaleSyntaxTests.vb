@@ -15,7 +15,7 @@ Public Class QWhaleSyntaxTests
     End Function
 
     <Fact>
-    Public Sub HarplLexerColoursKeywordsStringsNumbersAndComments()
+    Public Sub HarplLexerColoursAHarplTextAndFoldsItsFunction()
         Dim lx As Lexer = New HarplLexer
         Dim state = lx.DefaultState
         Assert.Equal("KKKKKKKK.IIII", Colours(lx, state, "Function Main"))
