@@ -27,7 +27,6 @@ namespace QWhale.Editor
 		public void ListMembers() => RequestCompletion(CodeCompletionType.ListMembers);
 		/// <summary>Asks the NeedCodeCompletion handlers for a parameter hint and shows it.</summary>
 		public void ParameterInfo() => RequestCompletion(CodeCompletionType.ParameterInfo);
-		public void QuickInfo() => RequestCompletion(CodeCompletionType.QuickInfo);
 
 		void RequestCompletion(CodeCompletionType type)
 		{
