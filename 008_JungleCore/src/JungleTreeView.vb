@@ -11,7 +11,7 @@ Public Class JungleTreeView
     ''' </summary>
     Protected Overrides Sub OnHandleCreated(ByVal e As System.EventArgs)
         ' The mask and the value are both TVS_EX_DOUBLEBUFFER, so only that bit changes.
-        SendMessage(Handle, TVM_SETEXTENDEDSTYLE, CType(TVS_EX_DOUBLEBUFFER, IntPtr), CType(TVS_EX_DOUBLEBUFFER, IntPtr))
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then SendMessage(Handle, TVM_SETEXTENDEDSTYLE, CType(TVS_EX_DOUBLEBUFFER, IntPtr), CType(TVS_EX_DOUBLEBUFFER, IntPtr))
         MyBase.OnHandleCreated(e)
     End Sub
     <DllImport("user32.dll")> Private Shared Function SendMessage(ByVal hWnd As IntPtr, ByVal msg As Integer, ByVal wp As IntPtr, ByVal lp As IntPtr) As IntPtr

@@ -1,8 +1,8 @@
-Public Class Memory
+Public Module Memory
     Sub New()
     End Sub
 
-    Public Shared Sub FreeMem()
+    Public Sub FreeMem()
         Try
             Dim p As Process = Process.GetCurrentProcess()
             ' Limits of about 25 MB and 7.5 MB make Windows trim the working set; any failure is
@@ -12,4 +12,4 @@ Public Class Memory
         Catch
         End Try
     End Sub
-End Class
+End Module

@@ -14,6 +14,7 @@ Public Enum TaskBarStatus As Integer
     NoProgress
     Normal
     Pause
+    None
 End Enum
 
 Public Module UltraStrings
@@ -209,7 +210,7 @@ Public Module UltraStrings
     End Function
 
 
-    Public Function CompStr(ByVal Value As String, ByVal Items As String()) As Boolean
+    Public Function CompStr(ByVal Value As String, ByVal ParamArray Items As String()) As Boolean
 
         For I As Integer = 0 To Items.Length - 1
             If Items(I) = Value Then

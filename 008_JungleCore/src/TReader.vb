@@ -4,19 +4,20 @@ Imports System.Text
 ''' <summary>
 ''' Crea and controla un proceso como un TExreader, para leer y escribir en el proceso creado.
 ''' </summary>
-Friend NotInheritable Class TReader
+Public NotInheritable Class TReader
     Public Event NewOutputData(ByVal sender As TReader, ByVal OutByte As String)
     Public Event NewErrorByte(ByVal sender As TReader, ByVal ErrByte As String)
     Public Event StartDebug(ByVal sender As TReader)
     Public Event EndDebug(ByVal sender As TReader)
     Public Event EndStandardOutput(ByVal sender As TReader)
     Public Reading As Boolean
+    Public Shared SyncControl As Control
     Private _AsyncEvents As Boolean = True
 
     ''' <summary>
     ''' The process that controls the TExeReader.
     ''' </summary>
-    Friend Process As Process
+    Public Process As Process
     Private _BFK As Boolean = False
     ''' <summary>
     ''' Defines whether we should generate async events.
@@ -54,7 +55,7 @@ Friend NotInheritable Class TReader
     ''' <summary>
     ''' Initializes and Runs the exe and associates a new Process object to it.
     ''' </summary>
-    Public Sub EmpezarLectura(ByVal ExeName As String, ByVal WorkingDir As String, ByVal args As String, Optional ByVal highPriority As Boolean = False)
+    Public Sub EmpezarLectura(ByVal ExeName As String, ByVal WorkingDir As String, ByVal args As String, ByVal Priority As ProcessPriorityClass, ByVal Unused As String)
         Process = New Diagnostics.Process
         '-------------Instanciar los parámetros del Proceso
         With Process.StartInfo
@@ -79,11 +80,11 @@ Friend NotInheritable Class TReader
         _BFK = False
         ' Start is not guarded here, so a missing executable raises to the caller.
         Process.Start()
-        If highPriority Then
+        If Priority <> ProcessPriorityClass.Normal Then
             Try
-                ' Raising priority can fail, for example if the process has already exited. The
+                ' Changing priority can fail, for example if the process has already exited. The
                 ' failure is ignored.
-                Process.PriorityClass = ProcessPriorityClass.High
+                Process.PriorityClass = Priority
             Catch
             End Try
         End If
@@ -96,7 +97,7 @@ Friend NotInheritable Class TReader
             BeginRead()
         Catch ex As Exception
 
-            StartUp.WriteInConsole("Error communicating with the debugged application." & ex.Message & vbCrLf & ex.StackTrace, True)
+            IOUtils.WriteInConsole("Error communicating with the debugged application." & ex.Message & vbCrLf & ex.StackTrace)
 
         End Try
 
@@ -134,7 +135,7 @@ Friend NotInheritable Class TReader
                 System.Threading.Thread.Sleep(300)
 
                 If max < 10 Then
-                    StartUp.WriteInConsole("synchronizing debug (iteration " & max & ")", True)
+                    IOUtils.WriteInConsole("synchronizing debug (iteration " & max & ")")
                 Else
                     MsgBox("There seems to be a problem synchronizing with the debugged application. Closing and running the application again should fix any possible debugging issues that could be present in this debug session.")
                     Exit While
@@ -202,11 +203,11 @@ Friend NotInheritable Class TReader
                         If AsyncEvents Then
                             RaiseEvent NewOutputData(Me, StrBuilder.ToString)
                         Else
-                            If StartUp.Padre.InvokeRequired = False Then
+                            If SyncControl.InvokeRequired = False Then
                                 RaiseEvent NewOutputData(Me, StrBuilder.ToString)
                             Else
                                 Dim d As New ReaderAndString(AddressOf RaiseReadOutput)
-                                StartUp.Padre.Invoke(d, New Object() {Me, StrBuilder.ToString})
+                                SyncControl.Invoke(d, New Object() {Me, StrBuilder.ToString})
                             End If
 
                         End If
@@ -220,11 +221,11 @@ Friend NotInheritable Class TReader
                         If AsyncEvents Then
                             RaiseEvent NewOutputData(Me, StrBuilder.ToString)
                         Else
-                            If StartUp.Padre.InvokeRequired = False Then
+                            If SyncControl.InvokeRequired = False Then
                                 RaiseEvent NewOutputData(Me, StrBuilder.ToString)
                             Else
                                 Dim d As New ReaderAndString(AddressOf RaiseReadOutput)
-                                StartUp.Padre.Invoke(d, New Object() {Me, StrBuilder.ToString})
+                                SyncControl.Invoke(d, New Object() {Me, StrBuilder.ToString})
                             End If
 
                         End If
@@ -245,11 +246,11 @@ Friend NotInheritable Class TReader
                 If AsyncEvents Then
                     RaiseEvent NewOutputData(Me, StrBuilder.ToString)
                 Else
-                    If StartUp.Padre.InvokeRequired = False Then
+                    If SyncControl.InvokeRequired = False Then
                         RaiseEvent NewOutputData(Me, StrBuilder.ToString)
                     Else
                         Dim d As New ReaderAndString(AddressOf RaiseReadOutput)
-                        StartUp.Padre.Invoke(d, New Object() {Me, StrBuilder.ToString})
+                        SyncControl.Invoke(d, New Object() {Me, StrBuilder.ToString})
                     End If
 
                 End If
@@ -260,9 +261,9 @@ Friend NotInheritable Class TReader
             If AsyncEnding Then
                 RaiseEvent EndStandardOutput(Me)
             Else
-                If StartUp.Padre.InvokeRequired Then
+                If SyncControl.InvokeRequired Then
                     Dim d As New ReaderAndString(AddressOf RaiseOutputEnd)
-                    StartUp.Padre.Invoke(d, New Object() {Me, ""})
+                    SyncControl.Invoke(d, New Object() {Me, ""})
                 Else
                     RaiseEvent EndStandardOutput(Me)
                 End If
@@ -314,11 +315,11 @@ Friend NotInheritable Class TReader
                     If AsyncEvents Then
                         RaiseEvent NewErrorByte(Me, strb.ToString)
                     Else
-                        If StartUp.Padre.InvokeRequired = False Then
+                        If SyncControl.InvokeRequired = False Then
                             RaiseEvent NewErrorByte(Me, strb.ToString)
                         Else
                             Dim d As New ReaderAndString(AddressOf RaiseReadError)
-                            StartUp.Padre.Invoke(d, New Object() {Me, strb.ToString})
+                            SyncControl.Invoke(d, New Object() {Me, strb.ToString})
                         End If
 
                     End If
@@ -336,11 +337,11 @@ Friend NotInheritable Class TReader
                 If AsyncEvents Then
                     RaiseEvent NewErrorByte(Me, strb.ToString)
                 Else
-                    If StartUp.Padre.InvokeRequired = False Then
+                    If SyncControl.InvokeRequired = False Then
                         RaiseEvent NewErrorByte(Me, strb.ToString)
                     Else
                         Dim d As New ReaderAndString(AddressOf RaiseReadError)
-                        StartUp.Padre.Invoke(d, New Object() {Me, strb.ToString})
+                        SyncControl.Invoke(d, New Object() {Me, strb.ToString})
                     End If
 
                 End If
@@ -351,10 +352,9 @@ Friend NotInheritable Class TReader
             If AsyncEnding Then
                 RaiseEvent EndDebug(Me)
             Else
-                If StartUp.Padre.InvokeRequired Then
+                If SyncControl.InvokeRequired Then
                     Dim d As New ReaderAndString(AddressOf RaiseDebugend)
-                    StartUp.Padre.Invoke(d, New Object() {Me, ""})
-                    Exit Sub
+                    SyncControl.Invoke(d, New Object() {Me, ""})
                 Else
                     RaiseEvent EndDebug(Me)
                 End If
@@ -362,11 +362,10 @@ Friend NotInheritable Class TReader
             End If
         Catch ex As Exception
 
-            StartUp.WriteInConsole(ex.ToString, True)
+            IOUtils.WriteInConsole(ex.ToString)
 
         End Try
-        ' This runs only when readerror reaches its end. The invoked EndDebug path leaves at Exit
-        ' Sub before this line.
+        ' Cleared after the end notice on every path, so a caller polling Reading sees the run end.
         Reading = False
 
     End Sub
