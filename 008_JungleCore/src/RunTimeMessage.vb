@@ -61,7 +61,7 @@ Public Class RunTimeMessage
     End Sub
 
     Private Sub ModalTimerChecker_Tick(sender As System.Object, e As System.EventArgs) Handles ModalTimerChecker.Tick
-        If waitTask IsNot Nothing AndAlso waitTask.IsCompleted Or waitTask.IsFaulted Or waitTask.IsFaulted Then
+        If waitTask IsNot Nothing AndAlso (waitTask.IsCompleted Or waitTask.IsFaulted Or waitTask.IsFaulted) Then
             Close()
         End If
     End Sub

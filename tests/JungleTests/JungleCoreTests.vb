@@ -12,6 +12,24 @@ Public Class JungleCoreTests
     End Sub
 
     <Fact>
+    Public Sub RunTimeMessageWaitsForItsActionAndStaysQuietAsAnInfoBox()
+        Dim ran = False
+        RunTimeMessage.ProcessWaiter(Nothing, "Zipping...", Sub()
+                                                                Threading.Thread.Sleep(300)
+                                                                ran = True
+                                                            End Sub)
+        Assert.True(ran)
+        Dim box As New RunTimeMessage(Nothing)
+        box.Show()
+        Dim until = Now.AddMilliseconds(400)
+        While Now < until
+            Application.DoEvents()
+        End While
+        Assert.True(box.Visible)
+        box.Close()
+    End Sub
+
+    <Fact>
     Public Sub CKProgressBarShowsItsValueClampedToMaxValue()
         Dim bar As New CK.CKProgressBar With {.Size = New Size(100, 20), .MaxValue = 50, .UseGradient = False, .DrawBorder = False,
             .DisplayPercent = False, .DisplayText = False, .BackColor = Color.White, .ProgressbarColor = Color.Red}
