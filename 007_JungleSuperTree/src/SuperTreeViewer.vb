@@ -368,7 +368,7 @@ Public Class SuperTreeViewer
                     End If
                     ' 11 by 11 scaled, centred on the row: height 21 at scale 1 puts the top at
                     ' PosY + 5. Image 1 is drawn for expanded, image 0 for collapsed.
-                    graphics.DrawImage(Img, x, PosY + Target.NodeHeight / 2 - 5.5 * DPIScaling, 11 * DPIScaling, 11 * DPIScaling)
+                    graphics.DrawImage(Img, x, CSng(PosY + Target.NodeHeight / 2 - 5.5 * DPIScaling), 11 * DPIScaling, 11 * DPIScaling)
                     ' Restored so the mode change does not carry into later drawing on this
                     ' Graphics.
                     graphics.InterpolationMode = mode
@@ -379,7 +379,7 @@ Public Class SuperTreeViewer
                     Dim x As Single = PosX + Indent * DPIScaling + 16 * DPIScaling
                     ' ImageIndex must be valid for ImageList; an exception here is caught in
                     ' PerFormRendering and ends the rest of the pass.
-                    graphics.DrawImage(Target.ImageList.Images(Node.ImageIndex), x, PosY + Target.NodeHeight / 2 - 8 * DPIScaling + 2 * DPIScaling, 12 * DPIScaling, 12 * DPIScaling)
+                    graphics.DrawImage(Target.ImageList.Images(Node.ImageIndex), x, CSng(PosY + Target.NodeHeight / 2 - 8 * DPIScaling + 2 * DPIScaling), 12 * DPIScaling, 12 * DPIScaling)
                 End If
 
                 '' Jeg skriver her ikke understøtter Trimming ved autotexsize
