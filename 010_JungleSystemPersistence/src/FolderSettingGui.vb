@@ -54,6 +54,7 @@ Public Class FolderSettingGui
             ' _s must already be assigned here, because changing the text raises TextChanged,
             ' which writes into _s.
             SelectedFolder.Text = _s.Value
+            ButReset.Visible = _s.AllowReset
         End Set
     End Property
     
@@ -93,8 +94,8 @@ Public Class FolderSettingGui
     End Property
 
     Private Sub FolderSettingGui_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' The reset button starts hidden. This shows it to match the setting, so Setting must be
-        ' assigned before the control loads.
-        AllowReset = _s.AllowReset
+        ' The reset button starts hidden. This shows it to match the setting; where the control
+        ' loads as soon as it gets a parent (Mono), before Setting is assigned, the setter does.
+        If _s IsNot Nothing Then AllowReset = _s.AllowReset
     End Sub
 End Class

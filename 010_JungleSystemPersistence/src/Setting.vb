@@ -82,7 +82,7 @@ Public Class SettingsPage
             ' A missing setting is added only when Default is "f". Any other Default drops the
             ' assignment.
             If StrEquals([Default], "f", -1) Then
-                Dim NS As New Setting : NS.Kind = eKind.InputField : NS.Value = NewValue : Me.Settings.Add(NS)
+                Dim NS As New Setting : NS.Name = Name : NS.Kind = eKind.InputField : NS.Value = NewValue : Me.Settings.Add(NS)
             End If
         End Set
     End Property
@@ -111,7 +111,7 @@ Public Class SettingsPage
                 End If
             Next
             If [Default] Then
-                Dim NS As New Setting : NS.Kind = eKind.InputField : NS.Value = NewValue : Me.Settings.Add(NS)
+                Dim NS As New Setting : NS.Name = Name : NS.Kind = eKind.InputField : NS.Value = NewValue : Me.Settings.Add(NS)
             End If
         End Set
     End Property

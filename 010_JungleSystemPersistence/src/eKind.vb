@@ -13,4 +13,15 @@ Public Enum eKind
     Color
     MultilineInput
     PasswordInputField
+    ' The names the program's settings use for the kinds above.
+    TextBox = InputField
+    Password = PasswordInputField
+    ComboBox = Combo
+    FolderLocation = Folder
+    FilePath = Folder
+    Numerical = Slider
+    SingleString = MultilineInput
+    MultilinePathText = MultilineInput
+    MonospaceFont = EditorFont
+    ColorHEX = Color
 End Enum
