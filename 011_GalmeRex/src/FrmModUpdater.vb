@@ -27,9 +27,9 @@ Public Class FrmModUpdater
 
     Dim abort As Boolean
 
-    Private Sub FrmModUpdater_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
-        ' Activated fires each time the window regains focus, so this static flag makes the list
-        ' load run only on the first activation.
+    Private Sub FrmModUpdater_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated, Me.Shown
+        ' Activated fires each time the window regains focus (and not at all where no window
+        ' manager gives focus, hence Shown too), so this static flag makes the list load run once.
         Static i As Boolean = False
         If i Then Exit Sub
         i = True
