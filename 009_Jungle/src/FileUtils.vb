@@ -16,7 +16,7 @@ Friend Class FileUtils
         Dim doc As BaseLanguage = Nothing
         For Each f As String In ofd1.FileNames
             cnt += 1
-            doc = DocCollection.OpenAndShowFile(f)
+            doc = DocCollection.OpenAndShowFile(f, True)
             If doc Is Nothing Then
                 MsgBox("Error loading file [" & f & "]" & vbCr & DocCollection.LoadError, MsgBoxStyle.Critical)
             Else

@@ -309,7 +309,7 @@ NoScaling:
 
         If Preferences.Prefs("General")("LOADLASTSOLUTION", "False") Then
             If Not DocCollection.RecentSolutions.Loaded Then
-                DocCollection.RecentSolutions.Load(SolutionsHistoryFile)
+                DocCollection.RecentSolutions.Load(DocCollection.SolutionsHistoryFile)
             End If
 
             If DocCollection.RecentSolutions.FirstItem <> "" Then
@@ -341,7 +341,7 @@ EndShowTip:
             LaunchSDK()
         End If
 
-        FreeMem()
+        Memory.FreeMem()
         StartUp.Padre.SetDarkColors(Preferences.Prefs("General")("DarkLayout", "False"), Nothing)
 
         For Each c In LanguagesManager.Languages
@@ -405,7 +405,7 @@ EndShowTip:
         f.Owner = StartUp.Padre
         f.ShowDialog()
         GC.Collect()
-        FreeMem()
+        Memory.FreeMem()
         GC.Collect()
     End Sub
 

@@ -13,9 +13,6 @@ Partial Class MainForm
     ''' </summary>
     Dim _activeDockControl As TD.SandDock.DockControl
 
-    Public Property FactoryDockingLayout As String
-    Public Property FactoryBarLayout As String
-
     ''' <summary>
     ''' Tracks which editor tab is active, tells documents when they lose and gain focus, and keeps
     ''' CurrentEditor and the find panel in step. Docked panels that are not document tabs leave the
@@ -101,9 +98,9 @@ Partial Class MainForm
 
         If tmpEditor IsNot Nothing Then
             If sender Is MnuCompileCurrent Then
-                CompileFile(tmpEditor.Document, False)
+                FileUtils.CompileFile(tmpEditor.Document, False)
             Else
-                CompileFile(tmpEditor.Document, True)
+                FileUtils.CompileFile(tmpEditor.Document, True)
             End If
         Else
             IOUtils.Msg("No document selected to compile")
@@ -365,10 +362,6 @@ Partial Class MainForm
         Return CurrentEditor
     End Function
 
-    Private Sub ShowAbout(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuAbout.Activate
-
-    End Sub
-
     Private Sub MnuJump_Activate(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuJump.Activate
         Dim CurEditor = GetCodeControl()
         If CurEditor IsNot Nothing Then
@@ -428,7 +421,7 @@ Partial Class MainForm
     ''' </summary>
     Private Sub MnuNewFile_Activate(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuNewFile.Activate, TBNewDoc.Activate
         Dim dlg As New SaveFileDialog
-        dlg.Filter = GetSFDFilter()
+        dlg.Filter = FileUtils.GetSFDFilter()
         dlg.ShowDialog()
         If dlg.FileName IsNot Nothing AndAlso dlg.FileName <> "" Then
             If DocCollection.IsFileLoaded(dlg.FileName) = False Then

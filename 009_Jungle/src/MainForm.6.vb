@@ -9,10 +9,6 @@ Partial Friend Class MainForm
     Inherits Form
 
 
-#Region "4.0 split components"
-
-    Friend Property CurrentEditor As EditorControl
-#End Region
 
 #Region "Menus & handlers"
 

@@ -24,7 +24,7 @@ Public Class Preferences
         ' The file configured.dat marks a finished first-run setup. Its absence is the only
         ' trigger for the wizard, so preferences are always loaded before the wizard runs.
         If Not System.IO.File.Exists(Persistence.Folders.Settings() & "\configured.dat") Then
-            Dim frmConfig As New FirstRunConfigWizard
+            Dim frmConfig As New Wizard
             frmConfig.ShowDialog()
             ' The wizard must create configured.dat itself. If the file still does not exist after
             ' the dialog closes, End terminates the whole process, not just this sub.

@@ -294,7 +294,7 @@ Public Class FindReplacePanel
                 If (SRManager.Options And SearchOptions.SearchHiddenText) <> 0 OrElse Range Is Nothing Then
                     Exit Do
                 End If
-                Dim CDoc As Language.BaseLanguage = Docs.DocCollection.GetFileLoaded(SRManager.CurrentPosKey)
+                Dim CDoc As BaseLanguage = DocCollection.GetFileLoaded(SRManager.CurrentPosKey)
                 If CDoc Is Nothing OrElse Not CDoc.EditorOpen OrElse CDoc.EditorControl.Codigo2.Outlining.IsVisible(Range.StartPoint) Then
                     Exit Do
                 Else
@@ -309,7 +309,7 @@ Public Class FindReplacePanel
         If Not (Range Is Nothing) Then
             Dim CData As EditorControl
             Dim oldactive As Boolean = Padre.DCFindAndReplace.IsActiveForm
-            Dim currentDoc As Language.BaseLanguage = DocCollection.GetFileLoaded(SRManager.CurrentPosKey)
+            Dim currentDoc As BaseLanguage = DocCollection.GetFileLoaded(SRManager.CurrentPosKey)
             ' The file is no longer loaded, so the results are stale and the search is reset.
             If currentDoc Is Nothing Then
                 SRManager.SearchPerformed = False
@@ -467,7 +467,7 @@ Public Class FindReplacePanel
         SRManager.SearchPerformed = False
         MakeFirstSearch()
         For Each current As KeyValuePair(Of String, LinkedList(Of IRange)) In SRManager.Files
-            Dim CFile As Language.BaseLanguage = DocCollection.GetFileLoaded(current.Key)
+            Dim CFile As BaseLanguage = DocCollection.GetFileLoaded(current.Key)
             If CFile Is Nothing = False Then
                 ' VB array bounds are upper indexes, so this holds Count + 1 slots and one stays
                 ' Nothing; the Nothing check in the loop skips it.
@@ -514,7 +514,7 @@ Public Class FindReplacePanel
         ' The total counts matches, so several matches on one line add more than one even though
         ' they fall on the same line.
         For Each current As KeyValuePair(Of String, LinkedList(Of IRange)) In SRManager.Files
-            Dim CFile As Language.BaseLanguage = DocCollection.GetFileLoaded(current.Key)
+            Dim CFile As BaseLanguage = DocCollection.GetFileLoaded(current.Key)
             For Each CRange As IRange In current.Value
                 If CFile Is Nothing = False Then
                     'Standard cant have more than 255 marks
@@ -564,7 +564,7 @@ Public Class FindReplacePanel
                 Dim Item As New JungleSuperTree.SuperTreeNode
                 ' When the file is not loaded, the node shows the file path instead of the line
                 ' text.
-                Dim CDoc As Language.BaseLanguage = DocCollection.GetFileLoaded(File.Key)
+                Dim CDoc As BaseLanguage = DocCollection.GetFileLoaded(File.Key)
                 Dim MemC As String = File.Key
 
                 If CDoc Is Nothing = False Then

@@ -32,7 +32,7 @@ Friend Class DebugFrontEnd
 
     Private Sub FixAutoColors(ByVal sender As Object, ByVal e As EventArgs) Handles Me.AutoHidePopupOpened, Me.DockSituationChanged
         If StartUp.Padre IsNot Nothing Then
-            StartUp.Padre.SetDarkColors(Preferences.PrefManager.Page("General").Value("DarkLayout", "False"), Me)
+            StartUp.Padre.SetDarkColors(Preferences.Prefs.Page("General").Value("DarkLayout", "False"), Me)
         End If
     End Sub
 

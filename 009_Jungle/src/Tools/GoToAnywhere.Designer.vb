@@ -24,7 +24,7 @@ Partial Class GoToAnywhere
     <System.Diagnostics.DebuggerStepThrough()>
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(GoToAnywhere))
-        Me.TextBox1 = New Jungle.CueTextBox()
+        Me.TextBox1 = New Jungle.Tools.CueTextBox()
         Me.SuperTreeViewer1 = New JungleSuperTree.SuperTreeViewer()
         Me.ButOk = New System.Windows.Forms.Button()
         Me.ButCancel = New System.Windows.Forms.Button()
@@ -115,7 +115,7 @@ Partial Class GoToAnywhere
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents TextBox1 As Jungle.CueTextBox
+    Friend WithEvents TextBox1 As Jungle.Tools.CueTextBox
     Friend WithEvents SuperTreeViewer1 As JungleSuperTree.SuperTreeViewer
     Friend WithEvents ButOk As Button
     Friend WithEvents ButCancel As Button
