@@ -51,7 +51,7 @@ Public Class Wizard
     Private Sub ConfigWizard_Finish(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ConfigWizard.Finish
         ' Save the monkey config first:
 
-        Jungle.MonkeyLanguage.MonkeyLanguage.SaveMonkeyLocation(LblMonkeyPath.Text)
+        Jungle.MonkeyLanguage.MonkeyLanguageDocument.SaveMonkeyLocation(LblMonkeyPath.Text)
 
         Dim F As FileStream
         Dim R As StreamWriter

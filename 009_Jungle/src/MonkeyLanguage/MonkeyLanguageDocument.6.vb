@@ -177,7 +177,7 @@ Partial Friend Class MonkeyLanguageDocument
 
 #Region "Menu"
 
-	Private Shared Sub MnuMonkeyconfigFile_Activate(ByVal sender As Object, ByVal e As System.EventArgs) ' 26-09-2015
+	Private Shared Sub MnuMonkeyconfigFile_Activate(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuMonkeyconfigFile.Activate ' 26-09-2015
 
 		Dim monkeycfg As String = Preferences.MonkeyConfigFile()
 		Dim d As BaseLanguage = DocCollection.GetFileLoaded(monkeycfg)
@@ -195,7 +195,7 @@ Partial Friend Class MonkeyLanguageDocument
 	End Sub
 
 
-	Private Shared Sub MnuGenerateDocs_Activate(ByVal sender As Object, ByVal e As System.EventArgs)  ' 13-01-2015
+	Private Shared Sub MnuGenerateDocs_Activate(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuGenerateDocs.Activate ' 13-01-2015
 
 		Dim contr As EditorControl = StartUp.Padre.GetCodeControl()
 
@@ -220,7 +220,7 @@ Partial Friend Class MonkeyLanguageDocument
 	End Sub
 
 
-	Private Shared Sub MnuGenerateSolutionDocs_Activate(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Shared Sub MnuGenerateSolutionDocs_Activate(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuGenerateSolutionDocs.Activate
 
 		' Documents of other languages in the collection are skipped.
 		For Each doc As BaseLanguage In DocCollection.Files

@@ -332,7 +332,7 @@ Partial Class MonkeyLanguageDocument
         Return Debuggers.GetDebugger(Connection)
     End Function
 
-    Private Shared Sub MnuRebuildMonkeyDocs_Activate(ByVal sender As Object, ByVal e As EventArgs)
+    Private Shared Sub MnuRebuildMonkeyDocs_Activate(ByVal sender As Object, ByVal e As EventArgs) Handles MnuRebuildMonkeyDocs.Activate
         ' Without the MakeDocs file nothing is started. When it exists, the build is started and a
         ' tip is shown.
         If IO.File.Exists(Preferences.MonkeyMakeDocsFile()) = False Then
@@ -354,7 +354,7 @@ Partial Class MonkeyLanguageDocument
         Host.NotifyAnaliticsErrors(sender, snap)
     End Sub
 
-    Private Shared Sub MnuExtractMacAndLinuxMonkeyPackage_Activate(ByVal sender As Object, ByVal e As EventArgs)
+    Private Shared Sub MnuExtractMacAndLinuxMonkeyPackage_Activate(ByVal sender As Object, ByVal e As EventArgs) Handles MnuExtractMacAndLinuxMonkeyPackage.Activate
         ' The package path is the install folder plus ".zip". This path is where the file is
         ' looked for after zipping.
         Dim OutputZipFile As String = MonkeyLoader.MonkeyLocation() & ".zip"
