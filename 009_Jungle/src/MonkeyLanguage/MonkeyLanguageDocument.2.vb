@@ -123,7 +123,7 @@ Namespace MonkeyLanguage
 					Data.ModuleName = Left(Data.ModuleName, InStr(Data.ModuleName, ".") - 1)
 				End If
 				Data.ContextPath = Me.FileName
-				Dim CurrentSolutionXX As String = Me.Padre.DCSolutionExplorer.Solution.GetMainFileFromFileName(Me.FileName)
+				Dim CurrentSolutionXX As String = StartUp.Padre.DCSolutionExplorer.Solution.GetMainFileFromFileName(Me.FileName)
 				CurrentSolutionXX = UltraStrings.GetFolder(CurrentSolutionXX)
 				If CurrentSolutionXX.Length > 0 Then
 					' Mid starting at Len(folder) keeps the folder's last character, so when the

@@ -135,6 +135,11 @@ Namespace MonkeyLanguage
             End Try
         End Function
 
+        ' A document takes a rename of the elements it defines itself.
+        Friend Function EnableRenameCurrentToken(Request As ElementRequest) As Boolean
+            Return Request.RequestedItem IsNot Nothing AndAlso String.Equals(Request.RequestedItem.DefinitionFile, FileName, StringComparison.OrdinalIgnoreCase)
+        End Function
+
         Public Overrides Sub RenameCurrentToken()
             ' The menu text doubles as the check that a rename is allowed here.
             If Me.RenameCurrentTokenMnuText() <> "" Then
