@@ -79,13 +79,20 @@ namespace QWhale.Editor
 	public class Scrolling : EditOption
 	{
 		ScrollingOptions options = ScrollingOptions.VertScrollBar | ScrollingOptions.HorzScrollBar;
-		internal Scrolling(SyntaxEdit owner) : base(owner) { VertButtons = new List<ScrollingButton>(); }
+		internal Scrolling(SyntaxEdit owner) : base(owner) { VertButtons = new ScrollingButtons(owner); }
 		public ScrollingOptions Options { get => options; set { options = value; Owner.LayoutScrollBars(); } }
 		/// <summary>First visible line (a text line) and first visible column.</summary>
 		public int WindowOriginY { get => Owner.TopLine; set => Owner.TopLine = value; }
 		public int WindowOriginX { get => Owner.LeftColumn; set => Owner.LeftColumn = value; }
 		/// <summary>Buttons shown above the vertical scroll bar; a click raises ScrollButtonClick.</summary>
-		public List<ScrollingButton> VertButtons { get; }
+		public ScrollingButtons VertButtons { get; }
+	}
+
+	public class ScrollingButtons : System.Collections.ObjectModel.Collection<ScrollingButton>
+	{
+		readonly SyntaxEdit owner;
+		internal ScrollingButtons(SyntaxEdit owner) { this.owner = owner; }
+		protected override void InsertItem(int index, ScrollingButton item) { base.InsertItem(index, item); owner.LayoutScrollBars(); }
 	}
 
 	public class ScrollingButton

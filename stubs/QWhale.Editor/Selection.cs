@@ -147,6 +147,7 @@ namespace QWhale.Editor
 		{
 			if (!allow) return;
 			if (!(owner.Lexer is Syntax.Outlining.IOutlineProvider p)) return;
+			if (owner.Lexer is ISyntaxParser sp && (sp.Options & SyntaxOptions.Outline) == 0 && ranges.Count > 0) return;
 			var list = new List<IRange>();
 			try { p.Outline(list); } catch { return; }
 			var collapsed = new HashSet<int>(ranges.Where(r => !r.Visible).Select(r => r.StartPoint.Y));

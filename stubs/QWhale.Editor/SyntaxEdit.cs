@@ -55,7 +55,7 @@ namespace QWhale.Editor
 			vertButton.Click += (s, e) => ScrollButtonClick?.Invoke(this, EventArgs.Empty);
 			Controls.Add(vbar); Controls.Add(hbar); Controls.Add(vertButton);
 			blink.Tick += (s, e) => { caretOn = !caretOn; InvalidateCaret(); };
-			reparse.Tick += (s, e) => { reparse.Stop(); Source.Reparse(); };
+			reparse.Tick += (s, e) => { reparse.Stop(); if (Source.needsReparse) Source.Reparse(); };
 			InitKeys();
 			InitCompletion();
 			LayoutScrollBars();
@@ -124,7 +124,7 @@ namespace QWhale.Editor
 				source.edits.Add(this);
 				if (source.ActiveEdit == null) source.ActiveEdit = this;
 				SourceReset();
-				SourceReparsed();
+				if (source.needsReparse) source.Reparse(); else SourceReparsed();
 			}
 		}
 		public ILexer Lexer { get => Source.Lexer; set => Source.Lexer = value; }
@@ -521,8 +521,6 @@ namespace QWhale.Editor
 			KeyList.Add(Keys.Shift | Keys.Insert, () => Selection.Paste());
 			KeyList.Add(Keys.Control | Keys.A, () => Selection.SelectAll());
 			KeyList.Add(Keys.Control | Keys.W, () => Selection.SelectWord());
-			KeyList.Add(Keys.Control | Keys.Space, ListMembers);
-			KeyList.Add(Keys.Control | Keys.Shift | Keys.Space, ParameterInfo);
 		}
 
 		bool VirtualWs => (NavigateOptions & NavigateOptions.VirtualWs) != 0;
@@ -802,6 +800,7 @@ namespace QWhale.Editor
 
 		void DrawBrace(Graphics g, Point p, int len, string s, int y)
 		{
+			if (p.X < 0) { len += p.X; p.X = 0; }
 			len = Math.Min(Math.Max(1, len), s.Length - p.X);
 			if (len <= 0) return;
 			int x0 = ColumnX(Lines.CharToColumn(p.Y, p.X));
@@ -826,7 +825,7 @@ namespace QWhale.Editor
 		{
 			int gw = GutterWidth, h = TextArea.Height;
 			if (gw == 0) return;
-			using (var b = new SolidBrush(Gutter.BrushColor)) g.FillRectangle(b, 0, 0, gw, h);
+			using (var b = new SolidBrush(Gutter.BrushColor)) g.FillRectangle(b, 0, 0, gw, Height);
 			int nx = BookmarkWidth, cx = nx + NumbersWidth, ox = cx + ChangesWidth;
 			if (ShowNumbers && !Gutter.LineNumbersBackColor.IsEmpty)
 				using (var b = new SolidBrush(Gutter.LineNumbersBackColor)) g.FillRectangle(b, nx, 0, NumbersWidth, h);

@@ -139,7 +139,7 @@ namespace QWhale.Editor.TextSource
 		readonly List<short[]> colors = new List<short[]>();
 		readonly List<int> states = new List<int>();
 		internal readonly List<SyntaxEdit> edits = new List<SyntaxEdit>();
-		internal bool typing;
+		internal bool typing, needsReparse;
 
 		public TextSource() { Lines = new TextStrings(this); BookMarks = new BookMarks(this); }
 		public TextSource(IContainer container) : this() { container?.Add(this); }
@@ -302,6 +302,7 @@ namespace QWhale.Editor.TextSource
 					m.Line += newEnd.Y - oldEnd.Y;
 			position = Clamp(Shift(position, start, oldEnd, newEnd));
 			InvalidateColors(start.Y);
+			needsReparse = true;
 			foreach (var e in edits) e.SourceEdited(start, oldEnd, newEnd);
 			Modified = true;
 			Notify(NotifyState.Edit);
@@ -414,6 +415,7 @@ namespace QWhale.Editor.TextSource
 		/// <summary>Has the attached parser rebuild its syntax tree, and the views their outlining.</summary>
 		public void Reparse()
 		{
+			needsReparse = false;
 			if (lexer is ISyntaxParser p)
 			{
 				try { p.Strings = Lines; p.ReparseText(); } catch { }
