@@ -67,11 +67,11 @@ namespace QWhale.Editor
 			var styles = owner.Lexer?.Scheme?.Styles;
 			page++;
 			float y = area.Top;
+			var fonts = new System.Collections.Generic.Dictionary<FontStyle, Font>();
 			using (var black = new SolidBrush(Color.Black))
 			{
 				for (; nextLine <= lastLine && y + lh <= bottom; nextLine++, y += lh)
 				{
-					string s = owner.Lines[nextLine].Replace("\t", new string(' ', owner.Lines.TabSize));
 					if (numbers) g.DrawString((nextLine + 1).ToString(), font, Brushes.Gray, area.Left, y, StringFormat.GenericTypographic);
 					var data = colors ? owner.Source.GetColors(nextLine) : null;
 					string raw = owner.Lines[nextLine];
@@ -84,7 +84,8 @@ namespace QWhale.Editor
 						{
 							int st = data != null && i < data.Length ? data[i] : -1;
 							var style = styles != null && st >= 0 && st < styles.Count ? styles[st] : null;
-							using (var f = new Font(font, style?.FontStyle ?? FontStyle.Regular))
+							var fs = style?.FontStyle ?? FontStyle.Regular;
+							if (!fonts.TryGetValue(fs, out var f)) fonts[fs] = f = new Font(font, fs);
 							using (var b = new SolidBrush(style == null || style.ForeColor.IsEmpty ? Color.Black : style.ForeColor))
 								g.DrawString(raw[i].ToString(), f, b, x, y, StringFormat.GenericTypographic);
 						}
@@ -94,6 +95,7 @@ namespace QWhale.Editor
 				if ((Options & PrintOptions.PageNumbers) != 0)
 					g.DrawString("Page " + page, font, black, area.Left + area.Width / 2f, area.Bottom - lh, new StringFormat { Alignment = StringAlignment.Center });
 			}
+			foreach (var f in fonts.Values) f.Dispose();
 			e.HasMorePages = nextLine <= lastLine;
 		}
 	}
