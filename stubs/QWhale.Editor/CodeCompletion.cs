@@ -106,6 +106,8 @@ namespace QWhale.Editor
 
 		public ICodeCompletionProvider Provider { get; set; }
 		public ImageList Images { get; set; }
+		/// <summary>Kept as a setting: the popup always sizes itself to its members.</summary>
+		public override bool AutoSize { get; set; }
 		public Point StartPos { get; set; }
 		/// <summary>With Filtered, typing hides the members that do not start with the typed text.</summary>
 		public bool Filtered { get; set; }
@@ -316,9 +318,10 @@ namespace QWhale.Editor
 		{
 			if (!Form.Visible) return;
 			Form.Hide();
-			var e = new ClosingEventArgs(Provider, '\0', string.Empty, StartPos, accept);
+			var provider = Provider;
+			var e = new ClosingEventArgs(provider, '\0', string.Empty, StartPos, accept);
+			provider?.OnClosePopup(e);
 			ClosePopup?.Invoke(this, e);
-			Provider?.OnClosePopup(e);
 		}
 	}
 

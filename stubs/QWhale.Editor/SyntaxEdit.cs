@@ -546,6 +546,13 @@ namespace QWhale.Editor
 			return base.IsInputKey(keyData);
 		}
 
+		/// <summary>Esc closes an open popup before the containers see the key.</summary>
+		protected override bool ProcessCmdKey(ref Message msg, Keys keyData)
+		{
+			if (keyData == Keys.Escape && (CodeCompletionBox.Visible || CodeCompletionHint.Visible) && CompletionKeyDown(keyData)) return true;
+			return base.ProcessCmdKey(ref msg, keyData);
+		}
+
 		protected override void OnKeyDown(KeyEventArgs e)
 		{
 			base.OnKeyDown(e);
