@@ -194,5 +194,9 @@ namespace QWhale.Syntax.Lexer
 		}
 
 		public virtual void Update() { }
+		int updateCount;
+		/// <summary>Batches style changes: the text is parsed again once, when the last EndUpdate is called.</summary>
+		public void BeginUpdate() => updateCount++;
+		public void EndUpdate() { if (updateCount > 0 && --updateCount == 0) Update(); }
 	}
 }
