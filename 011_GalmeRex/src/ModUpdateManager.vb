@@ -80,7 +80,6 @@ Public Class ModUpdateManager
                 If Not Download(IO.Path.ChangeExtension(SourceModule.UpdateURL, ".zip"), zip) Then Throw New Exception("The module could not be downloaded.")
                 If KeepBackup Then FileIO.FileSystem.CopyDirectory(moduleFolder, IO.Path.Combine(BackupFolder, SourceModule.Name & " " & SourceModule.VersionString & " " & Now.ToString("yyyyMMddHHmmss")))
                 If Not Unzip(zip, moduleFolder) Then Throw New Exception("The module could not be unzipped.")
-                IO.File.Delete(zip)
                 RemoteModule.Save(SourceModule.FileName)
                 Return True
             Catch ex As Exception

@@ -100,7 +100,7 @@ Public Class GalmeRexTests
                 End Using
                 Return True
             End Function
-        Assert.True(upd.PerformUpdate(temp, backups, download, Function(z, d) Process.Start("unzip", "-o " & z & " -d " & d).WaitForExit(5000), Nothing), upd.LastError)
+        Assert.True(upd.PerformUpdate(temp, backups, download, AddressOf IOUtils.UnzipFile, Nothing), upd.LastError)
         Dim folder = IO.Path.Combine(Root, "modules", "fastmath")
         Assert.Contains("Function Clamp", IO.File.ReadAllText(IO.Path.Combine(folder, "fastmath.monkey")))
         Assert.Equal("1.2", ModSignature.LoadModSignature(IO.Path.Combine(folder, "fastmath.lmbs")).VersionString)
