@@ -26,7 +26,6 @@ namespace TD.SandBar
         {
             Items = new ToolbarItemCollection(base.Items);
             GripStyle = ToolStripGripStyle.Hidden;
-            Dock = DockStyle.None;
         }
 
         public new ToolbarItemCollection Items { get; }
@@ -74,7 +73,6 @@ namespace TD.SandBar
         public MenuBar()
         {
             Items = new ToolbarItemCollection(base.Items);
-            Dock = DockStyle.None;
         }
 
         public new ToolbarItemCollection Items { get; }
@@ -159,6 +157,9 @@ namespace TD.SandBar
             {
                 if (Line(bar) != line) { across += thickness; along = 0; thickness = 0; line = Line(bar); }
                 Size size = bar.GetPreferredSize(Size.Empty);
+                if (bar is ToolStrip strip && !vertical)
+                    size.Height = strip.Items.Cast<ToolStripItem>().Where(i => i.Available)
+                        .Select(i => i.GetPreferredSize(Size.Empty).Height + i.Margin.Vertical).DefaultIfEmpty(16).Max() + strip.Padding.Vertical + 2;
                 if (bar is ToolStrip t && t.Stretch && !vertical) size.Width = Math.Max(size.Width, ClientSize.Width - along);
                 bar.Bounds = vertical ? new Rectangle(across, along, size.Width, size.Height) : new Rectangle(along, across, size.Width, size.Height);
                 along += vertical ? size.Height : size.Width;

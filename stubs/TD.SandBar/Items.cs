@@ -87,6 +87,14 @@ namespace TD.SandBar
         public bool Contains(ToolbarItemBase item) => list.Contains(item);
         public void Add(ToolbarItemBase item) => Insert(list.Count, item);
 
+        /// <summary>Adds a plain menu entry with the given text.</summary>
+        public MenuButtonItem Add(string text)
+        {
+            var item = new MenuButtonItem(text);
+            Add(item);
+            return item;
+        }
+
         public void AddRange(ToolbarItemBase[] items)
         {
             foreach (var i in items) Add(i);

@@ -91,7 +91,7 @@ namespace TD.SandDock
         {
             controls.Remove(c);
             c.Home = null;
-            if (c.Parent == Container) c.Visible = false;
+            if (c.Parent == Container) Container.Controls.Remove(c);
             if (selected == c) selected = null;
             Container?.Relayout();
         }
