@@ -171,7 +171,7 @@ Partial Friend Class MainForm
                 If b IsNot Nothing Then
                     If b.Image IsNot Nothing Then
                         ' A 16x16 icon at factor 1.5 becomes 24x24.
-                        Dim nbm As New Bitmap(b.Image.Size.Width * StartUp.Padre.DPIScaling.Width, b.Image.Size.Height * StartUp.Padre.DPIScaling.Height)
+                        Dim nbm As New Bitmap(CInt(b.Image.Size.Width * StartUp.Padre.DPIScaling.Width), CInt(b.Image.Size.Height * StartUp.Padre.DPIScaling.Height))
                         Dim g As Graphics = Graphics.FromImage(nbm)
                         ' At 2x or more, nearest-neighbour sampling keeps hard pixel edges instead
                         ' of blurring them.
@@ -524,7 +524,7 @@ EndShowTip:
         doc.BackColor = SystemColors.Control
         doc.TabImage = My.Resources.Properties1
         doc.Name = "DontColorMe"
-        SetDarkColors(Nothing)
+        SetDarkColors()
         Return doc
     End Function
 

@@ -133,7 +133,7 @@ Friend Class DebugFrontEnd
                 CloseDebugBlock()
                 Return sr.ReadToEnd
             ElseIf (s.EndsWith(vbCr)) Then
-                NewDebugLine(Left(s, Len(s) - 1))
+                NewDebugLine(Strings.Left(s, Len(s) - 1))
             Else
                 InternalBuffer &= s
             End If
@@ -177,7 +177,7 @@ Friend Class DebugFrontEnd
     Public Sub DebugItemArrives(ByVal line As String)
         Dim n As New SuperTreeNode()
         If (line.Length > 250) Then
-            n.DisplayName = Left(line, 250) & LoadingObjectText
+            n.DisplayName = Strings.Left(line, 250) & LoadingObjectText
         Else
             n.DisplayName = line
         End If
@@ -191,7 +191,7 @@ Friend Class DebugFrontEnd
         ElseIf (line.EndsWith("=@00000000")) Then
             ' Strips the 10 characters of "=@00000000". For example, "obj=@00000000" becomes "obj
             ' is Null".
-            n.DisplayName = Left(n.DisplayName, Len(n.DisplayName) - 10) & " is Null"
+            n.DisplayName = Strings.Left(n.DisplayName, Len(n.DisplayName) - 10) & " is Null"
         End If
         ' Stack-frame lines look like "+name;location". They must contain ";", or Left gets a
         ' negative length.
@@ -199,7 +199,7 @@ Friend Class DebugFrontEnd
             n.BeginGroup = True
             n.ImageIndex = 1
             n.DisplayName = Mid(n.DisplayName, 2)
-            n.DisplayName = Left(n.DisplayName, InStr(n.DisplayName, ";") - 1)
+            n.DisplayName = Strings.Left(n.DisplayName, InStr(n.DisplayName, ";") - 1)
             n.ClickLink = Mid(line, InStr(line, ";") + 1)
             n.HintName = n.DisplayName & vbCr & n.ClickLink
             n.FontStyle = FontStyle.Bold
@@ -303,11 +303,11 @@ Friend Class DebugFrontEnd
     Private Function GetDocumentLocation(ByVal line As String) As docPosition
         line = Mid(line, 5)
         Dim FileName As String = line
-        FileName = Left(FileName, FileName.LastIndexOf("<", StringComparison.Ordinal))
+        FileName = Strings.Left(FileName, FileName.LastIndexOf("<", StringComparison.Ordinal))
         FileName = FileName.Replace("/", "\")
         ' LastIndexOf is 0-based and Mid is 1-based, so +2 starts just after "<".
         Dim LineToJump As String = Mid(line, (line.LastIndexOf("<")) + 2)
-        LineToJump = Left(LineToJump, LineToJump.LastIndexOf(">", StringComparison.Ordinal))
+        LineToJump = Strings.Left(LineToJump, LineToJump.LastIndexOf(">", StringComparison.Ordinal))
 
         Return New docPosition(FileName, CInt(LineToJump))
     End Function

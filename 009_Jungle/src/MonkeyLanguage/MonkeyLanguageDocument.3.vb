@@ -349,7 +349,7 @@ Partial Friend Class MonkeyLanguageDocument
 
 
                 If currentclass.GenericsTemplate IsNot Nothing Then
-                    For Each generic In currentclass.GenericsTemplate
+                    For Each generic As KeyWord In currentclass.GenericsTemplate
 
                         Dim Generic2 = New AutoListITem
                         Generic2.Text = generic.Shortname
@@ -729,4 +729,24 @@ Partial Friend Class MonkeyLanguageDocument
 
 #End Region
 End Class
+
+Friend Module SyntaxEditCompletion
+    ''' <summary>
+    ''' Adds an item to the completion list of the document the editor shows, in the order of the
+    ''' items' text.
+    ''' </summary>
+    <Runtime.CompilerServices.Extension()>
+    Friend Sub AddCompletionSorted(Edit As SyntaxEdit, Token As KeyWord, Item As BaseLanguage.AutoListITem)
+        Dim Host As Control = Edit
+        While Not TypeOf Host Is EditorControl
+            Host = Host.Parent
+        End While
+        Dim List = DirectCast(Host, EditorControl).Document.CompletionList
+        Dim Node = List.First
+        While Node IsNot Nothing AndAlso String.Compare(Node.Value.Text, Item.Text, StringComparison.OrdinalIgnoreCase) <= 0
+            Node = Node.Next
+        End While
+        If Node Is Nothing Then List.AddLast(Item) Else List.AddBefore(Node, Item)
+    End Sub
+End Module
 End Namespace
