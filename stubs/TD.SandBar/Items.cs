@@ -145,11 +145,16 @@ namespace TD.SandBar
         public event MenuPopupEventHandler BeforePopup;
         protected virtual void OnBeforePopup(MenuPopupEventArgs e) => BeforePopup?.Invoke(this, e);
 
-        /// <summary>Shows the item's menu as a popup at a point of a control.</summary>
+        /// <summary>Shows the item's menu as a popup at a point of a control, detached from the item until it closes.</summary>
         public void Show(Control control, Point position)
         {
             OnBeforePopup(new MenuPopupEventArgs());
-            ((ToolStripDropDownItem)Strip).DropDown.Show(control, position);
+            var menu = ((ToolStripDropDownItem)Strip).DropDown;
+            menu.OwnerItem = null;
+            ToolStripDropDownClosedEventHandler reattach = null;
+            reattach = (s, e) => { menu.Closed -= reattach; menu.OwnerItem = Strip; };
+            menu.Closed += reattach;
+            menu.Show(control, position);
         }
     }
 
