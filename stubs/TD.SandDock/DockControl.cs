@@ -74,7 +74,14 @@ namespace TD.SandDock
         public Guid Guid { get; set; } = Guid.NewGuid();
         public string ToolTipText { get; set; }
         public Size FloatingSize { get; set; } = new Size(250, 400);
-        public Point FloatingLocation { get; set; }
+        Point floatingLocation;
+        internal bool FloatingLocationSet;
+
+        public Point FloatingLocation
+        {
+            get => floatingLocation;
+            set { floatingLocation = value; FloatingLocationSet = true; }
+        }
         public DockControlCloseAction CloseAction { get; set; }
         public DockingRules DockingRules { get; set; } = new DockingRules();
         public bool PersistState { get; set; }
@@ -175,7 +182,7 @@ namespace TD.SandDock
             if (!IsOpen) { Open(WindowOpenMethod.OnScreenSelect); if (!IsOpen) return; }
             Home.SelectedControl = this;
             Home.Container.Relayout();
-            Home.Container.FindForm()?.Activate();
+            Home.Container.Floating?.Activate();
             if (PrimaryControl != null && PrimaryControl.CanFocus) PrimaryControl.Focus();
             else if (!ContainsFocus) SelectNextControl(null, true, true, true, false);
             manager?.NotifyActivated(this);

@@ -166,7 +166,7 @@ namespace TD.SandDock
 
         internal void Relayout()
         {
-            if (IsDisposed) return;
+            if (IsDisposed || Disposing) return;
             if (Situation == DockSituation.Docked)
             {
                 bool collapsed = ControlSystems.Any(s => s.Collapsed && s.OpenControls.Any());
@@ -424,7 +424,7 @@ namespace TD.SandDock
             Controls.Add(container);
             Owner = c.Manager?.OwnerForm;
             var location = c.FloatingLocation;
-            if (location == Point.Empty && Owner != null)
+            if (!c.FloatingLocationSet && Owner != null)
                 location = new Point(Owner.Left + (Owner.Width - c.FloatingSize.Width) / 2, Owner.Top + (Owner.Height - c.FloatingSize.Height) / 2);
             Bounds = new Rectangle(location, c.FloatingSize);
         }
