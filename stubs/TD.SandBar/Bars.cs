@@ -129,7 +129,12 @@ namespace TD.SandBar
         public SandBarManager Manager
         {
             get => manager;
-            set { manager = value; if (!value.Containers.Contains(this)) value.Containers.Add(this); }
+            set
+            {
+                manager = value;
+                if (!value.Containers.Contains(this)) value.Containers.Add(this);
+                if (value.Renderer != null) foreach (var t in Controls.OfType<ToolStrip>()) t.Renderer = value.Renderer;
+            }
         }
 
         internal static int Line(Control c) => c is ToolBar t ? t.DockLine : c is MenuBar m ? m.DockLine : 0;

@@ -194,8 +194,8 @@ namespace TD.SandDock
                 if (layout.Showing) grip = Cut(ref r, Grip, outer: false);
             }
             Arrange(layout, r);
-            foreach (var s in ControlSystems)
-                foreach (var c in s.Controls)
+            foreach (var s in ControlSystems.ToList())
+                foreach (var c in s.Controls.ToList())
                 {
                     bool show = s.Showing && c == s.SelectedControl;
                     if (show) c.Bounds = s.Client;
@@ -289,6 +289,7 @@ namespace TD.SandDock
             foreach (var s in ControlSystems)
             {
                 s.Tabs.Clear();
+                if (s.Bounds.Width <= 0 || s.Bounds.Height <= 0) continue;
                 if (Situation == DockSituation.Document) PaintDocuments(g, rend, s);
                 else if (s.Showing) PaintWindows(g, rend, s);
             }
