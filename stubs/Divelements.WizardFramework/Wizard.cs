@@ -36,7 +36,6 @@ namespace Divelements.WizardFramework
         public Form OwnerForm { get; set; }
         public int AnimationTime { get; set; }
         public WizardUserExperienceType UserExperienceType { get; set; }
-        public WizardPage SelectedPage { get => current; set => Display(value); }
 
         public event EventHandler Finish, Cancel;
         protected virtual void OnFinish(EventArgs e) => Finish?.Invoke(this, e);

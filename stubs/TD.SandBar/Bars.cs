@@ -77,8 +77,8 @@ namespace TD.SandBar
 
         public new ToolbarItemCollection Items { get; }
         public Guid Guid { get; set; } = Guid.NewGuid();
-        public int DockLine { get; set; }
-        public int DockOffset { get; set; }
+        internal int DockLine { get; set; }
+        internal int DockOffset { get; set; }
         public bool IsOpen => open;
         Form ownerForm;
 
@@ -225,7 +225,6 @@ namespace TD.SandBar
 
     public class RendererBase : ToolStripProfessionalRenderer { }
     public class Office2002Renderer : RendererBase { }
-    public class Office2003Renderer : RendererBase { }
     public class WhidbeyRenderer : RendererBase { }
 
     /// <summary>Renderer with settable menu, toolbar and highlight colours and an overridable menu separator.</summary>

@@ -83,8 +83,6 @@ namespace TD.SandBar
 
         public int Count => list.Count;
         public ToolbarItemBase this[int index] => list[index];
-        public int IndexOf(ToolbarItemBase item) => list.IndexOf(item);
-        public bool Contains(ToolbarItemBase item) => list.Contains(item);
         public void Add(ToolbarItemBase item) => Insert(list.Count, item);
 
         /// <summary>Adds a plain menu entry with the given text.</summary>
@@ -224,7 +222,6 @@ namespace TD.SandBar
 
     public class LabelItem : ToolbarItemBase
     {
-        public LabelItem() : this(new ToolStripLabel()) { }
         protected LabelItem(ToolStripItem strip) : base(strip) { }
     }
 

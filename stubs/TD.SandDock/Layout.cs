@@ -16,7 +16,7 @@ namespace TD.SandDock
     {
         internal SplitLayoutSystem Parent;
         internal Rectangle Bounds;
-        public SizeF WorkingSize { get; set; } = new SizeF(250, 400);
+        internal SizeF WorkingSize { get; set; } = new SizeF(250, 400);
         internal virtual DockContainer Container => Parent?.Container;
         /// <summary>True when the system has open controls to show (collapsed ones go to the auto-hide bar).</summary>
         internal abstract bool Showing { get; }
@@ -37,8 +37,8 @@ namespace TD.SandDock
         }
 
         /// <summary>Vertical puts the children side by side, Horizontal one above the other.</summary>
-        public Orientation SplitMode { get; set; }
-        public ReadOnlyCollection<LayoutSystemBase> LayoutSystems => children.AsReadOnly();
+        internal Orientation SplitMode { get; set; }
+        internal ReadOnlyCollection<LayoutSystemBase> LayoutSystems => children.AsReadOnly();
         internal override DockContainer Container => Owner ?? base.Container;
         internal override bool Showing => children.Any(c => c.Showing);
 
@@ -69,12 +69,12 @@ namespace TD.SandDock
             selected = selectedControl;
         }
 
-        public ReadOnlyCollection<DockControl> Controls => controls.AsReadOnly();
-        public bool Collapsed { get; set; }
+        internal ReadOnlyCollection<DockControl> Controls => controls.AsReadOnly();
+        internal bool Collapsed { get; set; }
         internal IEnumerable<DockControl> OpenControls => controls.Where(c => c.Opened);
         internal override bool Showing => !Collapsed && OpenControls.Any();
 
-        public DockControl SelectedControl
+        internal DockControl SelectedControl
         {
             get => selected != null && selected.Opened ? selected : OpenControls.FirstOrDefault();
             set => selected = value;
