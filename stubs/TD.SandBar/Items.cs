@@ -27,6 +27,7 @@ namespace TD.SandBar
     {
         internal readonly ToolStripItem Strip;
         internal readonly ToolStripSeparator Separator = new ToolStripSeparator { Available = false };
+        internal ToolbarItemCollection Owner;
         bool beginGroup, visible = true;
 
         protected ToolbarItemBase(ToolStripItem strip)
@@ -57,13 +58,13 @@ namespace TD.SandBar
         public bool Visible
         {
             get => visible;
-            set { visible = value; Strip.Available = value; Separator.Available = value && beginGroup; }
+            set { visible = value; Strip.Available = value; Owner?.ShowSeparators(); }
         }
 
         public bool BeginGroup
         {
             get => beginGroup;
-            set { beginGroup = value; Separator.Available = value && visible; }
+            set { beginGroup = value; Owner?.ShowSeparators(); }
         }
 
         protected override void Dispose(bool disposing)
@@ -73,7 +74,7 @@ namespace TD.SandBar
         }
     }
 
-    /// <summary>The items of a bar or menu; each item brings its group separator along.</summary>
+    /// <summary>The items of a bar or menu; each item brings its group separator, shown when the item begins a group after other visible items.</summary>
     public class ToolbarItemCollection : IEnumerable<ToolbarItemBase>
     {
         readonly List<ToolbarItemBase> list = new List<ToolbarItemBase>();
@@ -102,15 +103,29 @@ namespace TD.SandBar
         {
             int at = index < list.Count ? target.IndexOf(list[index].Separator) : target.Count;
             list.Insert(index, item);
+            item.Owner = this;
             target.Insert(at, item.Separator);
             target.Insert(at + 1, item.Strip);
+            ShowSeparators();
+        }
+
+        internal void ShowSeparators()
+        {
+            bool before = false;
+            foreach (var i in list)
+            {
+                i.Separator.Available = before && i.BeginGroup && i.Visible;
+                before |= i.Visible;
+            }
         }
 
         public void Remove(ToolbarItemBase item)
         {
             if (!list.Remove(item)) return;
+            item.Owner = null;
             target.Remove(item.Separator);
             target.Remove(item.Strip);
+            ShowSeparators();
         }
 
         public void Clear()
