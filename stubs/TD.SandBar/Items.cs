@@ -27,6 +27,7 @@ namespace TD.SandBar
     {
         internal readonly ToolStripItem Strip;
         internal readonly ToolStripSeparator Separator = new ToolStripSeparator { Available = false };
+        internal ToolbarItemCollection Owner;
         bool beginGroup, visible = true;
 
         protected ToolbarItemBase(ToolStripItem strip)
@@ -57,13 +58,13 @@ namespace TD.SandBar
         public bool Visible
         {
             get => visible;
-            set { visible = value; Strip.Available = value; Separator.Available = value && beginGroup; }
+            set { visible = value; Strip.Available = value; Owner?.ShowSeparators(); }
         }
 
         public bool BeginGroup
         {
             get => beginGroup;
-            set { beginGroup = value; Separator.Available = value && visible; }
+            set { beginGroup = value; Owner?.ShowSeparators(); }
         }
 
         protected override void Dispose(bool disposing)
@@ -73,7 +74,7 @@ namespace TD.SandBar
         }
     }
 
-    /// <summary>The items of a bar or menu; each item brings its group separator along.</summary>
+    /// <summary>The items of a bar or menu; each item brings its group separator, shown when the item begins a group after other visible items.</summary>
     public class ToolbarItemCollection : IEnumerable<ToolbarItemBase>
     {
         readonly List<ToolbarItemBase> list = new List<ToolbarItemBase>();
@@ -83,8 +84,6 @@ namespace TD.SandBar
 
         public int Count => list.Count;
         public ToolbarItemBase this[int index] => list[index];
-        public int IndexOf(ToolbarItemBase item) => list.IndexOf(item);
-        public bool Contains(ToolbarItemBase item) => list.Contains(item);
         public void Add(ToolbarItemBase item) => Insert(list.Count, item);
 
         /// <summary>Adds a plain menu entry with the given text.</summary>
@@ -104,15 +103,29 @@ namespace TD.SandBar
         {
             int at = index < list.Count ? target.IndexOf(list[index].Separator) : target.Count;
             list.Insert(index, item);
+            item.Owner = this;
             target.Insert(at, item.Separator);
             target.Insert(at + 1, item.Strip);
+            ShowSeparators();
+        }
+
+        internal void ShowSeparators()
+        {
+            bool before = false;
+            foreach (var i in list)
+            {
+                i.Separator.Available = before && i.BeginGroup && i.Visible;
+                before |= i.Visible;
+            }
         }
 
         public void Remove(ToolbarItemBase item)
         {
             if (!list.Remove(item)) return;
+            item.Owner = null;
             target.Remove(item.Separator);
             target.Remove(item.Strip);
+            ShowSeparators();
         }
 
         public void Clear()
@@ -145,11 +158,16 @@ namespace TD.SandBar
         public event MenuPopupEventHandler BeforePopup;
         protected virtual void OnBeforePopup(MenuPopupEventArgs e) => BeforePopup?.Invoke(this, e);
 
-        /// <summary>Shows the item's menu as a popup at a point of a control.</summary>
+        /// <summary>Shows the item's menu as a popup at a point of a control, detached from the item until it closes.</summary>
         public void Show(Control control, Point position)
         {
             OnBeforePopup(new MenuPopupEventArgs());
-            ((ToolStripDropDownItem)Strip).DropDown.Show(control, position);
+            var menu = ((ToolStripDropDownItem)Strip).DropDown;
+            menu.OwnerItem = null;
+            ToolStripDropDownClosedEventHandler reattach = null;
+            reattach = (s, e) => { menu.Closed -= reattach; menu.OwnerItem = Strip; };
+            menu.Closed += reattach;
+            menu.Show(control, position);
         }
     }
 
@@ -219,7 +237,6 @@ namespace TD.SandBar
 
     public class LabelItem : ToolbarItemBase
     {
-        public LabelItem() : this(new ToolStripLabel()) { }
         protected LabelItem(ToolStripItem strip) : base(strip) { }
     }
 
