@@ -1,5 +1,4 @@
 Imports JungleCore
-Imports JungleCore.SolutionStructure
 Imports JungleCore.CoreCompiler
 Imports System.Runtime.InteropServices
 
@@ -379,7 +378,7 @@ Public Class Explorer
             If IO.Directory.Exists(Solution.GetNodeLocationInDisk(Node)) Then
                 ' A folder that cannot be listed is left unchanged.
                 Try
-                    DiskFiles = IO.Directory.GetFiles(Solution.GetNodeLocationInDisk(Node))
+                    DiskFiles = IO.Directory.GetFiles(Solution.GetNodeLocationInDisk(Node)).Select(Function(F) F.Replace("\/", "\").Replace("/", "\")).ToArray
                 Catch
 
                 End Try
@@ -773,7 +772,7 @@ Public Class Explorer
                         ' A grayed node for the same file is removed so the file is re-added as a
                         ' project file. An included node marks a duplicate instead.
                         If ListNode.NodeFont Is SolutionManager.UnselectedFont Then
-                            SolutionTree.Nodes.Remove(ListNode)
+                            ListNode.Remove()
                         Else
                             Dup = True
                         End If
@@ -840,7 +839,7 @@ Public Class Explorer
             If ButShowAllFiles.Checked Then
                 node.NodeFont = SolutionManager.UnselectedFont
             Else
-                SolutionTree.Nodes.Remove(node)
+                node.Remove()
             End If
         Else
             If MsgBox("Are you sure you want to delete the file " & Filename & " from disk? This can't be undone", MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical Or MsgBoxStyle.Question) = MsgBoxResult.Ok Then
@@ -852,7 +851,7 @@ Public Class Explorer
                 Catch ex As Exception
 
                 End Try
-                SolutionTree.Nodes.Remove(node)
+                node.Remove()
             End If
         End If
     End Sub
@@ -880,7 +879,7 @@ Public Class Explorer
         End If
         Try
             IO.Directory.Delete(Location)
-            SolutionTree.Nodes.Remove(CurNode)
+            CurNode.Remove()
         Catch ex As Exception
             IOUtils.Msg("The folder could not be deleted." & Chr(13) & ex.Message)
         End Try
@@ -1146,9 +1145,9 @@ Public Class Explorer
             SolutionTree.BeginUpdate()
             ' The grayed node is dropped and the file is re-added through AddFileToNode, which
             ' creates a normal included node under the same parent.
-            SolutionTree.Nodes.Remove(CurNode)
+            CurNode.Remove()
             AddFileToNode(NodeParent, NodeLocation, True)
-            Try : SolutionTree.Nodes.Remove(CurNode) : Catch : End Try
+            Try : CurNode.Remove() : Catch : End Try
             SolutionTree.EndUpdate()
             Solution.Modified = True
         End If
@@ -1403,14 +1402,14 @@ Public Class Explorer
 
     Public ProjectSettingsContainerFactory As ProjectSettingsContainerFactoryDelegate
     ' REMARKS: we can define ui parts of Jungleide ... by default it's a floating form
-    Public Delegate Function ProjectSettingsContainerFactoryDelegate(projManager As JungleCore.SolutionStructure.ProjectManagement) As Control
+    Public Delegate Function ProjectSettingsContainerFactoryDelegate(projManager As ProjectManagement) As Control
 
     Private Sub MnuProjectOptions_Activate(sender As Object, e As EventArgs) Handles MnuProjectOptions.Activate
         Dim Node As TreeNode = Solution.GetRootNode(SolutionTree.SelectedNode)
         If Node.ImageIndex = CustomImageList.ImageType.MainProject Or
             Node.ImageIndex = CustomImageList.ImageType.Project Then
 
-            Dim projManager As JungleCore.SolutionStructure.ProjectManagement = TryCast(Node.Tag, ProjectManagement)
+            Dim projManager As ProjectManagement = TryCast(Node.Tag, ProjectManagement)
             If projManager IsNot Nothing AndAlso projManager.SerializableProject IsNot Nothing Then
                 Dim ProjectForm As Control
 

@@ -40,8 +40,8 @@ Public Class ProjectManagement
             End If
 
             ' Path must be set before raising events is enabled, because enabling requires a valid
-            ' path.
-            Me.watcher.Path = value
+            ' path. The full path is the system's own form, which the system's watcher needs.
+            Me.watcher.Path = Path.GetFullPath(value)
             Me.watcher.IncludeSubdirectories = True
             Me.watcher.EnableRaisingEvents = True
         End Set

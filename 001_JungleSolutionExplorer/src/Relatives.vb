@@ -4,14 +4,31 @@ Imports System.Text
 Module Relatives
 
     ''' <summary>
-    ''' Output buffer must hold at least MAX_PATH characters, which 1024 covers. The Boolean result
-    ''' is ignored: when no relative path exists, such as across drives, the buffer stays empty and
-    ''' the functions return an empty string.
+    ''' The Boolean result is ignored: when no relative path exists, such as across drives, the
+    ''' buffer stays empty and the functions return an empty string.
     ''' </summary>
-    Private Declare Auto Function PathRelativePathTo Lib "shlwapi.dll" _
-        (ByVal pszPath As StringBuilder, ByVal pszFrom As String, _
+    Private Function PathRelativePathTo(ByVal pszPath As StringBuilder, ByVal pszFrom As String, _
         ByVal dwAttrFrom As Integer, ByVal pszTo As String, _
         ByVal dwAttrTo As Integer) As Boolean
+        ' Works as the shell's function of this name, whose DLL only Windows has: segments are
+        ' compared ignoring case, a file counts from its folder, and the result is like
+        ' ".\sub\a.txt" or "..\b\a.txt".
+        Dim f As New List(Of String)(pszFrom.Split("\"c, "/"c))
+        Dim t As New List(Of String)(pszTo.Split("\"c, "/"c))
+        While f.Count > 1 AndAlso f(f.Count - 1) = "" : f.RemoveAt(f.Count - 1) : End While
+        While t.Count > 1 AndAlso t(t.Count - 1) = "" : t.RemoveAt(t.Count - 1) : End While
+        If (dwAttrFrom And FILE_ATTRIBUTE_DIRECTORY) = 0 Then f.RemoveAt(f.Count - 1)
+        Dim n As Integer = 0
+        While n < f.Count AndAlso n < t.Count AndAlso String.Equals(f(n), t(n), StringComparison.OrdinalIgnoreCase)
+            n += 1
+        End While
+        If n = 0 Then Return False
+        Dim parts As New List(Of String)(Enumerable.Repeat("..", f.Count - n))
+        If parts.Count = 0 Then parts.Add(".")
+        parts.AddRange(t.Skip(n))
+        pszPath.Append(String.Join("\", parts))
+        Return True
+    End Function
     ''' <summary>
     ''' Marks a path as a folder, so the API uses the path itself as the base.
     ''' </summary>

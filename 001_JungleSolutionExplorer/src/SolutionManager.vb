@@ -597,7 +597,8 @@ Public Class SolutionManager
     ''' <remarks></remarks>
     Friend Sub LoadFiles(ByVal Node As TreeNode, ByVal Project As JiProj, ByVal FileCache As Hashtable)
         'Declare an array that will save the names of the .xxx archives
-        Dim arrFic As String() = Directory.GetFiles(GetNodeLocationInDisk(Node))
+        ' Mono lists a folder given as "dir\" as "dir\/name": each name gets the "\" form of the keys.
+        Dim arrFic As String() = Directory.GetFiles(GetNodeLocationInDisk(Node)).Select(Function(F) F.Replace("\/", "\").Replace("/", "\")).ToArray
         Dim mainfname As String = UltraStrings.ProcessFileModifiers(GetNodeLocationInDisk(GetRootNode(Node)) & Project.MainFile)
         ' LoadFiles runs twice on each top-level folder, once inside LoadFolders and once from
         ' LoadProjectNode. On the second pass the loaded files are already gone from the cache, so

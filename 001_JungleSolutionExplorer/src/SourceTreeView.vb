@@ -56,7 +56,7 @@ Friend Class TreeViewNodeSorter
             Return 2
         End If
 
-        ' Image index 0 is TreeImages.Folder; nodes with any other image sort as files.
+        ' Image index 0 is CustomImageList.ImageType.Folder; nodes with any other image sort as files.
         IsFolderSource = (SourceNode.ImageIndex = 0)
         IsFolderDestination = (DestinationNode.ImageIndex = 0)
 
@@ -91,10 +91,15 @@ Friend Class TreeViewNodeSorter
 End Class
 #End Region
 
-Public Enum TreeImages
-    Folder = 0
-    Document = 1
-    Project = 2
-    MainFile = 3
-    MainProject = 4
-End Enum
+''' <summary>
+''' Image indexes of the explorer's image list (ImageList1), in its order.
+''' </summary>
+Public NotInheritable Class CustomImageList
+    Public Enum ImageType
+        Folder = 0
+        SourceFile = 1
+        Project = 2
+        MainSourceFile = 3
+        MainProject = 4
+    End Enum
+End Class

@@ -381,11 +381,14 @@ Public Module UltraStrings
         Value = Value.Replace("/", "\")
 
         ' procesar
+        ' A path rooted in one backslash, as "/home/a" reads here, keeps its root: "\home\a".
+        Dim Root As String = If(Value.StartsWith("\") And Not Value.StartsWith("\\"), "\", "")
+        If Root <> "" Then X = 2
         Dim F As String = Get_parm(Value, X, "\")
         Dim K As String = ""
-        ' The walk stops at the first empty segment, so "a\\b" gives "a" and a leading backslash
-        ' gives "". Segments come from Get_parm, so they are trimmed. Example: "a/b/../c/./d"
-        ' gives "a\c\d".
+        ' The walk stops at the first empty segment, so "a\\b" gives "a" and a leading double
+        ' backslash gives "". Segments come from Get_parm, so they are trimmed. Example:
+        ' "a/b/../c/./d" gives "a\c\d".
         Do While F <> ""
             If F = ".." Then
                 If UBound(Path) > 0 Then
@@ -407,7 +410,7 @@ Public Module UltraStrings
                 K &= "\" & Path(X)
             Next
 
-            Return K
+            Return Root & K
 
         End If
     End Function
