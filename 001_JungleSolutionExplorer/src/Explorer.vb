@@ -485,17 +485,19 @@ Public Class Explorer
         Ofd1.ShowDialog()
         ' A cancelled dialog leaves FileName empty.
         If Not Ofd1.FileName = "" Then
+            ' The path in the form LoadSolution gives the listed projects ("\" between names).
+            Dim ProjectFile As String = UltraStrings.ProcessFileModifiers(Ofd1.FileName)
             ' The duplicate check is an exact, case-sensitive path match.
             For Each Project In ProjectsList
-                If Project = Ofd1.FileName Then
+                If Project = ProjectFile Then
                     IOUtils.Msg("This project is already loaded in this solution")
                     Exit Sub
                 End If
             Next
-            Solution.AppendProject(Ofd1.FileName)
+            Solution.AppendProject(ProjectFile)
             ' ProjectsList must already be an array, because UBound of Nothing throws.
             ReDim Preserve ProjectsList(UBound(ProjectsList) + 1)
-            ProjectsList(UBound(ProjectsList)) = Ofd1.FileName
+            ProjectsList(UBound(ProjectsList)) = ProjectFile
             Solution.Modified = True
         End If
     End Sub
