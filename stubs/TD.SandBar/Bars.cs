@@ -26,7 +26,6 @@ namespace TD.SandBar
         {
             Items = new ToolbarItemCollection(base.Items);
             GripStyle = ToolStripGripStyle.Hidden;
-            Dock = DockStyle.None;
         }
 
         public new ToolbarItemCollection Items { get; }
@@ -74,13 +73,12 @@ namespace TD.SandBar
         public MenuBar()
         {
             Items = new ToolbarItemCollection(base.Items);
-            Dock = DockStyle.None;
         }
 
         public new ToolbarItemCollection Items { get; }
         public Guid Guid { get; set; } = Guid.NewGuid();
-        public int DockLine { get; set; }
-        public int DockOffset { get; set; }
+        internal int DockLine { get; set; }
+        internal int DockOffset { get; set; }
         public bool IsOpen => open;
         Form ownerForm;
 
@@ -131,7 +129,12 @@ namespace TD.SandBar
         public SandBarManager Manager
         {
             get => manager;
-            set { manager = value; if (!value.Containers.Contains(this)) value.Containers.Add(this); }
+            set
+            {
+                manager = value;
+                if (!value.Containers.Contains(this)) value.Containers.Add(this);
+                if (value.Renderer != null) foreach (var t in Controls.OfType<ToolStrip>()) t.Renderer = value.Renderer;
+            }
         }
 
         internal static int Line(Control c) => c is ToolBar t ? t.DockLine : c is MenuBar m ? m.DockLine : 0;
@@ -159,6 +162,9 @@ namespace TD.SandBar
             {
                 if (Line(bar) != line) { across += thickness; along = 0; thickness = 0; line = Line(bar); }
                 Size size = bar.GetPreferredSize(Size.Empty);
+                if (bar is ToolStrip strip && !vertical)
+                    size.Height = strip.Items.Cast<ToolStripItem>().Where(i => i.Available)
+                        .Select(i => i.GetPreferredSize(Size.Empty).Height + i.Margin.Vertical).DefaultIfEmpty(16).Max() + strip.Padding.Vertical + 2;
                 if (bar is ToolStrip t && t.Stretch && !vertical) size.Width = Math.Max(size.Width, ClientSize.Width - along);
                 bar.Bounds = vertical ? new Rectangle(across, along, size.Width, size.Height) : new Rectangle(along, across, size.Width, size.Height);
                 along += vertical ? size.Height : size.Width;
@@ -219,7 +225,6 @@ namespace TD.SandBar
 
     public class RendererBase : ToolStripProfessionalRenderer { }
     public class Office2002Renderer : RendererBase { }
-    public class Office2003Renderer : RendererBase { }
     public class WhidbeyRenderer : RendererBase { }
 
     /// <summary>Renderer with settable menu, toolbar and highlight colours and an overridable menu separator.</summary>

@@ -16,7 +16,7 @@ namespace TD.SandDock
     {
         internal SplitLayoutSystem Parent;
         internal Rectangle Bounds;
-        public SizeF WorkingSize { get; set; } = new SizeF(250, 400);
+        internal SizeF WorkingSize { get; set; } = new SizeF(250, 400);
         internal virtual DockContainer Container => Parent?.Container;
         /// <summary>True when the system has open controls to show (collapsed ones go to the auto-hide bar).</summary>
         internal abstract bool Showing { get; }
@@ -37,8 +37,8 @@ namespace TD.SandDock
         }
 
         /// <summary>Vertical puts the children side by side, Horizontal one above the other.</summary>
-        public Orientation SplitMode { get; set; }
-        public ReadOnlyCollection<LayoutSystemBase> LayoutSystems => children.AsReadOnly();
+        internal Orientation SplitMode { get; set; }
+        internal ReadOnlyCollection<LayoutSystemBase> LayoutSystems => children.AsReadOnly();
         internal override DockContainer Container => Owner ?? base.Container;
         internal override bool Showing => children.Any(c => c.Showing);
 
@@ -69,12 +69,12 @@ namespace TD.SandDock
             selected = selectedControl;
         }
 
-        public ReadOnlyCollection<DockControl> Controls => controls.AsReadOnly();
-        public bool Collapsed { get; set; }
+        internal ReadOnlyCollection<DockControl> Controls => controls.AsReadOnly();
+        internal bool Collapsed { get; set; }
         internal IEnumerable<DockControl> OpenControls => controls.Where(c => c.Opened);
         internal override bool Showing => !Collapsed && OpenControls.Any();
 
-        public DockControl SelectedControl
+        internal DockControl SelectedControl
         {
             get => selected != null && selected.Opened ? selected : OpenControls.FirstOrDefault();
             set => selected = value;
@@ -91,7 +91,7 @@ namespace TD.SandDock
         {
             controls.Remove(c);
             c.Home = null;
-            if (c.Parent == Container) c.Visible = false;
+            if (c.Parent == Container) Container.Controls.Remove(c);
             if (selected == c) selected = null;
             Container?.Relayout();
         }
@@ -166,7 +166,7 @@ namespace TD.SandDock
 
         internal void Relayout()
         {
-            if (IsDisposed) return;
+            if (IsDisposed || Disposing) return;
             if (Situation == DockSituation.Docked)
             {
                 bool collapsed = ControlSystems.Any(s => s.Collapsed && s.OpenControls.Any());
@@ -194,8 +194,8 @@ namespace TD.SandDock
                 if (layout.Showing) grip = Cut(ref r, Grip, outer: false);
             }
             Arrange(layout, r);
-            foreach (var s in ControlSystems)
-                foreach (var c in s.Controls)
+            foreach (var s in ControlSystems.ToList())
+                foreach (var c in s.Controls.ToList())
                 {
                     bool show = s.Showing && c == s.SelectedControl;
                     if (show) c.Bounds = s.Client;
@@ -289,6 +289,7 @@ namespace TD.SandDock
             foreach (var s in ControlSystems)
             {
                 s.Tabs.Clear();
+                if (s.Bounds.Width <= 0 || s.Bounds.Height <= 0) continue;
                 if (Situation == DockSituation.Document) PaintDocuments(g, rend, s);
                 else if (s.Showing) PaintWindows(g, rend, s);
             }
@@ -424,7 +425,7 @@ namespace TD.SandDock
             Controls.Add(container);
             Owner = c.Manager?.OwnerForm;
             var location = c.FloatingLocation;
-            if (location == Point.Empty && Owner != null)
+            if (!c.FloatingLocationSet && Owner != null)
                 location = new Point(Owner.Left + (Owner.Width - c.FloatingSize.Width) / 2, Owner.Top + (Owner.Height - c.FloatingSize.Height) / 2);
             Bounds = new Rectangle(location, c.FloatingSize);
         }
