@@ -291,7 +291,7 @@ Public Class FindReplacePanel
 
                 ' Unless hidden text is searched, matches inside collapsed outlining are skipped.
                 ' Matches in files not loaded or not open in an editor are accepted as they are.
-                If (SRManager.Options And SearchOptions.SearchHiddenText) <> 0 OrElse Range Is Nothing Then
+                If (SRManager.Options And TextSource.SearchOptions.SearchHiddenText) <> 0 OrElse Range Is Nothing Then
                     Exit Do
                 End If
                 Dim CDoc As BaseLanguage = DocCollection.GetFileLoaded(SRManager.CurrentPosKey)
