@@ -1,0 +1,6 @@
+Strict
+
+Function Main:Int()
+	Print "Hello world!"
+	Return 0
+End
