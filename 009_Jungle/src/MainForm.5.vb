@@ -622,11 +622,12 @@ Partial Friend Class MainForm
     End Sub
 
     Private Sub ShowMonkeyDocs() Handles MnuShowMonkeyDocs.Activate
-        ' With ExternalBrowser set, the location is handed to the shell, which under .NET
-        ' Framework opens it with the default program. Otherwise a docked NetBrowser shows it.
+        ' With ExternalBrowser set, the location is handed to the user's default browser.
+        ' Otherwise a docked NetBrowser shows it.
         If CBool(Prefs.Page("General").Value("ExternalBrowser", False)) Then
             Dim Browser As New Process
-            Browser.StartInfo.FileName = NetBrowser.MonkeyDocsLocation
+            Browser.StartInfo.FileName = NetBrowser.GetDefaultBrowser()
+            Browser.StartInfo.Arguments = """" & NetBrowser.MonkeyDocsLocation & """"
             Browser.Start()
         Else
             Dim overview As New NetBrowser
@@ -644,7 +645,8 @@ Partial Friend Class MainForm
     Sub NavigateTo(url As String)
         If CBool(Prefs.Page("General").Value("ExternalBrowser", False)) Then
             Dim Browser As New Process
-            Browser.StartInfo.FileName = url
+            Browser.StartInfo.FileName = NetBrowser.GetDefaultBrowser()
+            Browser.StartInfo.Arguments = """" & url & """"
             Browser.Start()
         Else
             Dim overview As New NetBrowser

@@ -143,7 +143,8 @@ Partial Friend Class MainForm
         ' default browser. Otherwise the page opens in an in-app floating NetBrowser pane.
         If Preferences.Prefs.Page("General").Value("ExternalBrowser", "False") Then
             Dim e_proc As New System.Diagnostics.Process
-            e_proc.StartInfo.FileName = "http://www.ide-vendor.example/historic/longchangelog.html"
+            e_proc.StartInfo.FileName = NetBrowser.GetDefaultBrowser()
+            e_proc.StartInfo.Arguments = "http://www.ide-vendor.example/historic/longchangelog.html"
             e_proc.Start()
         Else
             Dim MyNetBrowser As New NetBrowser

@@ -136,7 +136,7 @@ Partial Class MonkeyLanguageDocument
             If res.StartsWith("Monkey Runtime Error : ") Then
                 ' Mid starts at the prefix length rather than length + 1, so the message passed on
                 ' begins with the prefix's final space.
-                RuntimeError(Mid(res, "Monkey Runtime Error : ".Length), "runtime error: " + GetShortFileName(FileName))
+                RuntimeError.RuntimeError(Mid(res, "Monkey Runtime Error : ".Length), "runtime error: " + GetShortFileName(FileName))
             End If
 
         End While
@@ -227,7 +227,7 @@ Partial Class MonkeyLanguageDocument
                 Dim res = JumpToCompilationError(ll)
                 If res <> "" Then
                     If CBool(Preferences.Prefs.Page("Monkey").Value("PopUpCompileErrors", True)) Then
-                        RuntimeError(res, "Compilation error")
+                        RuntimeError.RuntimeError(res, "Compilation error")
                     Else
                         Connection.AddError("ATTENTION: Compilation error reported by Trans: " + res)
                     End If
