@@ -44,8 +44,12 @@ Namespace JungleWindowsExplorerIntegration
         Public Shared Function CheckStartMode(Optional ByVal file As String = Nothing) As Boolean
             If file Is Nothing Then file = Environment.GetCommandLineArgs()(1)
             Dim request = IO.Path.Combine(JungleCore.Persistence.Folders.StaticTemporaryFolder(), Guid.NewGuid.ToString)
-            ' Written under another name first, so no reader finds it half written.
-            IO.File.WriteAllText(request, IO.Path.GetFullPath(file) & vbCrLf, System.Text.Encoding.Default)
+            ' Written under another name first, so no reader finds it half written, and with the
+            ' file functions the reader's LineInput pairs with.
+            Dim ff = FreeFile()
+            FileOpen(ff, request, OpenMode.Output)
+            PrintLine(ff, IO.Path.GetFullPath(file))
+            FileClose(ff)
             IO.File.Move(request, request & ".jiof")
             request &= ".jiof"
             Dim until = Now.AddMilliseconds(HandOverWait)

@@ -1,4 +1,5 @@
 Imports Jungle
+Imports Jungle.JungleWindowsExplorerIntegration
 Imports Xunit
 
 Public Class ServicesTests
@@ -21,6 +22,35 @@ Public Class ServicesTests
         Assert.Equal("/P/11.JUNGLE", back.FirstItem)
         Assert.Equal({"/P/11.JUNGLE", "/p/10.jungle", "/p/9.jungle"}, back.GetList.Take(3))
         Assert.Equal(9, back.GetList.Count)
+        IO.File.Delete(file)
+    End Sub
+
+    <Fact>
+    Public Sub AStartWithAFileHandsItToTheRunningProgramThroughAJiofRequest()
+        Dim folder = JungleCore.Persistence.Folders.StaticTemporaryFolder()
+        Dim file = IO.Path.GetTempFileName()
+        Dim before = IO.Directory.GetFiles(folder, "*.jiof").Length
+        Assert.True(JungleRunner.CheckStartMode(file))
+        Assert.Equal(before, IO.Directory.GetFiles(folder, "*.jiof").Length)
+
+        ' The running program reads a request as MainForm's WindowsExplorerTimer does.
+        Dim taken As String = Nothing
+        Dim running = Task.Run(Sub()
+                                   Dim until = Now.AddSeconds(5)
+                                   Do While taken Is Nothing AndAlso Now < until
+                                       For Each request In IO.Directory.GetFiles(folder, "*.jiof")
+                                           Dim ff = FreeFile()
+                                           FileOpen(ff, request, OpenMode.Input, OpenAccess.Read, OpenShare.LockRead, -1)
+                                           taken = LineInput(ff)
+                                           FileClose(ff)
+                                           Kill(request)
+                                       Next
+                                       Threading.Thread.Sleep(50)
+                                   Loop
+                               End Sub)
+        Assert.False(JungleRunner.CheckStartMode(file))
+        running.Wait()
+        Assert.Equal(IO.Path.GetFullPath(file), taken)
         IO.File.Delete(file)
     End Sub
 
