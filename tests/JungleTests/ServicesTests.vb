@@ -54,4 +54,25 @@ Public Class ServicesTests
         IO.File.Delete(file)
     End Sub
 
+    <Fact>
+    Public Sub GetFileIDIsTheSameForEveryPathToOneFileAndZeroForNone()
+        Dim file = IO.Path.GetTempFileName(), other = IO.Path.GetTempFileName()
+        Dim folder = IO.Path.GetFileName(IO.Path.GetDirectoryName(file))
+        Dim roundabout = IO.Path.Combine(IO.Path.GetDirectoryName(file), "..", folder, IO.Path.GetFileName(file))
+        Assert.NotEqual(0UL, WinAPI.GetFileID(file))
+        Assert.Equal(WinAPI.GetFileID(file), WinAPI.GetFileID(roundabout))
+        Assert.NotEqual(WinAPI.GetFileID(file), WinAPI.GetFileID(other))
+        IO.File.Delete(file)
+        IO.File.Delete(other)
+        Assert.Equal(0UL, WinAPI.GetFileID(file))
+    End Sub
+
+    <Fact>
+    Public Sub GetParentProcessFindsTheProgramThatStartedAProcess()
+        Using child = Process.Start(New ProcessStartInfo("sleep", "2") With {.UseShellExecute = False})
+            Assert.Equal(Process.GetCurrentProcess().Id, ParentProcessUtilities.GetParentProcess(child.Id).Id)
+            child.Kill()
+        End Using
+    End Sub
+
 End Class
