@@ -438,7 +438,7 @@ Partial Class MainForm
 
                     If StartUp.Padre.DCSolutionExplorer.SolutionLoaded Then
 
-                        ShowTipMaybe("Creating stand-alone file", _
+                        JungleTip.ShowTipMaybe("Creating stand-alone file", _
                                      "You're creating a new file but you're not attaching this file to your current solution. In order to attach this file to your solution, you have to create it using the context menu (right click) on the desired location in the Solution Explorer.", _
                                      Prefs.Page("Tips").GetSetting("NotifyCreatingStandAlone"))
                     End If

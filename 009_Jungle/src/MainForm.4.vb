@@ -218,7 +218,8 @@ Partial Friend Class MainForm
     End Sub
 
     Private Sub DCSolutionExplorer_RequestCreateNewFileFillMenu(ByVal treenode As JungleSuperTree.SuperTreeNode) Handles DCSolutionExplorer.RequestCreateNewFileFillMenu
-        treenode.Nodes = TemplatesAPI.GetDocumentsTemplateNodeList(True).Nodes
+        treenode.Nodes.Clear()
+        treenode.Nodes.AddRange(TemplatesAPI.GetDocumentsTemplateNodeList(True).Nodes)
     End Sub
 
     Private Sub DCSolutionExplorer_RequestDirectCloseSolutionFiles() Handles DCSolutionExplorer.RequestDirectCloseSolutionFiles
