@@ -77,8 +77,8 @@ namespace TD.SandBar
 
         public new ToolbarItemCollection Items { get; }
         public Guid Guid { get; set; } = Guid.NewGuid();
-        public int DockLine { get; set; }
-        public int DockOffset { get; set; }
+        internal int DockLine { get; set; }
+        internal int DockOffset { get; set; }
         public bool IsOpen => open;
         Form ownerForm;
 
@@ -129,7 +129,12 @@ namespace TD.SandBar
         public SandBarManager Manager
         {
             get => manager;
-            set { manager = value; if (!value.Containers.Contains(this)) value.Containers.Add(this); }
+            set
+            {
+                manager = value;
+                if (!value.Containers.Contains(this)) value.Containers.Add(this);
+                if (value.Renderer != null) foreach (var t in Controls.OfType<ToolStrip>()) t.Renderer = value.Renderer;
+            }
         }
 
         internal static int Line(Control c) => c is ToolBar t ? t.DockLine : c is MenuBar m ? m.DockLine : 0;
@@ -220,7 +225,6 @@ namespace TD.SandBar
 
     public class RendererBase : ToolStripProfessionalRenderer { }
     public class Office2002Renderer : RendererBase { }
-    public class Office2003Renderer : RendererBase { }
     public class WhidbeyRenderer : RendererBase { }
 
     /// <summary>Renderer with settable menu, toolbar and highlight colours and an overridable menu separator.</summary>
