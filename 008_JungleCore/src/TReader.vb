@@ -69,7 +69,7 @@ Public NotInheritable Class TReader
             ' Matches the Encoding.Default used to decode output in Readoutput.
             .StandardOutputEncoding = Encoding.Default
             .FileName = ExeName
-            .WorkingDirectory = WorkingDir
+            .WorkingDirectory = WorkingDir.Replace("\"c, IO.Path.DirectorySeparatorChar) ' a folder joined with backslashes is none under Mono
             .RedirectStandardError = True
             .RedirectStandardInput = True
             .RedirectStandardOutput = True

@@ -264,6 +264,7 @@ Partial Class EditorControl
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
+        Codigo2 = View1 ' the pane that commands act on until a view gets focus
         SetCorrectFont()
         ' Both views share the main window's image list.
         Me.View1.CodeCompletionBox.Images = StartUp.Padre.AutolistImages
@@ -553,7 +554,7 @@ Partial Class EditorControl
             Exit Sub
         End If
         GC.Collect(0)
-        If Not Preferences.Prefs.Page("Editor").Value("USEAUTOLISTS", "true") Then
+        If Not CBool(Preferences.Prefs.Page("Editor").Value("USEAUTOLISTS", "true")) Then
             e.Handled = True
             Exit Sub
         Else
@@ -845,7 +846,7 @@ Partial Class EditorControl
 
     Private Shared Function BrighterColor(ByVal OriginalColor As Color, ByVal Margin As Integer) As Color
         'Small utility to lighten or darken a color with a given margin
-        If (OriginalColor.R + OriginalColor.R + OriginalColor.G) / 3 > 200 Then
+        If (CInt(OriginalColor.R) + OriginalColor.R + OriginalColor.G) / 3 > 200 Then
             Dim R = Math.Max(0, OriginalColor.R - Margin)
             Dim G = Math.Max(0, OriginalColor.G - Margin)
             Dim B = Math.Max(0, OriginalColor.B - Margin)

@@ -202,10 +202,11 @@ NoScaling:
     Public Property EditorFont As New Font("Courier New", 10)
 
     ''' <summary>
-    ''' This runs on every activation. The timestamp check repeats each time, while the rest below
-    ''' runs only once.
+    ''' This runs on every activation, and on the first showing (without a window manager nothing
+    ''' activates the window). The timestamp check repeats each time, while the rest below runs
+    ''' only once.
     ''' </summary>
-    Private Sub Load_Everything(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub Load_Everything(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated, Me.Shown
 
         Try
             If GetCodeControl() IsNot Nothing Then

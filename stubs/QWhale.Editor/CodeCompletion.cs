@@ -131,7 +131,7 @@ namespace QWhale.Editor
 			int width = 120;
 			using (var g = CreateGraphics())
 				for (int i = 0; i < Provider.Count; i++) width = Math.Max(width, (int)g.MeasureString(Row(i), Font).Width + (Images?.ImageSize.Width ?? 0) + 30);
-			form.Size = new Size(Math.Min(width, 500), Math.Min(12, Provider.Count) * list.ItemHeight + 8 + (form.Height - form.ClientSize.Height));
+			form.ClientSize = new Size(Math.Min(width, 500), Math.Min(12, Provider.Count) * list.ItemHeight + 8);
 			form.ShowAt(owner, owner.ScreenPointOf(e.DisplayPosition));
 			Follow();
 		}

@@ -546,6 +546,9 @@ namespace QWhale.Editor
 			return base.IsInputKey(keyData);
 		}
 
+		/// <summary>Every character is typed text here, never a menu mnemonic.</summary>
+		protected override bool IsInputChar(char charCode) => true;
+
 		/// <summary>Esc closes an open popup before the containers see the key.</summary>
 		protected override bool ProcessCmdKey(ref Message msg, Keys keyData)
 		{

@@ -198,7 +198,13 @@ namespace TD.SandBar
             get => (Shortcut)Menu.ShortcutKeys;
             set
             {
-                if (ToolStripManager.IsValidShortcut((Keys)value)) Menu.ShortcutKeys = (Keys)value;
+                if (ToolStripManager.IsValidShortcut((Keys)value))
+                {
+                    Menu.ShortcutKeys = (Keys)value;
+                    // Mono answers a shortcut only for items that had it when added to their menu: add it again.
+                    var items = Menu.Owner?.Items; int at = items?.IndexOf(Menu) ?? -1;
+                    if (at >= 0) { items.RemoveAt(at); items.Insert(at, Menu); }
+                }
                 else Menu.ShortcutKeyDisplayString = value == Shortcut.None ? null : value.ToString();
             }
         }

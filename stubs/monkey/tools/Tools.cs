@@ -39,11 +39,14 @@ class Stmt
 
 static class Tools
 {
-    static readonly string Root = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ".."));
+    // The IDE starts the tools by a path joined with backslashes (root\bin\transcc_winnt.exe): read it as a path here too.
+    static readonly string Exe = typeof(Tools).Assembly.Location.Replace('\\', Path.DirectorySeparatorChar);
+    static readonly string Root = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(Exe), ".."));
 
     static int Main(string[] args)
     {
-        string name = Path.GetFileNameWithoutExtension(AppDomain.CurrentDomain.FriendlyName).ToLowerInvariant();
+        Console.Out.NewLine = "\r\n"; // lines end as the Windows tools end them: the IDE splits output at CR
+        string name = Path.GetFileNameWithoutExtension(Exe).ToLowerInvariant();
         if (name.StartsWith("makedocs")) return MakeDocs();
         bool check = name.StartsWith("junglembc") || args.Contains("-check");
         string mode = "build", target = null, config = "Debug", file = null;
