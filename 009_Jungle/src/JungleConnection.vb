@@ -278,7 +278,7 @@ Class JungleConnection
 		' The colour must be set before AppendText so the new block takes it.
 		TxtConnection.SelectionColor = buffercolor
 
-		TxtConnection.AppendText(TextBuffer.ToString)
+		TxtConnection.AppendText(TextBuffer.ToString.Replace(vbCr, vbLf)) ' a line ends at LF in Mono's box too
 
 		TxtConnection.ScrollToCaret()
 		TxtConnection.EndUpdateLowLevel()

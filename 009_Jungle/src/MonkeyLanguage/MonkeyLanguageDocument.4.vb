@@ -248,7 +248,7 @@ Partial Class MonkeyLanguageDocument
             FName = Left(FName, LastIndex)
             ' "> : Error :" is 11 characters, so ind + 11 starts just past it.
             Dim Descrip = MTrim(Mid(Line, ind + 11))
-            FName = FName.Replace("/", "\")
+            FName = FName.Replace("/"c, IO.Path.DirectorySeparatorChar)
             ' LastIndex is the zero-based position of "<", so LastIndex + 2 is the one-based
             ' position of the first digit after it. Val stops at ">", so "12> : Error" yields 12.
             Dim LineRef = CInt(Val(Mid(Line, LastIndex + 2)))
