@@ -75,4 +75,27 @@ Public Class ServicesTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SolutionLayoutPutsTheWindowsBackAsTheSolutionLeftThemWhileItsPreferenceIsOn()
+        Dim solution = IO.Path.Combine(IO.Path.GetTempPath(), "layout009.jungle")
+        Dim form As New MainForm
+        Try
+            Preferences.LoadAllPreferences()
+            form.DCConsole.OpenFloating()
+            SolutionLayout.SaveLayout(solution)
+            form.DCConsole.Close()
+            SolutionLayout.LoadLayout(solution)
+            Assert.True(form.DCConsole.IsOpen)
+            Assert.Equal(TD.SandDock.DockSituation.Floating, form.DCConsole.DockSituation)
+
+            IO.File.Delete(solution & ".JILayout")
+            Preferences.Prefs.Page("General").Value("SolutionLayouts", "") = "False"
+            SolutionLayout.SaveLayout(solution)
+            Assert.False(IO.File.Exists(solution & ".JILayout"))
+        Finally
+            Preferences.Prefs.Page("General").Value("SolutionLayouts", "") = "True"
+            form.Dispose()
+        End Try
+    End Sub
+
 End Class
