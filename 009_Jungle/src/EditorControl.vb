@@ -845,7 +845,7 @@ Partial Class EditorControl
 
     Private Shared Function BrighterColor(ByVal OriginalColor As Color, ByVal Margin As Integer) As Color
         'Small utility to lighten or darken a color with a given margin
-        If (OriginalColor.R + OriginalColor.R + OriginalColor.G) / 3 > 200 Then
+        If (CInt(OriginalColor.R) + OriginalColor.R + OriginalColor.G) / 3 > 200 Then
             Dim R = Math.Max(0, OriginalColor.R - Margin)
             Dim G = Math.Max(0, OriginalColor.G - Margin)
             Dim B = Math.Max(0, OriginalColor.B - Margin)

@@ -19,7 +19,7 @@ Namespace MonkeyLanguage
 		Public Sub StartAnalitics(filename As String, kw As KeyWord, txt As String)
 			' Calls made while a run is in progress are ignored rather than queued.
 			If Analizing Then Exit Sub
-			If Not Prefs.Page("MonkeyAnalyzer").Value("UseAnalyzer", True) Then Exit Sub
+			If Not CBool(Prefs.Page("MonkeyAnalyzer").Value("UseAnalyzer", True)) Then Exit Sub
 			Analizing = True
 			Dim snap As New Snapshot With {.docKeyword = kw.SemiCloneNewList, .docPath = filename, .docText = txt}
 			ThreadPool.QueueUserWorkItem(AddressOf AnalyzeCode, snap)
