@@ -6,8 +6,11 @@ Public Class SpashForm
         CloseTimer.Start()
     End Sub
 
+    ''' <summary>
+    ''' The timer keeps running until the splash is gone: a close asked while a modal dialog is up
+    ''' (the start-up hint, the first-run wizard) is not carried out, and the next tick asks again.
+    ''' </summary>
     Private Sub CloseSplash(ByVal sender As Object, ByVal e As EventArgs) Handles CloseTimer.Tick, LblName.Click
-        CloseTimer.Stop()
         Close()
     End Sub
 
