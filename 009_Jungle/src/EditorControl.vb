@@ -972,7 +972,7 @@ Partial Class EditorControl
     End Sub
 
     ''' <summary>
-    ''' Set by GotFocus; some members fall back to View1 when it is Nothing, others need it set.
+    ''' The view that last got focus (GotFocus sets it); View1 until then.
     ''' </summary>
     Public WithEvents Codigo2 As QWhale.Editor.SyntaxEdit
 
@@ -1047,14 +1047,14 @@ Partial Class EditorControl
 
     Public Sub GotoNextBookmark()
         Try
-            GotoBookMarkIndex(False)
+            GotoBookMarkIndex(True)
         Catch
         End Try
     End Sub
 
     Public Sub GotoPreviousBookmark()
         Try
-            GotoBookMarkIndex(True)
+            GotoBookMarkIndex(False)
         Catch
         End Try
     End Sub

@@ -819,7 +819,7 @@ namespace QWhale.Editor
 				using (var b = new SolidBrush(Braces.BackColor))
 					if (Braces.UseRoundRect) using (var path = Painter.RoundRect(r, 5)) g.FillPath(b, path);
 					else g.FillRectangle(b, r);
-			using (var b = new SolidBrush(Braces.ForeColor)) DrawTextAt(g, s.Substring(p.X, len), StyleFont(Braces.FontStyle), b, r.X, y);
+			using (var b = new SolidBrush(Braces.ForeColor.IsEmpty ? BackColor : Braces.ForeColor)) DrawTextAt(g, s.Substring(p.X, len), StyleFont(Braces.FontStyle), b, r.X, y);
 		}
 
 		void DrawCollapsedBox(Graphics g, OutlineRange r, int x, int y)

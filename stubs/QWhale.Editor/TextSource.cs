@@ -358,8 +358,13 @@ namespace QWhale.Editor.TextSource
 		/// <summary>Inserts text (which may hold line breaks) at the caret and puts the caret after it.</summary>
 		public void InsertBlock(string text) { var p = Position; Position = InsertText(p, text); }
 		public void NewLine() => InsertBlock("\r\n");
-		/// <summary>Opens an empty line below the caret's line and moves the caret there.</summary>
-		public void NewLineBelow() { var y = Position.Y; Position = InsertText(new Point(Lines[y].Length, y), "\r\n"); }
+		/// <summary>Opens a line below the caret's line (indented like it, unless the view's auto-indent is off) and moves the caret there.</summary>
+		public void NewLineBelow()
+		{
+			var y = Position.Y; string s = Lines[y];
+			string indent = ActiveEdit?.IndentOptions == IndentOptions.None ? "" : s.Substring(0, s.Length - s.TrimStart(' ', '\t').Length);
+			Position = InsertText(new Point(s.Length, y), "\r\n" + indent);
+		}
 		public void NewLineAbove() { var y = Position.Y; InsertText(new Point(0, y), "\r\n"); Position = new Point(0, y); }
 		/// <summary>Deletes len characters right of the caret (a line break counts as two, as in absolute positions).</summary>
 		public void DeleteRight(int len)

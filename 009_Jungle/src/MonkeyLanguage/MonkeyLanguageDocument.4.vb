@@ -530,7 +530,7 @@ Partial Class MonkeyLanguageDocument
         If EditorControl.IgnoreCompletion Then EditorControl.IgnoreCompletion = False : _completionBusy = False : Return False
 
         Dim Contains = Function(Text As String) As Boolean
-                           If UCase(Prefix) Like "*" + Text + "*" Then Return True
+                           If InStr(UCase(Prefix), Text) > 0 Then Return True
                            Return False
                        End Function
 
