@@ -264,6 +264,7 @@ Partial Class EditorControl
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
+        Codigo2 = View1 ' the pane that commands act on until a view gets focus
         SetCorrectFont()
         ' Both views share the main window's image list.
         Me.View1.CodeCompletionBox.Images = StartUp.Padre.AutolistImages
@@ -553,7 +554,7 @@ Partial Class EditorControl
             Exit Sub
         End If
         GC.Collect(0)
-        If Not Preferences.Prefs.Page("Editor").Value("USEAUTOLISTS", "true") Then
+        If Not CBool(Preferences.Prefs.Page("Editor").Value("USEAUTOLISTS", "true")) Then
             e.Handled = True
             Exit Sub
         Else
