@@ -407,18 +407,18 @@ Public Class Preferences
         Pag.GetSetting("showloadingparser").BeginGroup = True
 
         ' This path is relative to the compiler root. For example, root C:\cx gives
-        ' C:\cx\bin\transcc_winnt.exe through MonkeyTransFile. The default must stay equal to the
+        ' C:\cx\Bin\transcc_winnt.exe through MonkeyTransFile. The default must stay equal to the
         ' fallback used in MonkeyTransFile.
-        DefineSetting("MonkeyCompilerBinary", "bin\transcc_winnt.exe", "Compiler", "Enter here the name of the binary file that is the actual compiler (relative to current cerberus X root path)")
+        DefineSetting("MonkeyCompilerBinary", "Bin\transcc_winnt.exe", "Compiler", "Enter here the name of the binary file that is the actual compiler (relative to current cerberus X root path)")
         Pag.GetSetting("MonkeyCompilerBinary").BeginGroup = True
         Pag.GetSetting("MonkeyCompilerBinary").Kind = eKind.TextBox
         ' The default must stay equal to the fallback in MonkeyMakeDocsFile.
-        DefineSetting("MonkeyMakeDocsBinary", "bin\makedocs_winnt.exe", "Docs builder", "Enter here the name of the binary file that is the actual Cerberus documentation builder (relative to current cerberus X root path)")
+        DefineSetting("MonkeyMakeDocsBinary", "Bin\makedocs_winnt.exe", "Docs builder", "Enter here the name of the binary file that is the actual Cerberus documentation builder (relative to current cerberus X root path)")
         Pag.GetSetting("MonkeyMakeDocsBinary").Kind = eKind.TextBox
 
         ' The default must stay equal to the fallback in MonkeyConfigFile and in the comparison
         ' inside ValidatePreferences.
-        DefineSetting("MonkeyConfigFile", "bin\config.winnt.txt", "Config file", "Enter here the name of the txt file that is the actual Cerberus configuration file (relative to current cerberus X root path)")
+        DefineSetting("MonkeyConfigFile", "Bin\config.winnt.txt", "Config file", "Enter here the name of the txt file that is the actual Cerberus configuration file (relative to current cerberus X root path)")
         Pag.GetSetting("MonkeyConfigFile").Kind = eKind.TextBox
         DefineSetting("DefaultImport", "cerberus", "Default module import", "Enter here the default import for modules.")
         Pag.GetSetting("DefaultImport").Kind = eKind.TextBox
@@ -484,13 +484,13 @@ Public Class Preferences
     Public Shared Function MonkeyConfigFile() As String
         ' The value is joined to the compiler root with a backslash. A stored value that starts
         ' with a backslash would therefore produce a doubled separator.
-        Return MonkeyLoader.MonkeyLocation() & "\" & Preferences.Prefs.Page("Monkey").Value("MonkeyConfigFile", "bin\config.winnt.txt")
+        Return MonkeyLoader.MonkeyLocation() & "\" & Preferences.Prefs.Page("Monkey").Value("MonkeyConfigFile", "Bin\config.winnt.txt")
     End Function
     Public Shared Function MonkeyMakeDocsFile() As String
-        Return MonkeyLoader.MonkeyLocation() & "\" & Preferences.Prefs.Page("Monkey").Value("MonkeyMakeDocsBinary", "bin\makedocs_winnt.exe")
+        Return MonkeyLoader.MonkeyLocation() & "\" & Preferences.Prefs.Page("Monkey").Value("MonkeyMakeDocsBinary", "Bin\makedocs_winnt.exe")
     End Function
     Public Shared Function MonkeyTransFile() As String
-        Return MonkeyLoader.MonkeyLocation() & "\" & Preferences.Prefs.Page("Monkey").Value("MonkeyCompilerBinary", "bin\transcc_winnt.exe")
+        Return MonkeyLoader.MonkeyLocation() & "\" & Preferences.Prefs.Page("Monkey").Value("MonkeyCompilerBinary", "Bin\transcc_winnt.exe")
     End Function
 
 
@@ -617,7 +617,7 @@ Public Class Preferences
         If OldSettings.Page("Monkey").Value("MONKEYFOLDER", "<VOID>") <> Prefs.Page("Monkey").Value("MONKEYFOLDER", "<VOID>") Then monkeyStuffChanged = True
         If OldSettings.Page("Monkey").Value("AdditionalModFolder", "<VOID>") <> Prefs.Page("Monkey").Value("AdditionalModFolder", "<VOID>") Then monkeyStuffChanged = True
         If CBool(OldSettings.Page("Monkey").Value("Optimizedb", "True")) <> CBool(Prefs.Page("Monkey").Value("Optimizedb", "True")) Then monkeyStuffChanged = True
-        If OldSettings.Page("Monkey").Value("MonkeyConfigFile", "bin\config.winnt.txt") <> Prefs.Page("Monkey").Value("MonkeyConfigFile", "bin\config.winnt.txt") Then monkeyStuffChanged = True
+        If OldSettings.Page("Monkey").Value("MonkeyConfigFile", "Bin\config.winnt.txt") <> Prefs.Page("Monkey").Value("MonkeyConfigFile", "Bin\config.winnt.txt") Then monkeyStuffChanged = True
         ' The rebuild is skipped when no Instanceless document exists yet.
         If monkeyStuffChanged And Not MonkeyLanguageDocument.Instanceless Is Nothing Then
             MonkeyLanguageDocument.RefreshMonkeyDatabase()
