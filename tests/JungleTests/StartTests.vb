@@ -2,38 +2,45 @@ Imports Jungle
 Imports Jungle.MonkeyLanguage
 Imports Xunit
 
-' TReader.SyncControl is shared: the form below sets it, so this runs with the others that do.
+' TReader.SyncControl is shared: the main form sets it, so these run with the others that do.
 <Collection("TReader.SyncControl")>
 Public Class StartTests
 
     ''' <summary>
-    ''' F5 on a Monkey file: the document compiles itself through a JungleConnection with the
-    ''' compiler of the folder the preferences name (stubs/monkey), and the error the compiler
-    ''' reports comes back as the file and line the editor jumps to, with its message.
+    ''' The program's own main form (the one AppPath reads its folder from), with the preferences
+    ''' naming stubs/monkey as the compiler folder, and the file opened in an editor.
     ''' </summary>
-    <Fact>
-    Public Sub CompilingAFileWithAnErrorThroughItsConnectionReadsBackTheErrorAtItsLine()
+    Private Shared Function OpenInEditor(name As String, text As String) As MonkeyLanguageDocument
         Dim sdk = AppDomain.CurrentDomain.BaseDirectory
         While Not IO.Directory.Exists(IO.Path.Combine(sdk, "stubs", "monkey", "bin"))
             sdk = IO.Path.GetDirectoryName(sdk.TrimEnd(IO.Path.DirectorySeparatorChar))
         End While
-        sdk = IO.Path.Combine(sdk, "stubs", "monkey")
-        Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), "start13")
-        IO.Directory.CreateDirectory(folder)
-        Dim file = IO.Path.Combine(folder, "bad.monkey")
-        IO.File.WriteAllText(file, "Function Main()" & vbLf & "  Print ""Hi""" & vbLf & "  Prnt ""x""" & vbLf & "End" & vbLf)
-        ' The program's own main form, the one AppPath reads its folder from.
+        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "start13", name)
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(file))
+        IO.File.WriteAllText(file, text)
         Dim form = Global.Jungle.My.MyProject.Forms.MainForm
         ' Output is handed to the window's thread, as in the running program.
         Dim handle = form.Handle
+        Preferences.LoadAllPreferences()
+        Preferences.Prefs.Page("Monkey").Value("MONKEYFOLDER", "") = IO.Path.Combine(sdk, "stubs", "monkey")
+        LanguagesManager.InitAndRegisterLanguages()
+        MonkeyLoader.FirstLoadAttempted = True ' as when the background load at start has ended
+        Dim doc = DirectCast(DocCollection.LoadAFile(file, True), MonkeyLanguageDocument)
+        doc.EditorOpen = True
+        form.CurrentEditor = doc.EditorControl ' as when its tab is entered
+        Return doc
+    End Function
+
+    ''' <summary>
+    ''' F5 on a Monkey file: the document compiles itself through a JungleConnection with the
+    ''' compiler of the folder the preferences name (stubs/monkey), and the error the compiler
+    ''' reports comes back with its message, and the editor jumps to its line.
+    ''' </summary>
+    <Fact>
+    Public Sub CompilingAFileWithAnErrorThroughItsConnectionReadsBackTheErrorAtItsLine()
+        Dim doc = OpenInEditor("bad.monkey", "Function Main()" & vbLf & "  Print ""Hi""" & vbLf & "  Prnt ""x""" & vbLf & "End" & vbLf)
         Try
-            Preferences.LoadAllPreferences()
-            Preferences.Prefs.Page("Monkey").Value("MONKEYFOLDER", "") = sdk
             Preferences.Prefs.Page("Monkey").Value("PopUpCompileErrors", True) = "False"
-            LanguagesManager.InitAndRegisterLanguages()
-            Dim doc = DirectCast(DocCollection.LoadAFile(file, True), MonkeyLanguageDocument)
-            doc.EditorOpen = True
-            form.CurrentEditor = doc.EditorControl ' as when its tab is entered
             doc.CompilerConfiguration = New JungleSolutionExplorer.CompilerConfiguration("C++_Tool", "Debug", "build")
             doc.CompileAndRun()
             Dim conn = doc.Connections.Single(), ended = False
@@ -45,10 +52,23 @@ Public Class StartTests
             End While
             conn.FlipText() ' as the console's timer does for the connection on show
 
-            Assert.Contains("Compilation error reported by Trans: Identifier 'Prnt' not found.", conn.TxtConnection.Text)
+            Assert.Contains("ATTENTION: Compilation error reported by Trans: Identifier 'Prnt' not found.", conn.TxtConnection.Lines)
             Assert.Equal(2, doc.EditorControl.View1.Position.Y)
         Finally
-            form.Dispose()
+            StartUp.Padre.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>Enter after "Function Main()" closes the block with the End line below it.</summary>
+    <Fact>
+    Public Sub EnterAfterAFunctionLineClosesItsBlock()
+        Dim doc = OpenInEditor("block.monkey", "Function Main()" & vbLf & vbLf)
+        Try
+            doc.EditorControl.View1.Position = New Drawing.Point(0, 1)
+            Assert.True(doc.PerformCompletionCheck("", "Function Main()"))
+            Assert.Equal("End", doc.TextSource.Lines(2))
+        Finally
+            StartUp.Padre.Dispose()
         End Try
     End Sub
 
