@@ -269,7 +269,7 @@ Public Class FrmDownloading
     End Sub
 
 
-    Private Sub FrmDownloading_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub FrmDownloading_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated, Me.Shown
         ' Activated fires every time the form regains focus, so the static flag makes the download
         ' start only once.
         Static s As Boolean = False
