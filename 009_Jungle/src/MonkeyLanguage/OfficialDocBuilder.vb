@@ -50,7 +50,7 @@ Public Class OfficialDocBuilder
         End If
         Dim docsBuilder As New System.Diagnostics.Process
         docsBuilder.StartInfo.FileName = buildFile
-        docsBuilder.StartInfo.WorkingDirectory = UltraStrings.GetFolder(buildFile)
+        docsBuilder.StartInfo.WorkingDirectory = UltraStrings.GetFolder(buildFile).Replace("\"c, IO.Path.DirectorySeparatorChar) ' a folder joined with backslashes is none under Mono
         docsBuilder.StartInfo.CreateNoWindow = True
         docsBuilder.StartInfo.RedirectStandardError = True
         docsBuilder.StartInfo.RedirectStandardInput = True
