@@ -61,7 +61,8 @@ static class Tools
         }
         if (file == null)
         {
-            Console.WriteLine(check ? "Jungle background compiler (stand-in) V1.0" : "TRANS monkey compiler V1.0 (stand-in)");
+            // The checker's version line names its build, so the IDE replaces a junglembc2.exe copied from an older one.
+            Console.WriteLine(check ? "Jungle background compiler (stand-in) V1.0 build " + typeof(Tools).Assembly.ManifestModule.ModuleVersionId : "TRANS monkey compiler V1.0 (stand-in)");
             if (!check) Console.WriteLine("Valid targets: " + string.Join(" ", Targets()));
             return 0;
         }
