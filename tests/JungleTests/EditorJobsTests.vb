@@ -20,10 +20,10 @@ Public Class EditorJobsTests
         Preferences.LoadAllPreferences()
         Preferences.Prefs.Page("Monkey").Value("MONKEYFOLDER", "") = IO.Path.Combine(sdk, "stubs", "monkey")
         LanguagesManager.InitAndRegisterLanguages()
+        MonkeyLoader.FirstLoadAttempted = True ' as when the background load at start has ended
         Dim doc = DirectCast(DocCollection.LoadAFile(file, True), MonkeyLanguageDocument)
         doc.EditorOpen = True
         form.CurrentEditor = doc.EditorControl ' as when its tab is entered
-        doc.InternalDefs()
         Return doc
     End Function
 
@@ -47,15 +47,15 @@ Public Class EditorJobsTests
         End Try
     End Sub
 
-    ''' <summary>Enter after a block's first line: the document closes the block below, at that line's indent, and leaves the caret indented inside.</summary>
+    ''' <summary>Enter after a "#Rem" line closes the comment block with "#End" below it ('#' is no digit wildcard here).</summary>
     <Fact>
-    Public Sub EnterAfterAWhileLineClosesTheBlockBelowIt()
+    Public Sub EnterAfterARemLineClosesTheCommentBlock()
         Dim form = Global.Jungle.My.MyProject.Forms.MainForm
         Try
-            Dim doc = OpenMonkey(form, "Function Main()" & vbLf & vbTab & "While x < 3" & vbLf & vbTab & vbLf & "End" & vbLf)
-            doc.EditorControl.View1.Position = New Point(1, 2) ' where Enter left the caret
-            Assert.True(doc.PerformCompletionCheck("", vbTab & "While x < 3"))
-            Assert.Equal({vbTab & "While x < 3", vbTab & vbTab, vbTab & "Wend", "End"}, doc.TextSource.Lines.Skip(1).Take(4).ToArray())
+            Dim doc = OpenMonkey(form, "#Rem notes" & vbLf & vbLf)
+            doc.EditorControl.View1.Position = New Point(0, 1) ' where Enter left the caret
+            Assert.True(doc.PerformCompletionCheck("", "#Rem notes"))
+            Assert.Equal("#END", doc.TextSource.Lines(2))
         Finally
             form.Dispose()
         End Try

@@ -534,7 +534,7 @@ Partial Class MonkeyLanguageDocument
                            Return False
                        End Function
 
-        If Contains(Str & " ") Or Contains(Str & "(") Or Contains(Str & "[[]") Then
+        If Contains(Str & " ") Or Contains(Str & "(") Or Contains(Str & "[") Then
             ReturnValue = True
 
             EditorControl.Codigo2.Source.BeginUpdate()
