@@ -133,7 +133,7 @@ namespace QWhale.Editor
 				for (int i = 0; i < Provider.Count; i++) width = Math.Max(width, (int)g.MeasureString(Row(i), Font).Width + (Images?.ImageSize.Width ?? 0) + 30);
 			form.ClientSize = new Size(Math.Min(width, 500), Math.Min(12, Provider.Count) * list.ItemHeight + 8);
 			form.ShowAt(owner, owner.ScreenPointOf(e.DisplayPosition));
-			Follow();
+			if (owner.Position.X >= StartPos.X) Follow(); else list.SelectedIndex = 0; // asked for from a key press, the key's char lands after
 		}
 
 		string Row(int i) => HtmlText.Strip(Provider.GetColumnText(i, 0) + Provider.GetColumnText(i, 3) + " " + Provider.GetColumnText(i, 1) + " " + Provider.GetColumnText(i, 2)).Trim();
@@ -186,7 +186,7 @@ namespace QWhale.Editor
 			if (i < 0 || Provider == null || !Provider.ShowDescriptions) { CompletionHint.Close(false); return; }
 			string d = Provider.GetDescription(i);
 			if (string.IsNullOrEmpty(d)) { CompletionHint.Close(false); return; }
-			CompletionHint.ShowText(d, new Point(form.Right + 2, form.Top), Provider.UseHtmlFormatting);
+			CompletionHint.ShowText(d, new Point(form.Right + 2, form.Top), true); // member descriptions come marked up
 		}
 
 		public void Close(bool accept) => Close(accept, '\0');
@@ -329,6 +329,7 @@ namespace QWhale.Editor
 	static class HtmlText
 	{
 		static readonly Regex Tag = new Regex(@"<(/?)(\w+)([^>]*)>", RegexOptions.IgnoreCase);
+		static readonly StringFormat Fmt = new StringFormat(StringFormat.GenericTypographic) { FormatFlags = StringFormat.GenericTypographic.FormatFlags | StringFormatFlags.MeasureTrailingSpaces };
 		public static string Strip(string s) => s == null ? "" : Tag.Replace(s, m => m.Groups[2].Value.ToLowerInvariant() == "br" ? " " : "");
 
 		public static SizeF Draw(Graphics g, string text, Font font, Color color, PointF at, bool html, bool paint)
@@ -345,8 +346,8 @@ namespace QWhale.Editor
 				{
 					using (var f = new Font(font, style))
 					{
-						var sz = g.MeasureString(chunk, f, PointF.Empty, StringFormat.GenericTypographic);
-						if (paint) using (var b = new SolidBrush(colors.Peek())) g.DrawString(chunk, f, b, x, y, StringFormat.GenericTypographic);
+						var sz = g.MeasureString(chunk, f, PointF.Empty, Fmt);
+						if (paint) using (var b = new SolidBrush(colors.Peek())) g.DrawString(chunk, f, b, x, y, Fmt);
 						x += sz.Width;
 					}
 				}
