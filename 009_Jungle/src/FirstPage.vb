@@ -17,10 +17,10 @@ Public Class FirstPage
         Return True
     End Function
 
-    Public Function NextPage() As WizPage Implements WizPage.NextPage
+    Public Overridable Function NextPage() As WizPage Implements WizPage.NextPage
         Return New SelectTemplatePage
     End Function
 
-    Public Sub PageSetInBrowser(ByVal browser As WizBrowser) Implements WizPage.PageSetInBrowser
+    Public Overridable Sub PageSetInBrowser(ByVal browser As WizBrowser) Implements WizPage.PageSetInBrowser
     End Sub
 End Class
