@@ -157,6 +157,7 @@ Namespace MonkeyLanguage
 
         Public Overrides Sub RegisterDefaultExtensions()
             LanguagesManager.RegLangExtension(Me, ("monkey"))
+            LanguagesManager.RegLangExtension(Me, ("cxs"))
         End Sub
 
         ''' <summary>
