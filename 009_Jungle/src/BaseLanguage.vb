@@ -293,6 +293,8 @@ Friend MustInherit Class BaseLanguage
       ElseIf (value = True) And (EditorOpen = True) Then
 
       ElseIf value = False Then
+        ' A modified stand-alone document asks first: RequestClose closes it, or keeps it on Cancel.
+        If IsStandAlone AndAlso TextSource.Modified Then RequestClose() : Exit Property
         ' If this editor is the current one, the main window's current editor is cleared before
         ' the control is disposed.
         KillLexer()
