@@ -1,0 +1,98 @@
+Imports Jungle
+Imports Jungle.MonkeyLanguage
+Imports Xunit
+
+' The main form sets shared state (StartUp.Padre, TReader.SyncControl): run with the others that do.
+<Collection("TReader.SyncControl")>
+Public Class DocumentJobsTests
+
+    ''' <summary>The program's main form with the Monkey language registered, as at start.</summary>
+    Private Shared Function StartForm() As MainForm
+        Dim form = Global.Jungle.My.MyProject.Forms.MainForm
+        Dim handle = form.Handle
+        Dim sdk = AppDomain.CurrentDomain.BaseDirectory
+        While Not IO.Directory.Exists(IO.Path.Combine(sdk, "stubs", "monkey", "bin"))
+            sdk = IO.Path.GetDirectoryName(sdk.TrimEnd(IO.Path.DirectorySeparatorChar))
+        End While
+        Preferences.LoadAllPreferences()
+        Preferences.Prefs.Page("Monkey").Value("MONKEYFOLDER", "") = IO.Path.Combine(sdk, "stubs", "monkey")
+        LanguagesManager.InitAndRegisterLanguages()
+        MonkeyLoader.FirstLoadAttempted = True ' as when the background load at start has ended
+        Return form
+    End Function
+
+    ''' <summary>A Monkey file opened stand-alone in an editor, as File > Open document does.</summary>
+    Private Shared Function OpenMonkey(form As MainForm, text As String) As MonkeyLanguageDocument
+        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "documentjobs", Guid.NewGuid().ToString("N"), "doc.monkey")
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(file))
+        IO.File.WriteAllText(file, text)
+        Dim doc = DirectCast(DocCollection.LoadAFile(file, True), MonkeyLanguageDocument)
+        doc.EditorOpen = True
+        form.CurrentEditor = doc.EditorControl ' as when its tab is entered
+        Return doc
+    End Function
+
+    ''' <summary>File > New temporary file opens the new untitled file as a Monkey document in an editor.</summary>
+    <Fact>
+    Public Sub NewTemporaryFileOpensAsAMonkeyDocument()
+        Dim form = StartForm()
+        Try
+            Preferences.Prefs.Page("Monkey").Value("ShowTemplatesMenuOnTempFiles", True) = "False" ' the picker is a modal dialog
+            Dim before = DocCollection.Files.ToList()
+            form.MnuNewTemporaryMonkey.PerformActivate()
+            Dim doc = DocCollection.Files.Except(before).Single()
+            Assert.IsType(Of MonkeyLanguageDocument)(doc)
+            Assert.Matches("untitled_\d+\.cxs$", doc.FileName)
+            Assert.True(doc.EditorOpen)
+        Finally
+            form.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>File > Close document on a modified stand-alone document, answered Cancel, keeps it open with its edits.</summary>
+    <Fact>
+    Public Sub CancelOnTheSavePromptKeepsTheDocumentOpen()
+        Dim form = StartForm()
+        Try
+            Dim doc = OpenMonkey(form, "Strict" & vbLf)
+            doc.TextSource.Text = "Strict" & vbLf & "Global a:Int" & vbLf
+            doc.TextSource.Modified = True
+            Dim T As New Timer With {.Interval = 50} ' the user answers Cancel on the save prompt
+            AddHandler T.Tick, Sub()
+                                   For Each F As Form In Application.OpenForms
+                                       If F.Modal And Not F.InvokeRequired Then T.Stop() : F.DialogResult = DialogResult.Cancel : Exit For
+                                   Next
+                               End Sub
+            T.Start()
+            form.MnuCloseDoc.PerformActivate()
+            Assert.True(doc.EditorOpen)
+            Assert.Contains(doc, DocCollection.Files)
+            Assert.Equal("Global a:Int", doc.EditorControl.View1.Source.Lines(1))
+        Finally
+            form.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>Monkey > Generate documentation for current file writes the page of a file with #rem header and summary blocks.</summary>
+    <Fact>
+    Public Sub GenerateDocumentationForCurrentFileWritesItsPage()
+        Dim form = StartForm()
+        Try
+            Dim doc = OpenMonkey(form, "#rem" & vbLf & "header: Small helpers." & vbLf & "#end" & vbLf & vbLf &
+                                       "#rem" & vbLf & "summary: Returns twice the number." & vbLf & "#end" & vbLf &
+                                       "Function Twice:Int(n:Int)" & vbLf & "    Return n * 2" & vbLf & "End" & vbLf)
+            ' The runner shadow-copies Jungle.exe (AppPath) away from the build folder, where the build put what it ships beside it.
+            For Each shipped In {"style.css", "docs.html"}
+                IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, shipped), IO.Path.Combine(StartUp.AppPath(), shipped), True)
+            Next
+            Dim menu = DirectCast(form.MainMenu.Items(4), TD.SandBar.MenuBarItem)
+            menu.Items.OfType(Of TD.SandBar.MenuButtonItem).First(Function(i) i.Text = "Generate documentation for current file").PerformActivate()
+            Dim page = IO.Path.Combine(IO.Path.GetDirectoryName(doc.FileName), ".docs", "doc.monkey.html")
+            Assert.Contains("Returns twice the number.", IO.File.ReadAllText(page))
+            Assert.True(IO.File.Exists(IO.Path.Combine(IO.Path.GetDirectoryName(page), "style.css")))
+        Finally
+            form.Dispose()
+        End Try
+    End Sub
+
+End Class
