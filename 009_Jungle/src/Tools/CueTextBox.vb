@@ -77,8 +77,11 @@ Namespace Tools
                 ' in focus
                 Dim visibleLPARAM As New IntPtr(1)
 
-                ' Send EM_SETCUEBANNER message
-                SendMessage(Me.Handle, &H1501, visibleLPARAM, cueLPARAM)
+                ' Send EM_SETCUEBANNER message; where user32 has no SendMessageW (Mono) the cue is left out
+                Try
+                    SendMessage(Me.Handle, &H1501, visibleLPARAM, cueLPARAM)
+                Catch ex As Exception When TypeOf ex Is DllNotFoundException OrElse TypeOf ex Is EntryPointNotFoundException
+                End Try
 
                 ' SendMessage returns only after the message is handled, so the buffer is not
                 ' freed while this call still uses it.
