@@ -10,9 +10,9 @@ namespace QWhale.Syntax.Parsers
 	/// Monkey lexer and parser: colours keywords, added reswords, comments (' and #Rem blocks),
 	/// strings, numbers and directives, and builds the syntax tree of classes (node type 8),
 	/// methods and functions (18), If blocks (76), Repeat blocks and the other loops, so outlining,
-	/// smart indent and block matching work on Monkey source.
+	/// smart indent and block matching work on Monkey source; a '#Region ... '#EndRegion comment pair folds too.
 	/// </summary>
-	public class MonkeyParser : SyntaxParser
+	public class MonkeyParser : SyntaxParser, Outlining.IOutlineProvider
 	{
 		const int stateNormal = 0, stateRem = 1;
 		const int ClassNode = 8, MethodNode = 18, IfNode = 76, WhileNode = 80, ForNode = 81, SelectNode = 82, TryNode = 83;
@@ -147,14 +147,25 @@ namespace QWhale.Syntax.Parsers
 		struct Lexeme { public int Tok; public string Text; public Point Pos; }
 
 		List<Lexeme> lexemes;
+		/// <summary>The folds of the region comment pairs, kept beside the syntax tree so they cross its blocks freely.</summary>
+		readonly List<Common.OutlineRange> regions = new List<Common.OutlineRange>();
 
 		public override void ReparseText()
 		{
 			Reset();
+			regions.Clear();
 			if ((Options & SyntaxOptions.Parser) == 0) return;
 			lexemes = new List<Lexeme>();
+			var open = new Stack<Point>();
 			while (NextToken() != -1)
 				if (IsValidToken(Token)) lexemes.Add(new Lexeme { Tok = Token, Text = TokenString, Pos = TokenPosition });
+				else if (Token == (int)CsLexerToken.Comment && TokenString == source.TrimStart())
+				{
+					// A region folds from the end of its '#Region line to the next '#EndRegion.
+					if (TokenString.StartsWith("'#Region", StringComparison.OrdinalIgnoreCase)) open.Push(CurrentPosition);
+					else if (TokenString.StartsWith("'#EndRegion", StringComparison.OrdinalIgnoreCase) && open.Count > 0)
+						regions.Add(new Common.OutlineRange(open.Pop(), CurrentPosition, 0, "..."));
+				}
 			bool externMode = false;
 			int start = 0;
 			while (start < lexemes.Count)
@@ -168,6 +179,15 @@ namespace QWhale.Syntax.Parsers
 			Point last = lexemes.Count > 0 ? EndOf(lexemes.Count - 1) : Point.Empty;
 			while (SyntaxTree.Current != SyntaxTree.Root) SyntaxTree.Pop().Range.EndPoint = last;
 			SyntaxTree.Root.Range.EndPoint = last;
+		}
+
+		/// <summary>The blocks' folds, then the regions'.</summary>
+		public new int Outline(IList<Common.IRange> ranges)
+		{
+			int count = base.Outline(ranges);
+			if ((Options & SyntaxOptions.Outline) == 0) return count;
+			foreach (var r in regions) ranges.Add(new Common.OutlineRange(r.StartPoint, r.EndPoint, 0, "..."));
+			return count + regions.Count;
 		}
 
 		Point EndOf(int i) => new Point(lexemes[i].Pos.X + lexemes[i].Text.Length, lexemes[i].Pos.Y);
