@@ -78,8 +78,10 @@ namespace QWhale.Syntax.CodeCompletion
 
 	public class ListMember : IListMember
 	{
+		string displayText;
 		public string Name { get; set; }
-		public string DisplayText { get; set; }
+		/// <summary>The Name unless a text of its own is set (a parameter hint shows a member by it).</summary>
+		public string DisplayText { get => displayText ?? Name; set => displayText = value; }
 		public string Description { get; set; }
 		public string DataType { get; set; }
 		public string Qualifier { get; set; }

@@ -381,7 +381,7 @@ Namespace MonkeyLanguage
 
 #End Region
 
-		Dim _OverLoading As OverLoadingProvider
+		Dim _OverLoading As New OverLoadingProvider
 		Property OverLoading As OverLoadingProvider
 			Get
 				Return _OverLoading
