@@ -797,7 +797,8 @@ Public Class SolutionManager
         Dim L As List(Of TreeNode) = GenerateFullNodesList()
         If L Is Nothing Then Return Nothing
         For Each Node As TreeNode In L
-            If GetNodeLocationInDisk(Node) = Filename Then
+            ' A document's path names folders with "/" here, where the tree's may read "\".
+            If GetNodeLocationInDisk(Node).Replace("/", "\") = Filename.Replace("/", "\") Then
                 If IgnoreGray Then
                     ' With IgnoreGray set, gray nodes are skipped and the search continues. A real
                     ' node with the same path can still be returned.

@@ -153,6 +153,10 @@ Partial Friend Class MonkeyLanguageDocument
 
 	Public Overrides Sub ShowSetTarget()
 
+		' The targets are found as OrganizeCompiler finds them: asked of the compiler while none are known,
+		' else the default target alone.
+		If ValidTargets Is Nothing Then RefreshValidTargets(True)
+		If ValidTargets Is Nothing Then MonkModsFramework.Targets = {Preferences.Prefs.Page("Monkey").Value("DefaultTarget", "Html5_Game")}
 		Dim frm As New SetMonkeyTarget
 		frm.SetData(CompilerConfiguration.TargetName, ValidTargets)
 		frm.Owner = My.Forms.MainForm
