@@ -4,7 +4,8 @@
 // picked by the name it runs under. It reads real Monkey source: it loads the file and its imports,
 // checks that blocks are closed and that every identifier is declared, reports the first error in
 // the translator's "file<line> : Error : message" form, and in run mode interprets Main, printing
-// what its Print statements print. Targets are the folders under ../targets.
+// what its Print statements print; in the Debug configuration it stops at DebugStop for the IDE's
+// debugger (see Pause). Targets are the folders under ../targets.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -100,7 +101,7 @@ static class Tools
             return 1;
         }
         if (mode != "run") return 0;
-        try { program.Run(); }
+        try { program.Run(config.Equals("Debug", StringComparison.OrdinalIgnoreCase)); }
         catch (RuntimeError e)
         {
             Console.WriteLine("Monkey Runtime Error : " + e.Message);
@@ -381,10 +382,11 @@ class Program
     class ReturnSignal : Exception { public object Value; }
     class LoopSignal : Exception { public bool Exit; }
 
-    public void Run()
+    public void Run(bool debug)
     {
         for (int i = 0; i < stmts.Count; i++)
             if (stmts[i].Is("Global")) { frames.Add(globals); Exec(i, i + 1); frames.RemoveAt(frames.Count - 1); }
+        this.debug = debug;
         Call("Main", new List<object>());
         Console.Out.Flush();
     }
@@ -414,10 +416,43 @@ class Program
             else if (depth == 1 && t[j].Kind == 'i' && (t[j - 1].Text == "(" || t[j - 1].Text == ","))
                 frame[t[j].Text] = arg < args.Count ? args[arg++] : null;
         }
-        frames.Add(frame);
+        frames.Add(frame); callers.Add(stmts[f]); at.Add(stmts[f]);
         try { Exec(f + 1, stmts[f].Match); return null; }
         catch (ReturnSignal r) { return r.Value; }
-        finally { frames.RemoveAt(frames.Count - 1); }
+        finally { frames.RemoveAt(frames.Count - 1); callers.RemoveAt(callers.Count - 1); at.RemoveAt(at.Count - 1); }
+    }
+
+    // Debug configuration: at a DebugStop, and at each step asked for, the call stack goes to stderr as the
+    // IDE's debugger reads it: "{{~~file<line>", then for each frame, innermost first, "+Function;file<line>"
+    // and its locals as name=value, then an empty line. A line on stdin says how to go on: r runs to the
+    // next DebugStop, s steps over (next statement of this or an outer function), e steps into (the very
+    // next statement), l steps out (the next statement after this function returns).
+    bool debug;
+    char stepping = 'r';
+    int stepDepth;
+    readonly List<Stmt> callers = new List<Stmt>(), at = new List<Stmt>();
+
+    void Pause(Stmt s)
+    {
+        at[at.Count - 1] = s;
+        if (!s.Is("DebugStop") && !(stepping == 'e' || (stepping == 's' && frames.Count <= stepDepth) || (stepping == 'l' && frames.Count < stepDepth))) return;
+        var dump = new StringBuilder("{{~~" + s.File + "<" + s.Line + ">\r\n");
+        for (int f = frames.Count - 1; f >= 0; f--)
+        {
+            dump.Append("+" + callers[f].Toks[1].Text + ";" + at[f].File + "<" + at[f].Line + ">\r\n");
+            foreach (var v in frames[f]) dump.Append(v.Key + "=" + (v.Value is string ? "\"" + v.Value + "\"" : Str(v.Value)) + "\r\n");
+        }
+        Console.Out.Flush();
+        Console.Error.Write(dump + "\r\n");
+        Console.Error.Flush();
+        for (string answer; (answer = Console.ReadLine()) != null;)
+            if (answer.Trim().Length == 1 && "rsel".Contains(answer.Trim()))
+            {
+                stepping = answer.Trim()[0];
+                stepDepth = frames.Count;
+                return;
+            }
+        stepping = 'r'; // input closed: run on
     }
 
     void Exec(int from, int to)
@@ -426,6 +461,7 @@ class Program
         {
             var s = stmts[i];
             var t = s.Toks;
+            if (debug) Pause(s);
             if (s.Is("If"))
             {
                 int then = t.FindIndex(x => x.Is("Then"));
