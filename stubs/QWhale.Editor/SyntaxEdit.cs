@@ -573,12 +573,12 @@ namespace QWhale.Editor
 
 		protected override void OnKeyPress(KeyPressEventArgs e)
 		{
-			bool boxWasOpen = CodeCompletionBox.Visible;
+			var openList = CodeCompletionBox.Visible ? CodeCompletionBox.Provider : null; // a list the handlers open on this key is not accepted by it
 			base.OnKeyPress(e);
 			if (e.Handled || e.KeyChar < ' ' || (ModifierKeys & (Keys.Control | Keys.Alt)) == Keys.Control) return;
 			Source.ActiveEdit = this;
 			desiredColumn = -1;
-			if (boxWasOpen && CodeCompletionBox.Visible && !Source.IsWordChar(e.KeyChar))
+			if (openList != null && CodeCompletionBox.Visible && CodeCompletionBox.Provider == openList && !Source.IsWordChar(e.KeyChar))
 			{
 				CodeCompletionBox.Close(true, e.KeyChar);
 				if (e.KeyChar == ' ') { e.Handled = true; return; }
