@@ -85,6 +85,9 @@ Public Class FrmDownloading
                 la = Now.AddSeconds(0.25)
             End If
         End While
+        ' Closed once read: each open response keeps one of the two connections a host gets.
+        response.Close()
+        req.Dispose()
         Return sb.ToString
     End Function
 
@@ -277,8 +280,9 @@ Public Class FrmDownloading
             s = True
             Result = _Download(Me.RemoteFile, Me.DestinationFile, Me.UserName, Me.PassWord, Me)
             JungleTaskBar.SetProgressState(TaskBarStatus.NoProgress)
-            ' Closing the form ends ShowDialog in Download.
-            Me.Close()
+            ' Setting the result ends ShowDialog in Download. Mono does not carry out a Close
+            ' asked while the modal form that opened this one is the active form.
+            Me.DialogResult = DialogResult.OK
         End If
     End Sub
 

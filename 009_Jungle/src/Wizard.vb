@@ -137,6 +137,8 @@ Public Class Wizard
                 Exit Sub
             End If
 
+            ' Disposed when done, not closed: Mono does not carry out a Close asked while the
+            ' wizard is the active modal form, and the window stayed on screen.
             Dim RTM As New JungleCore.RunTimeMessage(Me)
 
             RTM.Text = "Installing Monkey demo..."
@@ -151,12 +153,12 @@ Public Class Wizard
                 Try
                     If IO.File.Exists(JungleCore.Persistence.Folders.Temp & "\monkey_demo.zip") Then Kill(JungleCore.Persistence.Folders.Temp & "\monkey_demo.zip")
                 Catch : End Try
-                RTM.Close() : e.Cancel = True
+                RTM.Dispose() : e.Cancel = True
                 Exit Sub
             Catch ex As Exception
                 JungleCore.IOUtils.Msg("There was an error downloading the Monkey + Mojo demo." & vbCr & vbCr & ex.Message)
                 e.Cancel = True
-                RTM.Close()
+                RTM.Dispose()
                 Exit Sub
             End Try
 
@@ -173,7 +175,7 @@ Public Class Wizard
             Dim FolderResult As DialogResult = CarFol.ShowDialog()
 
             If FolderResult <> System.Windows.Forms.DialogResult.OK OrElse CarFol.SelectedPath = "" Then
-                e.Cancel = True : RTM.Close()
+                e.Cancel = True : RTM.Dispose()
                 Exit Sub
             End If
 
@@ -188,7 +190,7 @@ Public Class Wizard
             Carp = Carp.Replace("/", "\")
             If Carp.EndsWith("\") Then Carp = Strings.Left(Carp, Carp.Length - 1)
 
-            RTM.Close()
+            RTM.Dispose()
 
             Dim Carp2$ = CarFol.SelectedPath
             If Not Carp2.EndsWith("\") Then Carp2 += "\"
@@ -202,6 +204,7 @@ Public Class Wizard
 
     Public Function Agree() As Boolean
 
+        ' Disposed when done, not closed (see PageInstallKind_BeforeMoveNext).
         Dim rtm As New JungleCore.RunTimeMessage(Me)
 
         rtm.Text = "Getting licensing info..."
@@ -217,21 +220,21 @@ Public Class Wizard
             License_Demo = License_Demo.Replace(vbLf, vbCrLf)
 
             If License_Demo = "" Then
-                rtm.Close()
+                rtm.Dispose()
                 JungleCore.IOUtils.Msg("Error getting Monkey demo information. Be sure to be connected to internet.")
                 Return False
             End If
 
             If AcceptLicenseDemo.License(License_Demo) Then
-                rtm.Close()
+                rtm.Dispose()
                 Return True
             Else
-                rtm.Close()
+                rtm.Dispose()
                 Return False
             End If
 
         Catch ex As Exception
-            rtm.Close()
+            rtm.Dispose()
             JungleCore.IOUtils.Msg("Error getting Monkey demo information. Be sure to be connected to internet.")
             Return False
         End Try
