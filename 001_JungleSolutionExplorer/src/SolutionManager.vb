@@ -721,11 +721,10 @@ Public Class SolutionManager
     ' Locates existing nodes in cash found fastly.         
     Friend Function LocateSolutionNode(ByVal Filename As String) As TreeNode
         Dim L As List(Of TreeNode) = GenerateFullNodesList()
-        ' The "\" is appended to match the trailing separator that GetNodeLocationInDisk always
-        ' adds.
-        If Not Filename.EndsWith("\") Then Filename &= "\"
+        ' Both names are read alike, whichever separator each was built with.
+        Filename = UltraStrings.ProcessFileModifiers(Filename)
         For Each Node As TreeNode In L
-            If GetNodeLocationInDisk(Node) = Filename Then Return Node
+            If UltraStrings.ProcessFileModifiers(GetNodeLocationInDisk(Node)) = Filename Then Return Node
         Next
         Return Nothing
     End Function
@@ -793,11 +792,11 @@ Public Class SolutionManager
     End Function
 
     Function GetNodeFromFileName(ByVal Filename As String, ByVal IgnoreGray As Boolean) As TreeNode
-        If Not Filename.EndsWith("\") Then Filename &= "\"
+        Filename = UltraStrings.ProcessFileModifiers(Filename)
         Dim L As List(Of TreeNode) = GenerateFullNodesList()
         If L Is Nothing Then Return Nothing
         For Each Node As TreeNode In L
-            If GetNodeLocationInDisk(Node) = Filename Then
+            If UltraStrings.ProcessFileModifiers(GetNodeLocationInDisk(Node)) = Filename Then
                 If IgnoreGray Then
                     ' With IgnoreGray set, gray nodes are skipped and the search continues. A real
                     ' node with the same path can still be returned.

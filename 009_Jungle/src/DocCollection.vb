@@ -283,7 +283,7 @@ Class DocCollection
         End If
 
         For Each Editor As BaseLanguage In Files
-            If UltraStrings.StrEquals(Editor.FileName, Filename, -1) Then
+            If UltraStrings.StrEquals(UltraStrings.ProcessFileModifiers(Editor.FileName), UltraStrings.ProcessFileModifiers(Filename), -1) Then
                 Return Editor
             ElseIf fileID <> 0 Then
                 ' An editor's ID is filled in the first time it takes part in a comparison.
@@ -324,7 +324,7 @@ Class DocCollection
     Public Shared Function FillDocObject(Doc As JungleSolutionExplorer.Document) As Boolean
         'al no pasar parametros solo sirve para rellenar los datos no visibles
         For Each [Each] As BaseLanguage In Files
-            If UltraStrings.StrEquals([Each].FileName, Doc.Filename, -1) Then
+            If UltraStrings.StrEquals(UltraStrings.ProcessFileModifiers([Each].FileName), UltraStrings.ProcessFileModifiers(Doc.Filename), -1) Then
                 Doc.DocumentOpen = [Each].EditorOpen
 
                 If [Each].EditorControl IsNot Nothing AndAlso [Each].EditorControl.Codigo2 IsNot Nothing Then

@@ -470,7 +470,7 @@ EndShowTip:
 
             ' FileMode.Create overwrites the previous layout. When no stream is returned, that
             ' file is skipped without error.
-            FS = SecureFileStream(Folders.Settings & "\Junglelayout.xml", FileMode.Create, FileAccess.Write)
+            FS = SecureFileStream(Folders.Settings & "\junglelayout.xml", FileMode.Create, FileAccess.Write)
             If FS IsNot Nothing Then
                 Dim W As StreamWriter = New StreamWriter(FS)
                 W.Write(DLayout)
@@ -480,7 +480,7 @@ EndShowTip:
 
             DLayout = ToolbarEngine.GetLayout()
 
-            FS = SecureFileStream(Folders.Settings & "\Junglebarlayout.xml", FileMode.Create, FileAccess.Write)
+            FS = SecureFileStream(Folders.Settings & "\junglebarlayout.xml", FileMode.Create, FileAccess.Write)
             If FS IsNot Nothing Then
                 Dim W As StreamWriter = New StreamWriter(FS)
                 W.Write(DLayout)

@@ -409,8 +409,8 @@ Partial Friend Class MainForm
 
     Private Sub DCSolutionExplorer_RequestShowFile(ByVal Filename As String, ByVal IsStandAlone As Boolean) Handles DCSolutionExplorer.RequestShowFile
         For Each l As BaseLanguage In DocCollection.Files
-            ' Exact, case-sensitive match; the first loaded document with this name is shown.
-            If l.FileName = Filename Then
+            ' Case-sensitive match, whichever separator each name has; the first loaded document with this name is shown.
+            If ProcessFileModifiers(l.FileName) = ProcessFileModifiers(Filename) Then
                 If Not l.EditorOpen Then
                     Try
                         l.EditorOpen = True

@@ -38,8 +38,8 @@ Public Class ComboJumper : Implements iLangTool
         End If
 
         If EditorParent IsNot Nothing Then
-            ' Keeps the editor's header container as tall as this bar.
-            EditorParent.HeaderContainerNT.Height = Me.Height
+            ' Keeps the editor's header container as tall as this bar and the line docked below it.
+            EditorParent.HeaderContainerNT.Height = Me.Height + EditorParent.LinePanelNT.Height
         End If
     End Sub
 
