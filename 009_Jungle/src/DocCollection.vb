@@ -283,7 +283,7 @@ Class DocCollection
         End If
 
         For Each Editor As BaseLanguage In Files
-            If UltraStrings.StrEquals(UltraStrings.ProcessFileModifiers(Editor.FileName), UltraStrings.ProcessFileModifiers(Filename), -1) Then
+            If UltraStrings.StrEquals(Editor.FileName, Filename, -1) Then
                 Return Editor
             ElseIf fileID <> 0 Then
                 ' An editor's ID is filled in the first time it takes part in a comparison.
