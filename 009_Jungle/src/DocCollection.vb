@@ -324,7 +324,7 @@ Class DocCollection
     Public Shared Function FillDocObject(Doc As JungleSolutionExplorer.Document) As Boolean
         'al no pasar parametros solo sirve para rellenar los datos no visibles
         For Each [Each] As BaseLanguage In Files
-            If UltraStrings.StrEquals([Each].FileName, Doc.Filename, -1) Then
+            If UltraStrings.StrEquals(UltraStrings.ProcessFileModifiers([Each].FileName), UltraStrings.ProcessFileModifiers(Doc.Filename), -1) Then
                 Doc.DocumentOpen = [Each].EditorOpen
 
                 If [Each].EditorControl IsNot Nothing AndAlso [Each].EditorControl.Codigo2 IsNot Nothing Then
