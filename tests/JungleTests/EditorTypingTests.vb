@@ -65,7 +65,7 @@ Public Class EditorTypingTests
             Dim doc = OpenMonkey(form, "warn.monkey", "Function Main:Int()" & vbLf & "  Local unused:Int" & vbLf & "  Return 0" & vbLf & "End" & vbLf)
             form.FinishedLoadingJungleIde = True ' as when the start has ended
             doc.EditorControl.DoInternal() ' as after a line change
-            Dim found = Function() form.DCBackgroundCompiler.GetClusterByName(doc.FileName)?.AnaliticsList.Any(Function(d) d.isWarning AndAlso d.Description.Contains("""unused""")) = True
+            Dim found = Function() If(form.DCBackgroundCompiler.GetClusterByName(doc.FileName)?.AnaliticsList.Any(Function(d) d.isWarning AndAlso d.Description.Contains("""unused""")), False)
             Pump(10000, found)
             Assert.True(found())
         Finally
