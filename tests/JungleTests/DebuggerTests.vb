@@ -14,23 +14,9 @@ Public Class DebuggerTests
     ''' </summary>
     <Fact>
     Public Sub RunningInDebugStopsAtDebugStopAndShowsTheCallStackWithItsLocals()
-        Dim sdk = AppDomain.CurrentDomain.BaseDirectory
-        While Not IO.Directory.Exists(IO.Path.Combine(sdk, "stubs", "monkey", "bin"))
-            sdk = IO.Path.GetDirectoryName(sdk.TrimEnd(IO.Path.DirectorySeparatorChar))
-        End While
-        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "debugger22", "stop.monkey")
-        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(file))
-        IO.File.WriteAllText(file, "Function Main:Int()" & vbLf & "  Local total:Int = 5" & vbLf & "  Print ""Sum "" + Add(total, 2)" & vbLf & "  Return 0" & vbLf & "End" & vbLf &
+        Dim form = StartForm()
+        Dim doc = OpenMonkey(form, "stop.monkey", "Function Main:Int()" & vbLf & "  Local total:Int = 5" & vbLf & "  Print ""Sum "" + Add(total, 2)" & vbLf & "  Return 0" & vbLf & "End" & vbLf &
                                    "Function Add:Int(a:Int, b:Int)" & vbLf & "  DebugStop" & vbLf & "  Return a + b" & vbLf & "End" & vbLf)
-        Dim form = Global.Jungle.My.MyProject.Forms.MainForm
-        Dim handle = form.Handle
-        Preferences.LoadAllPreferences()
-        Preferences.Prefs.Page("Monkey").Value("MONKEYFOLDER", "") = IO.Path.Combine(sdk, "stubs", "monkey")
-        LanguagesManager.InitAndRegisterLanguages()
-        MonkeyLoader.FirstLoadAttempted = True
-        Dim doc = DirectCast(DocCollection.LoadAFile(file, True), MonkeyLanguageDocument)
-        doc.EditorOpen = True
-        form.CurrentEditor = doc.EditorControl
         Try
             doc.CompilerConfiguration = New JungleSolutionExplorer.CompilerConfiguration("C++_Tool", "Debug", "run")
             doc.CompileAndRun()

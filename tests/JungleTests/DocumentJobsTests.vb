@@ -6,32 +6,6 @@ Imports Xunit
 <Collection("TReader.SyncControl")>
 Public Class DocumentJobsTests
 
-    ''' <summary>The program's main form with the Monkey language registered, as at start.</summary>
-    Private Shared Function StartForm() As MainForm
-        Dim form = Global.Jungle.My.MyProject.Forms.MainForm
-        Dim handle = form.Handle
-        Dim sdk = AppDomain.CurrentDomain.BaseDirectory
-        While Not IO.Directory.Exists(IO.Path.Combine(sdk, "stubs", "monkey", "bin"))
-            sdk = IO.Path.GetDirectoryName(sdk.TrimEnd(IO.Path.DirectorySeparatorChar))
-        End While
-        Preferences.LoadAllPreferences()
-        Preferences.Prefs.Page("Monkey").Value("MONKEYFOLDER", "") = IO.Path.Combine(sdk, "stubs", "monkey")
-        LanguagesManager.InitAndRegisterLanguages()
-        MonkeyLoader.FirstLoadAttempted = True ' as when the background load at start has ended
-        Return form
-    End Function
-
-    ''' <summary>A Monkey file opened stand-alone in an editor, as File > Open document does.</summary>
-    Private Shared Function OpenMonkey(form As MainForm, text As String) As MonkeyLanguageDocument
-        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "documentjobs", Guid.NewGuid().ToString("N"), "doc.monkey")
-        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(file))
-        IO.File.WriteAllText(file, text)
-        Dim doc = DirectCast(DocCollection.LoadAFile(file, True), MonkeyLanguageDocument)
-        doc.EditorOpen = True
-        form.CurrentEditor = doc.EditorControl ' as when its tab is entered
-        Return doc
-    End Function
-
     ''' <summary>File > New temporary file opens the new untitled file as a Monkey document in an editor.</summary>
     <Fact>
     Public Sub NewTemporaryFileOpensAsAMonkeyDocument()
@@ -54,7 +28,7 @@ Public Class DocumentJobsTests
     Public Sub CancelOnTheSavePromptKeepsTheDocumentOpen()
         Dim form = StartForm()
         Try
-            Dim doc = OpenMonkey(form, "Strict" & vbLf)
+            Dim doc = OpenMonkey(form, "doc.monkey", "Strict" & vbLf)
             doc.TextSource.Text = "Strict" & vbLf & "Global a:Int" & vbLf
             doc.TextSource.Modified = True
             Dim T As New Timer With {.Interval = 50} ' the user answers Cancel on the save prompt
@@ -78,7 +52,7 @@ Public Class DocumentJobsTests
     Public Sub GenerateDocumentationForCurrentFileWritesItsPage()
         Dim form = StartForm()
         Try
-            Dim doc = OpenMonkey(form, "#rem" & vbLf & "header: Small helpers." & vbLf & "#end" & vbLf & vbLf &
+            Dim doc = OpenMonkey(form, "doc.monkey", "#rem" & vbLf & "header: Small helpers." & vbLf & "#end" & vbLf & vbLf &
                                        "#rem" & vbLf & "summary: Returns twice the number." & vbLf & "#end" & vbLf &
                                        "Function Twice:Int(n:Int)" & vbLf & "    Return n * 2" & vbLf & "End" & vbLf)
             ' The runner shadow-copies Jungle.exe (AppPath) away from the build folder, where the build put what it ships beside it.

@@ -7,26 +7,6 @@ Imports Xunit
 <Collection("TReader.SyncControl")>
 Public Class EditorHintTests
 
-    ''' <summary>A Monkey file opened in an editor of the program's main form, as File > Open does.</summary>
-    Private Shared Function OpenMonkey(form As MainForm, text As String) As MonkeyLanguageDocument
-        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "editorhint", Guid.NewGuid().ToString("N") & ".monkey")
-        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(file))
-        IO.File.WriteAllText(file, text)
-        Dim handle = form.Handle
-        Dim sdk = AppDomain.CurrentDomain.BaseDirectory
-        While Not IO.Directory.Exists(IO.Path.Combine(sdk, "stubs", "monkey", "bin"))
-            sdk = IO.Path.GetDirectoryName(sdk.TrimEnd(IO.Path.DirectorySeparatorChar))
-        End While
-        Preferences.LoadAllPreferences()
-        Preferences.Prefs.Page("Monkey").Value("MONKEYFOLDER", "") = IO.Path.Combine(sdk, "stubs", "monkey")
-        LanguagesManager.InitAndRegisterLanguages()
-        MonkeyLoader.FirstLoadAttempted = True ' as when the background load at start has ended
-        Dim doc = DirectCast(DocCollection.LoadAFile(file, True), MonkeyLanguageDocument)
-        doc.EditorOpen = True
-        form.CurrentEditor = doc.EditorControl ' as when its tab is entered
-        Return doc
-    End Function
-
     ''' <summary>Edit > Go to everything: the dialog opens with no Runtime Error (its cue box makes no user32 call that fails here).</summary>
     <Fact>
     Public Sub GoToEverythingOpensWithoutARuntimeError()
@@ -55,9 +35,9 @@ Public Class EditorHintTests
     ''' <summary>Edit > Folding > Create foldable region: the '#Region ... '#EndRegion lines it writes fold.</summary>
     <Fact>
     Public Sub CreateFoldableRegionFoldsTheSelectedLines()
-        Dim form = Global.Jungle.My.MyProject.Forms.MainForm
+        Dim form = StartForm()
         Try
-            Dim doc = OpenMonkey(form, "Strict" & vbLf & "Global a:Int" & vbLf & "Global b:Int" & vbLf)
+            Dim doc = OpenMonkey(form, "hint.monkey", "Strict" & vbLf & "Global a:Int" & vbLf & "Global b:Int" & vbLf)
             Dim ed = doc.EditorControl.Codigo2
             ed.Position = New Point(0, 1) ' on "Global a:Int": the job takes the caret's whole line
             doc.EV_CreateFoldingRegion()
@@ -73,9 +53,9 @@ Public Class EditorHintTests
     ''' <summary>Typing "Add(" after a function of the document shows the parameter hint of Add.</summary>
     <Fact>
     Public Sub TypingANameAndBracketShowsItsParameterHint()
-        Dim form = Global.Jungle.My.MyProject.Forms.MainForm
+        Dim form = StartForm()
         Try
-            Dim doc = OpenMonkey(form, "Function Add:Int(a:Int, b:Int)" & vbLf & "  Return a + b" & vbLf & "End" & vbLf &
+            Dim doc = OpenMonkey(form, "hint.monkey", "Function Add:Int(a:Int, b:Int)" & vbLf & "  Return a + b" & vbLf & "End" & vbLf &
                                  "Function Main:Int()" & vbLf & "  Add(" & vbLf & "  Return 0" & vbLf & "End" & vbLf)
             doc.InternalDefs() ' the parse that follows an edit
             Dim ed = doc.EditorControl.Codigo2

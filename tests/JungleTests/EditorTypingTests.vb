@@ -8,39 +8,10 @@ Imports Xunit
 <Collection("TReader.SyncControl")>
 Public Class EditorTypingTests
 
-    ''' <summary>A Monkey file opened in an editor of the program's main form, as File > Open does.</summary>
-    Private Shared Function OpenMonkey(form As MainForm, name As String, text As String) As MonkeyLanguageDocument
-        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "editortyping", Guid.NewGuid().ToString("N"), name)
-        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(file))
-        IO.File.WriteAllText(file, text)
-        Dim handle = form.Handle
-        Dim sdk = AppDomain.CurrentDomain.BaseDirectory
-        While Not IO.Directory.Exists(IO.Path.Combine(sdk, "stubs", "monkey", "bin"))
-            sdk = IO.Path.GetDirectoryName(sdk.TrimEnd(IO.Path.DirectorySeparatorChar))
-        End While
-        Preferences.LoadAllPreferences()
-        Preferences.Prefs.Page("Monkey").Value("MONKEYFOLDER", "") = IO.Path.Combine(sdk, "stubs", "monkey")
-        LanguagesManager.InitAndRegisterLanguages()
-        MonkeyLoader.FirstLoadAttempted = True ' as when the background load at start has ended
-        Dim doc = DirectCast(DocCollection.LoadAFile(file, True), MonkeyLanguageDocument)
-        doc.EditorOpen = True
-        form.CurrentEditor = doc.EditorControl ' as when its tab is entered
-        Return doc
-    End Function
-
-    ''' <summary>Runs the window's messages until done or the time is up, as the program's loop does.</summary>
-    Private Shared Sub Pump(milliseconds As Integer, done As Func(Of Boolean))
-        Dim deadline = Now.AddMilliseconds(milliseconds)
-        While Now < deadline AndAlso Not done()
-            Application.DoEvents()
-            Threading.Thread.Sleep(5)
-        End While
-    End Sub
-
     ''' <summary>Typing "Import " keeps the space: the module list that Space opens is not accepted by that Space.</summary>
     <Fact>
     Public Sub TypingImportAndSpaceKeepsTheTextAsTyped()
-        Dim form = Global.Jungle.My.MyProject.Forms.MainForm
+        Dim form = StartForm()
         Try
             Dim ed = OpenMonkey(form, "typing.monkey", "").EditorControl
             Assert.True(MonkeyLoader.EnsureMonkeyIsLoaded()) ' the modules the import list offers
@@ -60,7 +31,7 @@ Public Class EditorTypingTests
     ''' <summary>An unused Local of a stand-alone document reaches the Errors list's entries as a warning.</summary>
     <Fact>
     Public Sub AnUnusedLocalOfAStandAloneDocumentReachesTheErrorsList()
-        Dim form = Global.Jungle.My.MyProject.Forms.MainForm
+        Dim form = StartForm()
         Try
             Dim doc = OpenMonkey(form, "warn.monkey", "Function Main:Int()" & vbLf & "  Local unused:Int" & vbLf & "  Return 0" & vbLf & "End" & vbLf)
             form.FinishedLoadingJungleIde = True ' as when the start has ended
@@ -76,7 +47,7 @@ Public Class EditorTypingTests
     ''' <summary>Two Monkey files opened together: a layout of their headers leaves the class/member bars as they are.</summary>
     <Fact>
     Public Sub TwoMonkeyFilesOpenedTogetherKeepTheirHeadersSettled()
-        Dim form = Global.Jungle.My.MyProject.Forms.MainForm
+        Dim form = StartForm()
         Try
             Dim docs = {OpenMonkey(form, "one.monkey", "Strict" & vbLf), OpenMonkey(form, "two.monkey", "Strict" & vbLf)}
             Dim resizes = 0

@@ -16,19 +16,10 @@ Public Class ExplorerJobsTests
     ''' </summary>
     <Fact>
     Public Sub SetCompilationTargetRightAfterStartShowsTheChosenTargetOnTheToolbar()
-        Dim sdk = AppDomain.CurrentDomain.BaseDirectory
-        While Not Directory.Exists(Path.Combine(sdk, "stubs", "monkey", "bin"))
-            sdk = Path.GetDirectoryName(sdk.TrimEnd(Path.DirectorySeparatorChar))
-        End While
         Dim folder = Path.Combine(Path.GetTempPath(), "ejt" & Guid.NewGuid.ToString("N").Substring(0, 8))
         Directory.CreateDirectory(folder)
         File.WriteAllText(Path.Combine(folder, "main.monkey"), "Function Main()" & vbLf & "End" & vbLf)
-        Dim form = Global.Jungle.My.MyProject.Forms.MainForm
-        Dim handle = form.Handle
-        Preferences.LoadAllPreferences()
-        Preferences.Prefs.Page("Monkey").Value("MONKEYFOLDER", "") = Path.Combine(sdk, "stubs", "monkey")
-        LanguagesManager.InitAndRegisterLanguages()
-        MonkeyLoader.FirstLoadAttempted = True
+        Dim form = StartForm()
         Dim loaded = MonkeyLanguageDocument.MonkModsFramework
         Try
             Dim hello As New JiProj With {.ProjectName = "hello", .MainFile = "main.monkey", .OriginalDiskLocation = folder.Replace("/", "\") & "\"}

@@ -19,10 +19,6 @@ Public Class SolutionPathTests
         If Environment.GetEnvironmentVariable("JUNGLEIDEFRAMEWORK") Is Nothing Then
             Environment.SetEnvironmentVariable("JUNGLEIDEFRAMEWORK", Path.Combine(Path.GetTempPath(), "sp" & Guid.NewGuid.ToString("N")))
         End If
-        Dim sdk = AppDomain.CurrentDomain.BaseDirectory
-        While Not Directory.Exists(Path.Combine(sdk, "stubs", "monkey", "bin"))
-            sdk = Path.GetDirectoryName(sdk.TrimEnd(Path.DirectorySeparatorChar))
-        End While
         Folder = Path.Combine(Path.GetTempPath(), "sp" & Guid.NewGuid.ToString("N")) & "/"
         Directory.CreateDirectory(Folder)
         File.WriteAllText(Folder & "main.monkey", "Strict" & vbLf & vbLf & "Function Main:Int()" & vbLf & "    Print ""Hi""" & vbLf & "    Return 0" & vbLf & "End" & vbLf)
@@ -33,12 +29,7 @@ Public Class SolutionPathTests
             "<CompilerConfig Configuration=""debug"" BuildMode=""build"" Target=""C++_Tool"" /><PreBuildCommands>" &
             "<JIProBatch Name=""say"" Command=""/bin/echo"" Parameters=""prebuild-out"" Enabled=""true"" ExecutionMode=""Process"" />" &
             "</PreBuildCommands></JiProj>")
-        Dim form = Global.Jungle.My.MyProject.Forms.MainForm
-        Dim handle = form.Handle
-        Preferences.LoadAllPreferences()
-        Preferences.Prefs.Page("Monkey").Value("MONKEYFOLDER", "") = Path.Combine(sdk, "stubs", "monkey")
-        LanguagesManager.InitAndRegisterLanguages()
-        MonkeyLoader.FirstLoadAttempted = True
+        Dim form = StartForm()
         form.LoadSolution(Folder & "demo.jungle")
         Return form
     End Function

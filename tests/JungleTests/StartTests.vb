@@ -7,38 +7,13 @@ Imports Xunit
 Public Class StartTests
 
     ''' <summary>
-    ''' The program's own main form (the one AppPath reads its folder from), with the preferences
-    ''' naming stubs/monkey as the compiler folder, and the file opened in an editor.
-    ''' </summary>
-    Private Shared Function OpenInEditor(name As String, text As String) As MonkeyLanguageDocument
-        Dim sdk = AppDomain.CurrentDomain.BaseDirectory
-        While Not IO.Directory.Exists(IO.Path.Combine(sdk, "stubs", "monkey", "bin"))
-            sdk = IO.Path.GetDirectoryName(sdk.TrimEnd(IO.Path.DirectorySeparatorChar))
-        End While
-        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "start13", name)
-        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(file))
-        IO.File.WriteAllText(file, text)
-        Dim form = Global.Jungle.My.MyProject.Forms.MainForm
-        ' Output is handed to the window's thread, as in the running program.
-        Dim handle = form.Handle
-        Preferences.LoadAllPreferences()
-        Preferences.Prefs.Page("Monkey").Value("MONKEYFOLDER", "") = IO.Path.Combine(sdk, "stubs", "monkey")
-        LanguagesManager.InitAndRegisterLanguages()
-        MonkeyLoader.FirstLoadAttempted = True ' as when the background load at start has ended
-        Dim doc = DirectCast(DocCollection.LoadAFile(file, True), MonkeyLanguageDocument)
-        doc.EditorOpen = True
-        form.CurrentEditor = doc.EditorControl ' as when its tab is entered
-        Return doc
-    End Function
-
-    ''' <summary>
     ''' F5 on a Monkey file: the document compiles itself through a JungleConnection with the
     ''' compiler of the folder the preferences name (stubs/monkey), and the error the compiler
     ''' reports comes back with its message, and the editor jumps to its line.
     ''' </summary>
     <Fact>
     Public Sub CompilingAFileWithAnErrorThroughItsConnectionReadsBackTheErrorAtItsLine()
-        Dim doc = OpenInEditor("bad.monkey", "Function Main()" & vbLf & "  Print ""Hi""" & vbLf & "  Prnt ""x""" & vbLf & "End" & vbLf)
+        Dim doc = OpenMonkey(StartForm(), "bad.monkey", "Function Main()" & vbLf & "  Print ""Hi""" & vbLf & "  Prnt ""x""" & vbLf & "End" & vbLf)
         Try
             Preferences.Prefs.Page("Monkey").Value("PopUpCompileErrors", True) = "False"
             doc.CompilerConfiguration = New JungleSolutionExplorer.CompilerConfiguration("C++_Tool", "Debug", "build")
@@ -62,7 +37,7 @@ Public Class StartTests
     ''' <summary>Enter after "Function Main()" closes the block with the End line below it.</summary>
     <Fact>
     Public Sub EnterAfterAFunctionLineClosesItsBlock()
-        Dim doc = OpenInEditor("block.monkey", "Function Main()" & vbLf & vbLf)
+        Dim doc = OpenMonkey(StartForm(), "block.monkey", "Function Main()" & vbLf & vbLf)
         Try
             doc.EditorControl.View1.Position = New Drawing.Point(0, 1)
             Assert.True(doc.PerformCompletionCheck("", "Function Main()"))
