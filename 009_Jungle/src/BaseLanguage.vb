@@ -789,8 +789,9 @@ SaveAgain:
     GC.SuppressFinalize(Me)
   End Sub
   ''' <summary>
-  ''' The connection leaves the list and is stopped before its tab is torn down. Afterwards the
-  ''' tab just before the removed one is selected, which is Nothing when it was the first tab.
+  ''' The connection leaves the list and is stopped before its tab is torn down. The tab just
+  ''' before the removed one is selected first (Mono's tab control, losing its selected last tab,
+  ''' keeps an index past the end), which is Nothing when it was the first tab.
   ''' </summary>
   Public Overridable Sub RemoveConnection(Connection As JungleConnection)
     Connections.Remove(Connection)
@@ -803,15 +804,15 @@ SaveAgain:
       If Page Is ConnectionPage Then Exit For
       PreviousPage = Page
     Next
+    Try
+      StartUp.Padre.DCConsole.TabControl1.SelectedPage = PreviousPage
+    Catch
+    End Try
     If ConnectionPage IsNot Nothing Then
       StartUp.Padre.DCConsole.TabControl1.TabPages.Remove(ConnectionPage)
       ConnectionPage.Controls.Clear()
       ConnectionPage.Dispose()
     End If
-    Try
-      StartUp.Padre.DCConsole.TabControl1.SelectedPage = PreviousPage
-    Catch
-    End Try
     Connection.Parent = Nothing
     Connection.CleanResources()
     Connection.Dispose()

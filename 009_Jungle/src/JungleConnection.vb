@@ -361,7 +361,7 @@ Class JungleConnection
 				If CType(Preferences.Prefs.Page("General").Value("DeleteAllTree", "true"), Boolean) Then
 					AddError("Sending Kill signal...")
                     TerminateProcessTree2(Reader.Process)
-                    If Not Reader.Process.HasExited Then
+                    If Not Reader.Process.WaitForExit(1500) Then ' a kill is not carried out at once
                         AddWarning("Connection could not be closed.")
                     Else
                         AddWarning("Connection properly closed.")
@@ -441,7 +441,23 @@ Class JungleConnection
 		' The parent's creation time is used to skip older processes whose parent ID matches only
 		' because the ID was reused. If no row is found, the current time is used.
 		Dim query2 As New ManagementObjectSearcher("Select * From Win32_Process Where ProcessID=" & parent.Id)
-		Dim processList2 As ManagementObjectCollection = query2.Get()
+		Dim processList2 As ManagementObjectCollection
+		Try
+			processList2 = query2.Get()
+		Catch ex As NotImplementedException
+			' No WMI (Mono): the kernel lists each thread's children in /proc/<id>/task/<thread>/children.
+			For Each task In IO.Directory.GetDirectories("/proc/" & parent.Id & "/task")
+				For Each id In IO.File.ReadAllText(task & "/children").Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
+					Try
+						Dim proc = Process.GetProcessById(CInt(id))
+						hash.Add(proc)
+						GenerateProcessTreeNode(proc, hash)
+					Catch exc As ArgumentException ' it has ended meanwhile
+					End Try
+				Next
+			Next
+			Return
+		End Try
 		Dim CreationTime As String = Now.ToString
 		If processList2 IsNot Nothing Then
 			For Each queryItem2 As ManagementObject In processList2

@@ -114,6 +114,7 @@ Class TXTConsole
             ' Controls(0) assumes every page other than ConsoleTab has at least one control.
             Dim jc As JungleConnection = TryCast(Me.TabControl1.SelectedPage.Controls(0), JungleConnection)
             If (jc IsNot Nothing) Then
+                jc.TxtConnection.SelectionLength = 0 ' Mono's RichTextBox, emptied with a selection, throws
                 jc.TxtConnection.Text = ""
             End If
         End If
