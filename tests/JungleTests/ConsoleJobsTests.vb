@@ -1,0 +1,94 @@
+Imports Jungle
+Imports Jungle.MonkeyLanguage
+Imports Xunit
+
+' TReader.SyncControl is shared: the main form sets it, so these run with the others that do.
+<Collection("TReader.SyncControl")>
+Public Class ConsoleJobsTests
+
+    ''' <summary>The program's main form and a Monkey document that gets its connections from the form's console.</summary>
+    Private Shared Function OpenDocument() As MonkeyLanguageDocument
+        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "consolejobs", Guid.NewGuid().ToString("N") & ".monkey")
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(file))
+        IO.File.WriteAllText(file, "Function Main()" & vbLf & "End" & vbLf)
+        Dim sdk = AppDomain.CurrentDomain.BaseDirectory
+        While Not IO.Directory.Exists(IO.Path.Combine(sdk, "stubs", "monkey", "bin"))
+            sdk = IO.Path.GetDirectoryName(sdk.TrimEnd(IO.Path.DirectorySeparatorChar))
+        End While
+        Dim handle = Global.Jungle.My.MyProject.Forms.MainForm.Handle
+        Preferences.LoadAllPreferences()
+        Preferences.Prefs.Page("Monkey").Value("MONKEYFOLDER", "") = IO.Path.Combine(sdk, "stubs", "monkey")
+        LanguagesManager.InitAndRegisterLanguages()
+        MonkeyLoader.FirstLoadAttempted = True ' as when the background load at start has ended
+        Return DirectCast(DocCollection.LoadAFile(file, True), MonkeyLanguageDocument)
+    End Function
+
+    ''' <summary>Close on the selected last connection tab leaves the tab before it selected.</summary>
+    <Fact>
+    Public Sub ClosingTheSelectedLastConnectionTabSelectsTheTabBeforeIt()
+        Dim doc = OpenDocument()
+        Try
+            Dim console = StartUp.Padre.DCConsole
+            Dim conn = doc.GetAConnection()
+            Assert.Same(conn.Parent, console.TabControl1.SelectedPage)
+            console.OpenFloating() ' on screen, its text box focused as when the user right-clicks it
+            conn.TxtConnection.Focus()
+            Application.DoEvents()
+            doc.RemoveConnection(conn) ' what its Close button does once the run is stopped
+            Application.DoEvents()
+            Assert.Same(console.ConsoleTab, console.TabControl1.SelectedPage)
+        Finally
+            StartUp.Padre.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Stop, with the default "kill the full process tree", ends the running program and the
+    ''' program it started (as the translator starts the built program).
+    ''' </summary>
+    <Fact>
+    Public Sub StopEndsTheRunningProgramAndWhatItStarted()
+        Dim doc = OpenDocument()
+        Try
+            Dim pidFile = IO.Path.Combine(IO.Path.GetTempPath(), "consolejobs", "child.pid")
+            IO.File.Delete(pidFile)
+            Dim conn = doc.GetAConnection()
+            conn.CompileAndRun("/bin/sh", "-c ""sleep 60 & echo $! > '" & pidFile & "'; wait""", "run")
+            Dim deadline = Now.AddSeconds(20)
+            While Not IO.File.Exists(pidFile) OrElse IO.File.ReadAllText(pidFile).Trim() = ""
+                Assert.True(Now < deadline)
+                Threading.Thread.Sleep(20)
+            End While
+            Dim child = "/proc/" & IO.File.ReadAllText(pidFile).Trim() ' the started program, while it runs
+            conn.ButStopExecution.PerformActivate()
+            deadline = Now.AddSeconds(5)
+            Assert.True(conn.Reader.Process.HasExited)
+            While IO.Directory.Exists(child) AndAlso Now < deadline
+                Threading.Thread.Sleep(20)
+            End While
+            Assert.False(IO.Directory.Exists(child))
+        Finally
+            StartUp.Padre.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>Clear Output on a connection with text selected empties its text.</summary>
+    <Fact>
+    Public Sub ClearOutputWithTextSelectedEmptiesTheConnection()
+        Dim doc = OpenDocument()
+        Try
+            Dim conn = doc.GetAConnection()
+            conn.AddText(String.Join(vbCr, Enumerable.Repeat("a line of output", 100))) ' more than the box shows
+            conn.FlipText()
+            StartUp.Padre.DCConsole.OpenFloating() ' on screen, its text box focused as when the user selects in it
+            conn.TxtConnection.Focus()
+            conn.TxtConnection.Select(2, 12)
+            StartUp.Padre.DCConsole.MenuButtonItem1.PerformActivate()
+            Application.DoEvents() ' the box repaints
+            Assert.Equal("", conn.TxtConnection.Text)
+        Finally
+            StartUp.Padre.Dispose()
+        End Try
+    End Sub
+
+End Class
