@@ -6,27 +6,10 @@ Imports Xunit
 <Collection("TReader.SyncControl")>
 Public Class ConsoleJobsTests
 
-    ''' <summary>The program's main form and a Monkey document that gets its connections from the form's console.</summary>
-    Private Shared Function OpenDocument() As MonkeyLanguageDocument
-        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "consolejobs", Guid.NewGuid().ToString("N") & ".monkey")
-        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(file))
-        IO.File.WriteAllText(file, "Function Main()" & vbLf & "End" & vbLf)
-        Dim sdk = AppDomain.CurrentDomain.BaseDirectory
-        While Not IO.Directory.Exists(IO.Path.Combine(sdk, "stubs", "monkey", "bin"))
-            sdk = IO.Path.GetDirectoryName(sdk.TrimEnd(IO.Path.DirectorySeparatorChar))
-        End While
-        Dim handle = Global.Jungle.My.MyProject.Forms.MainForm.Handle
-        Preferences.LoadAllPreferences()
-        Preferences.Prefs.Page("Monkey").Value("MONKEYFOLDER", "") = IO.Path.Combine(sdk, "stubs", "monkey")
-        LanguagesManager.InitAndRegisterLanguages()
-        MonkeyLoader.FirstLoadAttempted = True ' as when the background load at start has ended
-        Return DirectCast(DocCollection.LoadAFile(file, True), MonkeyLanguageDocument)
-    End Function
-
     ''' <summary>Close on the selected last connection tab leaves the tab before it selected.</summary>
     <Fact>
     Public Sub ClosingTheSelectedLastConnectionTabSelectsTheTabBeforeIt()
-        Dim doc = OpenDocument()
+        Dim doc = OpenMonkey(StartForm(), "console.monkey", "Function Main()" & vbLf & "End" & vbLf)
         Try
             Dim console = StartUp.Padre.DCConsole
             Dim conn = doc.GetAConnection()
@@ -48,7 +31,7 @@ Public Class ConsoleJobsTests
     ''' </summary>
     <Fact>
     Public Sub StopEndsTheRunningProgramAndWhatItStarted()
-        Dim doc = OpenDocument()
+        Dim doc = OpenMonkey(StartForm(), "console.monkey", "Function Main()" & vbLf & "End" & vbLf)
         Try
             Dim pidFile = IO.Path.Combine(IO.Path.GetTempPath(), "consolejobs", "child.pid")
             IO.File.Delete(pidFile)
@@ -75,7 +58,7 @@ Public Class ConsoleJobsTests
     ''' <summary>Clear Output on a connection with text selected empties its text.</summary>
     <Fact>
     Public Sub ClearOutputWithTextSelectedEmptiesTheConnection()
-        Dim doc = OpenDocument()
+        Dim doc = OpenMonkey(StartForm(), "console.monkey", "Function Main()" & vbLf & "End" & vbLf)
         Try
             Dim conn = doc.GetAConnection()
             conn.AddText(String.Join(vbCr, Enumerable.Repeat("a line of output", 100))) ' more than the box shows
