@@ -23,11 +23,7 @@ Public Class DebuggerTests
             Dim conn = doc.Connections.Single(), ended = False
             AddHandler conn.EndOutput, Sub(c) ended = True
             Dim dbg = doc.Debuggers.GetDebugger(conn)
-            Dim deadline = Now.AddSeconds(60)
-            While dbg.DebugTree.GetMainNode.Nodes.Count = 0 AndAlso Not ended AndAlso Now < deadline
-                Application.DoEvents()
-                Threading.Thread.Sleep(5)
-            End While
+            Pump(60000, Function() dbg.DebugTree.GetMainNode.Nodes.Count > 0 OrElse ended)
 
             Dim stopAt = dbg.DebugTree.GetMainNode.Nodes.Single()
             Assert.EndsWith("stop.monkey [line: 7]", stopAt.DisplayName)
@@ -35,10 +31,7 @@ Public Class DebuggerTests
             Assert.Equal(6, doc.EditorControl.View1.Position.Y)
 
             dbg.Resume()
-            While Not ended AndAlso Now < deadline
-                Application.DoEvents()
-                Threading.Thread.Sleep(5)
-            End While
+            Pump(60000, Function() ended)
             conn.FlipText()
             Assert.Contains("Sum 7", conn.TxtConnection.Lines)
         Finally

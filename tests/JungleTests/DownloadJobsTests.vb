@@ -8,37 +8,9 @@ Imports Xunit
 ''' the SDK downloads, reached through the program's proxy setting.
 ''' </summary>
 Public Class WebSites
-    Implements IDisposable
-    Public ReadOnly Port As Integer
-    Public ReadOnly Root As String
-    Private ReadOnly Server As Process
-
+    Inherits StubServer
     Public Sub New()
-        Root = AppDomain.CurrentDomain.BaseDirectory
-        While Not IO.Directory.Exists(IO.Path.Combine(Root, "stubs", "web-sites"))
-            Root = IO.Path.GetDirectoryName(Root.TrimEnd("/"c, "\"c))
-        End While
-        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        probe.Start()
-        Port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
-        probe.Stop()
-        Server = Process.Start(New ProcessStartInfo("python3", "server.py " & Port) With {
-            .WorkingDirectory = IO.Path.Combine(Root, "stubs", "web-sites"), .UseShellExecute = False,
-            .RedirectStandardOutput = True, .RedirectStandardError = True})
-        For i = 1 To 100
-            Try
-                Using c As New Net.Sockets.TcpClient("127.0.0.1", Port)
-                End Using
-                Exit For
-            Catch
-                Threading.Thread.Sleep(100)
-            End Try
-        Next
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Server.Kill()
-        Server.WaitForExit()
+        MyBase.New("web-sites", "server.py {0}")
     End Sub
 End Class
 
@@ -84,10 +56,7 @@ Public Class DownloadJobsTests
         Dim display = XOpenDisplay(IntPtr.Zero)
         XSetInputFocus(display, f.Handle, 2, IntPtr.Zero)
         XCloseDisplay(display)
-        For i = 1 To 20
-            Application.DoEvents()
-            Threading.Thread.Sleep(10)
-        Next
+        Pump(200, Function() False)
     End Sub
 
     ''' <summary>
@@ -97,11 +66,7 @@ Public Class DownloadJobsTests
     ''' </summary>
     Private Shared Function Within30s(Of T)(work As Func(Of T)) As Task(Of T)
         Dim run = Task.Run(work)
-        Dim deadline = Now.AddSeconds(30)
-        While Not run.IsCompleted AndAlso Now < deadline
-            Application.DoEvents() ' the console's output is handed to the window's thread
-            Threading.Thread.Sleep(5)
-        End While
+        Pump(30000, Function() run.IsCompleted) ' the console's output is handed to the window's thread
         Return run
     End Function
 

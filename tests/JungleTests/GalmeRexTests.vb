@@ -4,37 +4,11 @@ Imports Xunit
 
 ''' <summary>Serves stubs/module-publisher with python3's http.server on a free loopback port.</summary>
 Public Class ModulePublisher
-    Implements IDisposable
+    Inherits StubServer
     Public ReadOnly Url As String
-    Private ReadOnly Server As Process
-
     Public Sub New()
-        Dim dir = AppDomain.CurrentDomain.BaseDirectory
-        While Not IO.Directory.Exists(IO.Path.Combine(dir, "stubs", "module-publisher"))
-            dir = IO.Path.GetDirectoryName(dir.TrimEnd("/"c, "\"c))
-        End While
-        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
-        probe.Stop()
-        Server = Process.Start(New ProcessStartInfo("python3", "-m http.server --bind 127.0.0.1 " & port) With {
-            .WorkingDirectory = IO.Path.Combine(dir, "stubs", "module-publisher"), .UseShellExecute = False,
-            .RedirectStandardOutput = True, .RedirectStandardError = True})
-        Url = "http://127.0.0.1:" & port & "/"
-        For i = 1 To 100
-            Try
-                Using c As New Net.Sockets.TcpClient("127.0.0.1", port)
-                End Using
-                Exit For
-            Catch
-                Threading.Thread.Sleep(100)
-            End Try
-        Next
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Server.Kill()
-        Server.WaitForExit()
+        MyBase.New("module-publisher", "-m http.server --bind 127.0.0.1 {0}")
+        Url = "http://127.0.0.1:" & Port & "/"
     End Sub
 End Class
 

@@ -66,11 +66,7 @@ Public Class SolutionPathTests
             FileUtils.CompileFile(Doc("second.monkey"), False)
             Dim conn = Doc("main.monkey").Connections.Single(), ended = False
             AddHandler conn.EndOutput, Sub(c) ended = True
-            Dim deadline = Now.AddSeconds(60)
-            While Not ended AndAlso Now < deadline
-                Application.DoEvents()
-                Threading.Thread.Sleep(5)
-            End While
+            Pump(60000, Function() ended)
             Dim lines = form.DCConsole.ConsoleBox.Lines
             Dim said = Array.FindIndex(lines, Function(l) l.Trim() = "prebuild-out")
             Assert.InRange(said, 0, Array.IndexOf(lines, "Compiling: " & Doc("main.monkey").FileName))

@@ -20,11 +20,7 @@ Public Class StartTests
             doc.CompileAndRun()
             Dim conn = doc.Connections.Single(), ended = False
             AddHandler conn.EndOutput, Sub(c) ended = True
-            Dim deadline = Now.AddSeconds(60)
-            While Not ended AndAlso Now < deadline
-                Application.DoEvents()
-                Threading.Thread.Sleep(5)
-            End While
+            Pump(60000, Function() ended)
             conn.FlipText() ' as the console's timer does for the connection on show
 
             Assert.Contains("ATTENTION: Compilation error reported by Trans: Identifier 'Prnt' not found.", conn.TxtConnection.Lines)

@@ -46,3 +46,42 @@ Friend Module TestProgram
     End Sub
 
 End Module
+
+''' <summary>A stand-in server of stubs/ run with python3 on a free loopback port, ended when the tests using it are done.</summary>
+Public MustInherit Class StubServer
+    Implements IDisposable
+    Public ReadOnly Port As Integer
+    ''' <summary>The checkout the tests run from.</summary>
+    Public ReadOnly Root As String
+    Private ReadOnly Server As Process
+
+    ''' <param name="folder">its folder under stubs/</param>
+    ''' <param name="arguments">python3's arguments, {0} standing for the port</param>
+    Protected Sub New(folder As String, arguments As String)
+        Root = AppDomain.CurrentDomain.BaseDirectory
+        While Not IO.Directory.Exists(IO.Path.Combine(Root, "stubs", folder))
+            Root = IO.Path.GetDirectoryName(Root.TrimEnd("/"c, "\"c))
+        End While
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+        Server = Process.Start(New ProcessStartInfo("python3", String.Format(arguments, Port)) With {
+            .WorkingDirectory = IO.Path.Combine(Root, "stubs", folder), .UseShellExecute = False,
+            .RedirectStandardOutput = True, .RedirectStandardError = True})
+        For i = 1 To 100
+            Try
+                Using c As New Net.Sockets.TcpClient("127.0.0.1", Port)
+                End Using
+                Exit For
+            Catch
+                Threading.Thread.Sleep(100)
+            End Try
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Server.Kill()
+        Server.WaitForExit()
+    End Sub
+End Class
