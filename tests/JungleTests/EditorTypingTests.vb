@@ -44,6 +44,30 @@ Public Class EditorTypingTests
         End Try
     End Sub
 
+    ''' <summary>An unused Local of a solution's document reaches the Errors list's entries of its project (the cluster the solution names with '\').</summary>
+    <Fact>
+    Public Sub AnUnusedLocalOfASolutionDocumentReachesTheErrorsList()
+        If Environment.GetEnvironmentVariable("JUNGLEIDEFRAMEWORK") Is Nothing Then Environment.SetEnvironmentVariable("JUNGLEIDEFRAMEWORK", IO.Path.Combine(IO.Path.GetTempPath(), "jungletests", Guid.NewGuid().ToString("N")))
+        Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), "jungletests", Guid.NewGuid().ToString("N")) & "/"
+        IO.Directory.CreateDirectory(folder)
+        IO.File.WriteAllText(folder & "main.monkey", "Function Main:Int()" & vbLf & "  Local unused:Int" & vbLf & "  Return 0" & vbLf & "End" & vbLf)
+        IO.File.WriteAllText(folder & "demo.jungle", "<JungleSolution><Project>.\demo.jiproj</Project></JungleSolution>")
+        IO.File.WriteAllText(folder & "demo.jiproj", "<JiProj EntryPoint=""main.monkey"" Name=""demo""><Files><Document Filename=""main.monkey"" Open=""true"" /></Files>" &
+            "<CompilerConfig Configuration=""debug"" BuildMode=""build"" Target=""C++_Tool"" /></JiProj>")
+        Dim form = StartForm()
+        Try
+            form.LoadSolution(folder & "demo.jungle")
+            form.FinishedLoadingJungleIde = True ' as when the start has ended
+            DocCollection.Files.Single(Function(d) d.FileName = folder & "main.monkey").EditorControl.DoInternal() ' as after a line change
+            Dim found = Function() If(form.DCBackgroundCompiler.GetClusterByName(form.DCSolutionExplorer.ListMainFiles.Single().TrimEnd("\"c))?.AnaliticsList.Any(Function(d) d.isWarning AndAlso d.Description.Contains("""unused""")), False)
+            Pump(10000, found)
+            Assert.True(found())
+        Finally
+            form.CloseSolution()
+            form.Dispose()
+        End Try
+    End Sub
+
     ''' <summary>Two Monkey files opened together: a layout of their headers leaves the class/member bars as they are.</summary>
     <Fact>
     Public Sub TwoMonkeyFilesOpenedTogetherKeepTheirHeadersSettled()

@@ -348,7 +348,8 @@ Partial Class MonkeyLanguageDocument
         ' The flag is set even when no compilation cluster is found for the main file. In that
         ' case the errors are not forwarded.
         NewAnaliticsErrors = True
-        Dim HostFile As String = MainCompilationFile.FileName
+        ' A project's cluster is named by its main file as the solution spells it (with '\'), not as the document does.
+        Dim HostFile As String = If(IsStandAlone, FileName, StartUp.Padre.DCSolutionExplorer.Solution.GetMainFileFromFileName(FileName))
         Dim Host As MonkeyCompilationCluster = StartUp.Padre.DCBackgroundCompiler.GetClusterByName(HostFile)
         If Host Is Nothing Then Exit Sub
         Host.NotifyAnaliticsErrors(sender, snap)
