@@ -31,13 +31,7 @@ Public Class DocumentJobsTests
             Dim doc = OpenMonkey(form, "doc.monkey", "Strict" & vbLf)
             doc.TextSource.Text = "Strict" & vbLf & "Global a:Int" & vbLf
             doc.TextSource.Modified = True
-            Dim T As New Timer With {.Interval = 50} ' the user answers Cancel on the save prompt
-            AddHandler T.Tick, Sub()
-                                   For Each F As Form In Application.OpenForms
-                                       If F.Modal And Not F.InvokeRequired Then T.Stop() : F.DialogResult = DialogResult.Cancel : Exit For
-                                   Next
-                               End Sub
-            T.Start()
+            AnswerModals(DialogResult.Cancel, True) ' the user answers Cancel on the save prompt
             form.MnuCloseDoc.PerformActivate()
             Assert.True(doc.EditorOpen)
             Assert.Contains(doc, DocCollection.Files)

@@ -59,17 +59,6 @@ Public Class SolutionExplorerTests
         Assert.Equal("game.monkey", Changed)
     End Sub
 
-    ' Confirms the next message box of this thread, as the user would.
-    Private Shared Sub ConfirmNextMessage()
-        Dim T As New Timer With {.Interval = 50}
-        AddHandler T.Tick, Sub()
-                               For Each F As Form In Application.OpenForms
-                                   If F.Modal And Not F.InvokeRequired Then T.Stop() : F.DialogResult = DialogResult.OK : Exit For
-                               Next
-                           End Sub
-        T.Start()
-    End Sub
-
     <Fact>
     Public Sub FileIsAddedRenamedExcludedAndDeletedWithTheDisk()
         Dim Folder = NewFolder()
@@ -95,7 +84,7 @@ Public Class SolutionExplorerTests
 
         Ex.SolutionTree.SelectedNode = Ex.SolutionTree.Nodes(0)
         Ex.CreateNewFile("")
-        ConfirmNextMessage()
+        AnswerModals(DialogResult.OK, True)
         Ex.ExcludeFile(Ex.SolutionTree.SelectedNode, True)
         Assert.False(File.Exists(Folder & "Game\newfile.cxs"))
         Assert.Equal(1, Ex.SolutionTree.Nodes(0).Nodes.Count)

@@ -38,18 +38,6 @@ Public Class SolutionPathTests
         Return DocCollection.Files.Single(Function(d) Path.GetFileName(d.FileName) = name)
     End Function
 
-    ' Answers the message boxes the program shows when a job fails, so the test goes on to fail.
-    Private Shared Function AnswerMessages() As Timer
-        Dim T As New Timer With {.Interval = 200}
-        AddHandler T.Tick, Sub()
-                               For Each F As Form In Application.OpenForms
-                                   If F.Modal And Not F.InvokeRequired Then F.DialogResult = DialogResult.OK : Exit For
-                               Next
-                           End Sub
-        T.Start()
-        Return T
-    End Function
-
     Private Shared Sub Close(form As MainForm)
         form.CloseSolution()
         form.Dispose()
@@ -61,7 +49,7 @@ Public Class SolutionPathTests
     ''' </summary>
     <Fact>
     Public Sub CompilingTheCurrentProjectRunsItsPreBuildCommandThenItsMainFile()
-        Dim form = LoadDemoSolution(), answers = AnswerMessages()
+        Dim form = LoadDemoSolution(), answers = AnswerModals(DialogResult.OK)
         Try
             FileUtils.CompileFile(Doc("second.monkey"), False)
             Dim conn = Doc("main.monkey").Connections.Single(), ended = False
@@ -107,7 +95,7 @@ Public Class SolutionPathTests
     ''' <summary>A project file double-clicked in the Solution Explorer opens in the editor.</summary>
     <Fact>
     Public Sub AProjectFileDoubleClickedInTheExplorerOpensInTheEditor()
-        Dim form = LoadDemoSolution(), answers = AnswerMessages()
+        Dim form = LoadDemoSolution(), answers = AnswerModals(DialogResult.OK)
         Try
             Dim node = form.DCSolutionExplorer.SolutionTree.Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "second.monkey")
             form.DCSolutionExplorer.NodeDoubleClick(node)

@@ -36,6 +36,22 @@ Friend Module TestProgram
         Return doc
     End Function
 
+    ''' <summary>Answers the modal forms of this thread (message boxes, prompts) as the user would: the next one only when once, else each until disposed.</summary>
+    Function AnswerModals(answer As DialogResult, Optional once As Boolean = False) As Timer
+        Dim T As New Timer With {.Interval = 50}
+        AddHandler T.Tick, Sub()
+                               For Each F As Form In Application.OpenForms
+                                   If F.Modal And Not F.InvokeRequired Then
+                                       If once Then T.Stop()
+                                       F.DialogResult = answer
+                                       Exit For
+                                   End If
+                               Next
+                           End Sub
+        T.Start()
+        Return T
+    End Function
+
     ''' <summary>Runs the window's messages until done or the time is up, as the program's loop does.</summary>
     Sub Pump(milliseconds As Integer, done As Func(Of Boolean))
         Dim deadline = Now.AddMilliseconds(milliseconds)
