@@ -109,6 +109,7 @@ Class TXTConsole
 
     Private Sub MenuButtonItem1_Activate(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuButtonItem1.Activate
         If Me.TabControl1.SelectedPage Is Me.ConsoleTab Then
+            Me.ConsoleBox.SelectionLength = 0 ' Mono's TextBox, emptied with a selection, throws on losing focus
             Me.ConsoleBox.Text = ""
         ElseIf Me.TabControl1.SelectedPage IsNot Nothing Then
             ' Controls(0) assumes every page other than ConsoleTab has at least one control.

@@ -26,12 +26,15 @@ INSTALLER = os.path.join(HERE, "installer", "bin", "Installer.exe")
 
 
 def zip_folder(folder, top):
-    """The files under folder, each under top/ in the archive. A zip holds no links: a link to a
-    folder (stubs/monkey's Bin, for the program's Bin\\ paths) is archived as that folder again."""
+    """The files under folder, each under top/ in the archive. A zip holds no links, and under
+    MONO_IOMAP two folders named alike but for case unpack into one: a folder with a link to it
+    beside it (stubs/monkey's bin and Bin) is archived once, under the link's name (Bin, as the
+    program's translator paths name it); the SDK's tools link the other name when they first run."""
     data = io.BytesIO()
     with zipfile.ZipFile(data, "w", zipfile.ZIP_DEFLATED) as archive:
         for root, dirs, files in os.walk(folder, followlinks=True):
-            dirs[:] = [d for d in dirs if d not in ("obj",)]
+            linked = {os.path.realpath(os.path.join(root, d)) for d in dirs if os.path.islink(os.path.join(root, d))}
+            dirs[:] = [d for d in dirs if d not in ("obj",) and (os.path.islink(os.path.join(root, d)) or os.path.realpath(os.path.join(root, d)) not in linked)]
             for name in files:
                 path = os.path.join(root, name)
                 archive.write(path, top + "/" + os.path.relpath(path, folder).replace(os.sep, "/"))

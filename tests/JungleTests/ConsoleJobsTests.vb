@@ -33,8 +33,7 @@ Public Class ConsoleJobsTests
     Public Sub StopEndsTheRunningProgramAndWhatItStarted()
         Dim doc = OpenMonkey(StartForm(), "console.monkey", "Function Main()" & vbLf & "End" & vbLf)
         Try
-            Dim pidFile = IO.Path.Combine(IO.Path.GetTempPath(), "consolejobs", "child.pid")
-            IO.File.Delete(pidFile)
+            Dim pidFile = IO.Path.Combine(IO.Path.GetDirectoryName(doc.FileName), "child.pid") ' beside the document, in its own folder
             Dim conn = doc.GetAConnection()
             conn.CompileAndRun("/bin/sh", "-c ""sleep 60 & echo $! > '" & pidFile & "'; wait""", "run")
             Dim deadline = Now.AddSeconds(20)
@@ -55,7 +54,7 @@ Public Class ConsoleJobsTests
         End Try
     End Sub
 
-    ''' <summary>Clear Output on a connection with text selected empties its text.</summary>
+    ''' <summary>Clear Output with text selected empties the connection's text, and the console tab's, which then loses the focus.</summary>
     <Fact>
     Public Sub ClearOutputWithTextSelectedEmptiesTheConnection()
         Dim doc = OpenMonkey(StartForm(), "console.monkey", "Function Main()" & vbLf & "End" & vbLf)
@@ -69,6 +68,15 @@ Public Class ConsoleJobsTests
             StartUp.Padre.DCConsole.MenuButtonItem1.PerformActivate()
             Application.DoEvents() ' the box repaints
             Assert.Equal("", conn.TxtConnection.Text)
+            Dim console = StartUp.Padre.DCConsole
+            console.TabControl1.SelectedPage = console.ConsoleTab
+            console.ConsoleBox.AppendText(String.Join(vbCrLf, Enumerable.Repeat("a line of output", 100)))
+            console.ConsoleBox.Focus()
+            console.ConsoleBox.Select(2, 200) ' over several lines
+            console.MenuButtonItem1.PerformActivate()
+            console.TabControl1.SelectedPage = conn.Parent ' the box loses the focus
+            Application.DoEvents()
+            Assert.Equal("", console.ConsoleBox.Text)
         Finally
             StartUp.Padre.Dispose()
         End Try

@@ -44,9 +44,14 @@ static class Tools
     static readonly string Exe = typeof(Tools).Assembly.Location.Replace('\\', Path.DirectorySeparatorChar);
     static readonly string Root = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(Exe), ".."));
 
+    [System.Runtime.InteropServices.DllImport("libc")] static extern int symlink(string target, string link);
+
     static int Main(string[] args)
     {
         Console.Out.NewLine = "\r\n"; // lines end as the Windows tools end them: the IDE splits output at CR
+        // The IDE names the tools' folder both Bin and bin; an SDK unpacked from a zip (the served demo) has one: link the other.
+        string dir = Path.GetFileName(Path.GetDirectoryName(Exe)), other = Path.Combine(Root, dir == "Bin" ? "bin" : "Bin");
+        if (dir.Equals("bin", StringComparison.OrdinalIgnoreCase) && !Directory.Exists(other)) symlink(dir, other);
         string name = Path.GetFileNameWithoutExtension(Exe).ToLowerInvariant();
         if (name.StartsWith("makedocs")) return MakeDocs();
         bool check = name.StartsWith("junglembc") || args.Contains("-check");
