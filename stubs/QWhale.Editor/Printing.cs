@@ -51,8 +51,10 @@ namespace QWhale.Editor
 			if (r != DialogResult.OK) PrintOptionsDialog.Options = keep;
 			return r;
 		}
-		public DialogResult ExecutePrintPreviewDialog() => PrintPreviewDialog.ShowDialog();
-		public DialogResult ExecutePrintDialog() => PrintDialog.ShowDialog();
+		// Mono's preview and print dialogs leave their print controller on the document (the preview's, or the one before
+		// wrapped in a status dialog), which would decide the next preview or print: each starts from the printer's.
+		public DialogResult ExecutePrintPreviewDialog() { PrintDocument.PrintController = new StandardPrintController(); return PrintPreviewDialog.ShowDialog(); }
+		public DialogResult ExecutePrintDialog() { PrintDocument.PrintController = new StandardPrintController(); return PrintDialog.ShowDialog(); }
 		public void Print() => PrintDocument.Print();
 
 		/// <summary>Prints as many lines as fit the page, coloured by the lexer when asked, with numbers and a page footer.</summary>

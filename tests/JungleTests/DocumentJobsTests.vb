@@ -63,4 +63,38 @@ Public Class DocumentJobsTests
         End Try
     End Sub
 
+    ''' <summary>File > Print > Print preview, Print document, Print preview (with the README's PDF printer): each preview
+    ''' lays the page out for the preview and the print sends it to the printer, a PDF, whatever came before.</summary>
+    <Fact>
+    Public Sub PreviewAndPrintEachDoTheirJobInAnyOrder()
+        Dim form = StartForm()
+        Dim T As New Timer With {.Interval = 50}
+        Try
+            Dim printing = OpenMonkey(form, "print.monkey", "Function Main:Int()" & vbLf & "    Return 0" & vbLf & "End" & vbLf).EditorControl.Codigo2.Printing
+            Dim pages As New List(Of Boolean), seen = 0, ticks = 0 ' each page laid out: for the preview (True) or the printer
+            AddHandler printing.PrintDocument.PrintPage, Sub(s, e) pages.Add(printing.PrintDocument.PrintController.IsPreview)
+            AddHandler T.Tick, Sub()
+                                   Dim F = Application.OpenForms.OfType(Of Form).LastOrDefault(Function(x) x.Modal) ' the topmost
+                                   If TypeOf F Is PrintPreviewDialog Then
+                                       ticks += 1
+                                       If pages.Count > seen OrElse ticks > 100 Then F.Close() : ticks = 0 ' once it has its page (none in 5 s: no printer)
+                                   ElseIf F IsNot Nothing Then
+                                       F.AcceptButton.PerformClick() ' OK on the print dialog (or a message)
+                                   End If
+                               End Sub
+            T.Start()
+            Dim pdfs = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF") ' where the PDF printer puts its jobs
+            Dim before = If(IO.Directory.Exists(pdfs), IO.Directory.GetFiles(pdfs).Length, 0)
+            form.MnuPrintPreview.PerformActivate() : seen = pages.Count
+            form.MnuPrintDocument.PerformActivate() : seen = pages.Count
+            form.MnuPrintPreview.PerformActivate()
+            Assert.Equal({True, False, True}, pages)
+            Pump(30000, Function() IO.Directory.Exists(pdfs) AndAlso IO.Directory.GetFiles(pdfs).Length > before)
+            Assert.Equal(before + 1, IO.Directory.GetFiles(pdfs).Length)
+        Finally
+            T.Dispose()
+            form.Dispose()
+        End Try
+    End Sub
+
 End Class
