@@ -54,12 +54,13 @@ Public Class BatchRunner
         Dim cancel As Boolean = False
         ' Sets the stop flag when a command flagged with Check_Errorlevel ends with a nonzero exit
         ' code.
-        AddHandler BatchEnded,
+        Dim onEnded As BatchEndedEventHandler =
             Sub(sender As BatchRunner, e As BatchExectionEnded)
                 If e.ErrorLevel <> 0 And e.command.Check_Errorlevel Then
                     cancel = True
                 End If
             End Sub
+        AddHandler BatchEnded, onEnded
         For Each command As JiProj.JIProBatch In lista
             If command.Enabled Then
                 Dim reader = RunACommand(command)
@@ -71,9 +72,13 @@ Public Class BatchRunner
                 End If
                 ' Checked only after the wait; a stop skips the remaining commands and
                 ' ListProcessed.
-                If cancel Then Return
+                If cancel Then
+                    RemoveHandler BatchEnded, onEnded
+                    Return
+                End If
             End If
         Next
+        RemoveHandler BatchEnded, onEnded
         TReader.SyncControl.Invoke(Sub()
                                        RaiseEvent ListProcessed(Me, New EventArgs)
                                    End Sub)
@@ -170,7 +175,7 @@ Public Class BatchRunner
         ' Reported as ErrorLevel and compared with zero for Check_Errorlevel.
         args.ErrorLevel = sender.Process.ExitCode
         TReader.SyncControl.Invoke(Sub() RaiseEvent BatchEnded(Me, args))
-        RemoveHandler sender.EndDebug, AddressOf ReadEnded
+        RemoveHandler sender.EndStandardOutput, AddressOf ReadEnded
         RemoveHandler sender.NewOutputData, AddressOf NewOutputHandler
         RemoveHandler sender.NewErrorByte, AddressOf NewErrorHandler
     End Sub
