@@ -519,7 +519,7 @@ Public Class Explorer
                 Exit Sub
             End If
             If MsgBox("In order to remove this project from the solution, the solution will be saved and reloaded. Do you want to continue?", MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then
-                Dim projfilename As String = Solution.GetNodeLocationInDisk(node)
+                Dim projfilename As String = Solution.GetNodeLocationInDisk(node) & node.Text & ".jiproj"
                 If projfilename.EndsWith("\") Then
                     projfilename = Strings.Left(projfilename, Len(projfilename) - 1)
                 End If
@@ -669,7 +669,15 @@ Public Class Explorer
             FStream.Close()
         End If
 
-        AddFileToNode(CurNode, DiskLocation & NewFilename & Solution.DefaultFileExtension, True).BeginEdit()
+        Dim NewFileNode As TreeNode = AddFileToNode(CurNode, DiskLocation & NewFilename & Solution.DefaultFileExtension, True)
+        If NewFileNode Is Nothing Then
+            Try
+                Kill(DiskLocation & NewFilename & Solution.DefaultFileExtension)
+            Catch
+            End Try
+            Exit Sub
+        End If
+        NewFileNode.BeginEdit()
         Solution.Modified = True
     End Sub
 
@@ -846,12 +854,14 @@ Public Class Explorer
         Else
             If MsgBox("Are you sure you want to delete the file " & Filename & " from disk? This can't be undone", MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical Or MsgBoxStyle.Question) = MsgBoxResult.Ok Then
                 ' Raised before deletion, so handlers still find the file on disk. A failed Kill
-                ' is ignored, and the node is removed anyway.
+                ' of a file still on disk is reported, and the node is kept.
                 RaiseEvent RequestBeforeDeleteFile(Filename)
                 Try
                     Kill(Filename)
-                Catch ex As Exception
-
+                Catch ex As Exception When IO.File.Exists(Filename)
+                    IOUtils.Msg("The file could not be deleted." & Chr(13) & ex.Message)
+                    Exit Sub
+                Catch
                 End Try
                 node.Remove()
             End If
