@@ -49,7 +49,7 @@ Public Class ProjectManagement
 
     Public Delegate Sub wathcer_changed_delegate(ByVal sender As Object, ByVal e As FileSystemEventArgs)
 
-    Private Sub watcher_Changed(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs) Handles watcher.Changed
+    Private Sub watcher_Changed(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs) Handles watcher.Changed, watcher.Created
         ' Only Changed and Created kinds are forwarded.
         If e.ChangeType = IO.WatcherChangeTypes.Changed Or e.ChangeType = IO.WatcherChangeTypes.Created Then
             ' Watcher events arrive on a worker thread. Invoke re-enters this sub on the
