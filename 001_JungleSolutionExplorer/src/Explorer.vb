@@ -494,7 +494,7 @@ Public Class Explorer
                     Exit Sub
                 End If
             Next
-            Solution.AppendProject(ProjectFile)
+            If Solution.AppendProject(ProjectFile) = "" Then Exit Sub
             ' ProjectsList must already be an array, because UBound of Nothing throws.
             ReDim Preserve ProjectsList(UBound(ProjectsList) + 1)
             ProjectsList(UBound(ProjectsList)) = ProjectFile

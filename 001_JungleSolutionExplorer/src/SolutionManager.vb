@@ -126,10 +126,9 @@ Public Class SolutionManager
         If fs IsNot Nothing Then
             Serializator.Serialize(fs, sln)
             fs.Close()
-
+            Modified = False
+            RaiseEvent SolutionSaved()
         End If
-        Modified = False
-        RaiseEvent SolutionSaved()
     End Sub
 
     Public Event LoadSolutionStarts()
@@ -237,6 +236,10 @@ Public Class SolutionManager
             Catch
             End Try
             fs.Close()
+            If Proj Is Nothing Then
+                IOUtils.Msg("Error loading the project " & ProjectFileName)
+                Return ""
+            End If
             If File.Exists(ProjectFileName & ".JIPO") Then
                 fs = Persistence.SecureFileStream(ProjectFileName & ".JIPO", FileMode.Open, FileAccess.Read)
                 Try
@@ -433,10 +436,8 @@ Public Class SolutionManager
         If fs IsNot Nothing Then
             Serializator.Serialize(fs, Project)
             fs.Close()
-
-
+            RaiseEvent ProjectSaved(FileName)
         End If
-        RaiseEvent ProjectSaved(FileName)
     End Sub
 
     Sub GenerateProjectNode(ByVal Project As JiProj)
@@ -491,7 +492,7 @@ Public Class SolutionManager
             Dim tfn As String = Project.OriginalDiskLocation 'which isn't abosolutely correct.             
             If tfn.EndsWith("\") Then tfn &= NewFile.Filename Else tfn &= "\" & NewFile.Filename
             tfn = UltraStrings.ProcessFileModifiers(tfn)
-            If Not hs.ContainsKey(NewFile.Filename) Then
+            If Not hs.ContainsKey(tfn) Then
                 hs.Add(tfn, NewFile)
             End If
         Next
@@ -586,7 +587,13 @@ Public Class SolutionManager
         ReDim Preserve MyExplorer.ProjectsList(UBound(MyExplorer.ProjectsList) + 1)
         MyExplorer.ProjectsList(UBound(MyExplorer.ProjectsList)) = GetNodeLocationInDisk(nd) & nd.Text & ".jiproj"
         RaiseEvent RefreshCompiler()
-        RaiseEvent NewCompilationCluster(Project.MainFile)
+        For Each n As TreeNode In GenerateProjectNodesList(nd)
+            If n.SelectedImageIndex = 3 Then
+                Dim nc As String = GetNodeLocationInDisk(n)
+                If nc.EndsWith("\") Then nc = Microsoft.VisualBasic.Left(nc, Len(nc) - 1)
+                RaiseEvent NewCompilationCluster(nc)
+            End If
+        Next
         Modified = True
     End Sub
 
