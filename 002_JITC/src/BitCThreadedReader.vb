@@ -38,6 +38,9 @@ Friend NotInheritable Class BitCThreadedReader
                 If Not (components Is Nothing) Then
                     components.Dispose()
                 End If
+                If Process IsNot Nothing Then
+                    Process.Dispose()
+                End If
             End If
         Finally
             MyBase.Dispose(disposing)
@@ -70,10 +73,13 @@ Friend NotInheritable Class BitCThreadedReader
 
 #Region "Lectura redirigida"
     ''' <summary>
-    ''' UseShellExecute must be False for redirection to work. Each call replaces Process, so the
-    ''' previous session's object is no longer referenced here.
+    ''' UseShellExecute must be False for redirection to work. Each call disposes the previous
+    ''' session's Process object and replaces it.
     ''' </summary>
     Public Sub EmpezarLectura(ByVal ExeName As String, ByVal WorkingDir As String, ByVal args As String, Optional ByVal highPriority As Boolean = False)
+        If Process IsNot Nothing Then
+            Process.Dispose()
+        End If
         Process = New Process
 
         Process.StartInfo.UseShellExecute = False
@@ -138,7 +144,6 @@ Friend NotInheritable Class BitCThreadedReader
         Dim tries As Integer = 0
         Do
             Dim hasExited As Boolean
-            tries = 0
             Try
                 hasExited = Process.HasExited
             Catch ex As Exception
@@ -244,6 +249,7 @@ Friend NotInheritable Class BitCThreadedReader
                 Try
                     B = Process.StandardError.BaseStream.EndRead(Ar)
                 Catch
+                    B = 0
                 End Try
                 ' Unlike the output reader, NUL bytes pass through Chr unchanged here.
                 For h = 0 To B - 1

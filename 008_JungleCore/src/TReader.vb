@@ -303,6 +303,7 @@ Public NotInheritable Class TReader
                 Try
                     ByteI = Process.StandardError.BaseStream.EndRead(res)
                 Catch
+                    ByteI = 0
                 End Try
 
                 'Nuestro bucle de recorrido de cada byte leido
