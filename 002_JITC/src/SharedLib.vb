@@ -37,11 +37,7 @@ Module SharedLib
         If papa Is Nothing And Padre IsNot Nothing Then
             Dueño = Padre
         End If
-        Dim s As System.Windows.Forms.Form = Nothing
-        If Padre IsNot Nothing Then
-            s = Padre
-        End If
-        ' Owned by Padre when it is set, so the box is modal to that form.
-        MessageBox.Show(s, Message, Header, MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, 0)
+        ' Owned by papa, or by Padre when papa is not given, so the box is modal to that form.
+        MessageBox.Show(Dueño, Message, Header, MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, 0)
     End Sub
 End Module
