@@ -49,6 +49,7 @@ Public Class ImagePreview
                 End If
                 _ImageBitmap = New Bitmap(_Image)
             Else
+                If _ImageBitmap IsNot Nothing Then _ImageBitmap.Dispose()
                 _ImageBitmap = Nothing
             End If
         End Set
@@ -379,8 +380,8 @@ Public Class ImagePreview
 
     Public Function ScreenToImage(ByVal Pos As Point) As Point
         Dim C As Point = GetZeroLocation()
-        Dim PX As Integer = (Pos.X - C.X) / Zoom.X
-        Dim PY As Integer = (Pos.Y - C.Y) / Zoom.Y
+        Dim PX As Integer = Math.Floor((Pos.X - C.X) / Zoom.X)
+        Dim PY As Integer = Math.Floor((Pos.Y - C.Y) / Zoom.Y)
         Return New Point(PX, PY)
     End Function
 
@@ -392,7 +393,7 @@ Public Class ImagePreview
     End Function
 
     Public Function GetPixel(ByVal Pos As Point) As Color
-        If Pos.X < 0 Or Pos.Y < 0 Then
+        If _Image Is Nothing OrElse Pos.X < 0 Or Pos.Y < 0 Then
             Return Color.Transparent
         ElseIf Pos.X >= _Image.Width Or Pos.Y >= _Image.Height Then
             Return Color.Transparent
@@ -451,9 +452,12 @@ Public Class ImagePreview
 
     Public Sub LoadFile(ByVal path As String)
         Filename = path
-        Dim F As New IO.FileStream(path, IO.FileMode.Open)
-        Image = Image.FromStream(F)
-        F.Close()
+        Using F As New IO.FileStream(path, IO.FileMode.Open, IO.FileAccess.Read)
+            Using Img As Image = Image.FromStream(F)
+                Image = New Bitmap(Img)
+            End Using
+            F.Close()
+        End Using
     End Sub
 
     Private Sub ImagePreview_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.LostFocus
