@@ -154,10 +154,12 @@ Public Class CKProgressBar
             Dim GradientEndColor = NewColor(BackColor, 0, -40, -40, -40)
             ' The darker colour is at the top and the lighter one at the bottom, giving the track
             ' a sunken look. An alpha offset of 0 keeps the original transparency.
+            BackBrush.Dispose()
             BackBrush = New LinearGradientBrush(New Point(0, 0), New Point(0, Height), GradientEndColor, GradientStartColor)
             GradientStartColor = NewColor(ProgressbarColor, 0, 40, 40, 40)
             GradientEndColor = NewColor(ProgressbarColor, 0, -20, -20, -20)
             ' The bar reverses the shading, lighter on top, so it looks raised.
+            ProgressBarBrush.Dispose()
             ProgressBarBrush = New LinearGradientBrush(New Point(0, 0), New Point(0, Height), GradientStartColor, GradientEndColor)
         End If
 
@@ -232,6 +234,7 @@ Public Class CKProgressBar
 
         'Mostrando la cadena de caracteres del porcentaje
         e.Graphics.DrawString(Text, Font, fontBrush, New Rectangle(1, 1, Width - 2, Height - 2), stringFormat)
+        stringFormat.Dispose()
 
         'DESECHAR LOS BRUSH USADOS
         BackBrush.Dispose()
