@@ -255,6 +255,7 @@ Public Class SuperTreeViewer
                     Dim _Graps As Graphics = Target.CreateGraphics
                     ' 96 DPI is 100% scaling; 144 DPI gives 1.5.
                     DPIScaling = _Graps.DpiX / 96
+                    _Graps.Dispose()
                 Catch ex As Exception
 
                 End Try
@@ -270,7 +271,7 @@ Public Class SuperTreeViewer
             Try
                 If graphics IsNot Nothing Then
 
-                    If Target._MainNode.HasVisibleChildren = False Then
+                    If Target.GetMainNode.HasVisibleChildren = False Then
 
                         Dim TextBrush As New SolidBrush(Target.ForeColor)
                         Dim AdderWidth = 0
@@ -490,6 +491,7 @@ Public Class SuperTreeViewer
         ''' Otherwise the node in question is returned.
         ''' </returns>
         Friend Function HitTest(ByVal PX As Integer, ByVal PY As Integer) As HitTestResult
+            Indent = 5
             PosX = Target.XOrigin
             PosY = Target.YOrigin
             For Each Node In Target.GetMainNode.Nodes
