@@ -55,13 +55,13 @@ Public Module IOUtils
                 DirectCast(o, DockControl).FloatingLocation = New Point(My.Computer.Screen.Bounds.Width - 100, o.FloatingLocation.Y)
             End If
             If o.FloatingLocation.X + o.FloatingSize.Width < My.Computer.Screen.Bounds.X + 20 Then
-                DirectCast(o, DockControl).FloatingLocation = New Point(CInt(My.Computer.Screen.Bounds.X - DirectCast(o, Control).Width + DirectCast(o, Control).Width / 2), DirectCast(o, Control).Location.Y)
+                DirectCast(o, DockControl).FloatingLocation = New Point(CInt(My.Computer.Screen.Bounds.X - o.FloatingSize.Width + o.FloatingSize.Width / 2), o.FloatingLocation.Y)
             End If
             If o.FloatingLocation.Y > My.Computer.Screen.Bounds.Y + My.Computer.Screen.Bounds.Height - 20 Then
                 DirectCast(o, DockControl).FloatingLocation = New Point(o.FloatingLocation.X, My.Computer.Screen.Bounds.Height - 100)
             End If
             If o.FloatingLocation.Y + o.FloatingSize.Height < My.Computer.Screen.Bounds.Y + 20 Then
-                DirectCast(o, DockControl).FloatingLocation = New Point(DirectCast(o, Control).Location.X, CInt(My.Computer.Screen.Bounds.Y - DirectCast(o, Control).Height + DirectCast(o, Control).Height / 2))
+                DirectCast(o, DockControl).FloatingLocation = New Point(o.FloatingLocation.X, CInt(My.Computer.Screen.Bounds.Y - o.FloatingSize.Height + o.FloatingSize.Height / 2))
             End If
         End If
     End Sub
