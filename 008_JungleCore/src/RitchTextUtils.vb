@@ -61,7 +61,11 @@ Public Module RitchTextUtils
             End If
 
             If RitchTextboxControl.Lines.GetUpperBound(0) > 20 Then
-                RitchTextboxControl.Rtf.Remove(0, CInt(RitchTextboxControl.Rtf.Length / 2))
+                Dim removeLength As Integer = .GetFirstCharIndexFromLine(.Lines.Length \ 2)
+                Dim caretIndex As Integer = .SelectionStart
+                .Select(0, removeLength)
+                .SelectedText = ""
+                .Select(Math.Max(0, caretIndex - removeLength), 0)
 
             End If
 
