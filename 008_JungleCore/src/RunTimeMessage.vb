@@ -57,7 +57,15 @@ Public Class RunTimeMessage
             rt.Image.Image = image
         End If
         ' Blocks until the timer sees the task end and closes the dialog.
-        rt.ShowDialog()
+        Try
+            rt.ShowDialog()
+        Finally
+            rt.ModalTimerChecker.Stop()
+            rt.Dispose()
+        End Try
+        If rt.waitTask.IsFaulted Then
+            Throw rt.waitTask.Exception
+        End If
     End Sub
 
     Private Sub ModalTimerChecker_Tick(sender As System.Object, e As System.EventArgs) Handles ModalTimerChecker.Tick
