@@ -193,7 +193,7 @@ Public Module UltraStrings
 
         If CountOnly Then
             Lista2.Add("")
-            Return New String(Lista2.Count) {}
+            Return New String(Lista2.Count - 1) {}
         Else
             Lista2.Add(SB.ToString)
             Return Lista2.ToArray
