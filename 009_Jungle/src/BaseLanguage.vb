@@ -416,12 +416,12 @@ Friend MustInherit Class BaseLanguage
   Friend Sub SaveMe(Optional ByVal file As [String] = "")
     If file = "" Then file = FileName
     Dim FI As FileStream = Nothing
+SaveAgain:
     FI = JungleCore.Persistence.SecureFileStream(file, FileMode.Create, FileAccess.Write, FileShare.Read)
     If FI Is Nothing Then
       WriteInConsole("Could not save the document " & file, True)
       Return
     End If
-SaveAgain:
     Try
       Dim SW As New StreamWriter(FI, GetSaveEncoding(TextSource))
       SW.Write(TextSource.Text)
@@ -439,11 +439,20 @@ SaveAgain:
         CheckTimeStamp()
         WriteInConsole("Document " & FileName & " saved to disk", True)
       End If
+      If IsStandAlone Then DocCollection.RecentDocuments.AddItem(FileName)
       Return
     Catch
       If JungleCore.IOUtils.AskBox("There was an error saving the file " & file & vbCr & "The error was described as " & Err.Description & vbCr & "Retry saving?") = DialogResult.Yes Then
+        Try
+          FI.Dispose()
+        Catch
+        End Try
         GoTo SaveAgain
       Else
+        Try
+          FI.Dispose()
+        Catch
+        End Try
         Err.Clear()
       End If
     End Try
