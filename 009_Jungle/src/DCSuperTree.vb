@@ -392,14 +392,16 @@ Friend Class DCSuperTree
                     ' tab, so the jump lands on the declaration text. For example, "\t\tClass Foo"
                     ' gives i = 2. The loop stops at the last character, so an all-blank line ends
                     ' with i = Length - 1.
-                    LineText = doc.TextSource.Lines(LineNo - 1)
-                    Dim crChar As Char = LineText(i)
-                    Do While i < LineText.Length - 1 AndAlso (crChar = " "c OrElse crChar = vbTab)
-                        i += 1
-                        crChar = LineText(i)
-                    Loop
+                    If LineNo >= 1 AndAlso LineNo <= doc.TextSource.Lines.Count Then
+                        LineText = doc.TextSource.Lines(LineNo - 1)
+                        Dim crChar As Char = If(LineText.Length > 0, LineText(i), " "c)
+                        Do While i < LineText.Length - 1 AndAlso (crChar = " "c OrElse crChar = vbTab)
+                            i += 1
+                            crChar = LineText(i)
+                        Loop
 
-                    StartUp.Padre.Jumps.JumpTo(doc.FileName, New Point(i, LineNo - 1), JumpManager.JumpPosition.Centered, True)
+                        StartUp.Padre.Jumps.JumpTo(doc.FileName, New Point(i, LineNo - 1), JumpManager.JumpPosition.Centered, True)
+                    End If
                     ' A failure refreshing the language combos is ignored, so the jump still
                     ' stands.
                     Try
