@@ -239,14 +239,15 @@ Public Class FindReplacePanel
         Dim Range As IRange
         ' An empty history shows a message and keeps the current search state.
         If IsNext = False Then
-            If SearchCue.Count = 0 Then
+            If SearchCue.Count <= 1 Then
                 IOUtils.Msg("No previous text to find.")
                 Try
                     Padre.DCFindAndReplace.Activate()
                 Catch : End Try
                 Return
             Else
-                With SearchCue.Pop
+                SearchCue.Pop()
+                With SearchCue.Peek
                     Range = .Value
                     SRManager.CurrentPosKey = .Key
                 End With
