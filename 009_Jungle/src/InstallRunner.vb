@@ -5,7 +5,10 @@ Public Class InstallRunner
 
     Public Shared Function ExecuteScript(ByVal Script As InsScript) As Boolean
         Dim X As New InstallRunner(Script)
+        Return X.Completed
     End Function
+    ' Set when the script runs to its last action or to a finish page.
+    Private Completed As Boolean
 
     Private Sub New(ByVal script As Jungle.InsScript)
 
@@ -25,8 +28,10 @@ Public Class InstallRunner
                     currentAction = node.Value
                 Else
                     currentAction = Nothing
+                    Completed = True
                 End If
             Else
+                Completed = (currentAction.kind = InsScript.InstallAction.actionKind.FinishPage)
                 currentAction = Nothing
             End If
         End While
@@ -139,6 +144,7 @@ Public Class InstallRunner
             Application.DoEvents()
             Threading.Thread.Sleep(10)
         End While
+        proc.Dispose()
         If currentAction.configParam IsNot Nothing Then
             'PERFORM PATH LOOKUP:
             Dim found As Boolean = False
@@ -264,6 +270,7 @@ Public Class InstallRunner
                 proc = Process.Start(starter)
             Catch ex As Exception
                 MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return False
             Finally
                 If Not proc Is Nothing Then
                     While proc.HasExited = False
