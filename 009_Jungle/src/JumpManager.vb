@@ -108,6 +108,7 @@ Public Class JumpManager
         EraseForward()
         Jumps.Add(location)
         JumpIndex = Jumps.Count - 1
+        RaiseEvent CanNavigateForward(False)
         If JumpIndex >= 0 Then
             RaiseEvent CanNavigateBack(True)
         End If
