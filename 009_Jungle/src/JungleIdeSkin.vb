@@ -343,19 +343,20 @@ Public Class JungleIdeSkin
             ' dimmed by a translucent grey overlay; in other states the image is drawn over a dark
             ' grey fill and stays undimmed.
             If state = DrawItemState.Default Then
-                graphics.DrawImageUnscaled(image, bounds.X + 2, bounds.Y + 5)
+                If image IsNot Nothing Then graphics.DrawImageUnscaled(image, bounds.X + 2, bounds.Y + 5)
                 Dim farbe As SolidBrush = New SolidBrush(Color.FromArgb(150, Color.Gray))
                 graphics.FillRectangle(farbe, bounds)
                 farbe.Dispose()
             Else
                 graphics.FillRectangle(Brushes.DarkGray, bounds)
-                graphics.DrawImageUnscaled(image, bounds.X + 2, bounds.Y + 5)
+                If image IsNot Nothing Then graphics.DrawImageUnscaled(image, bounds.X + 2, bounds.Y + 5)
             End If
             Dim format As StringFormat = New StringFormat(StringFormatFlags.DirectionVertical)
             format.Alignment = StringAlignment.Center
-            ' The text area starts 5 px below the image and ends 5 px above the bottom edge. image
-            ' must not be Nothing here.
-            Dim textBounds As Rectangle = New Rectangle(bounds.X, bounds.Y + image.Height + 5, bounds.Width, bounds.Height - image.Height - 10)
+            ' The text area starts 5 px below the image and ends 5 px above the bottom edge. A
+            ' missing image counts as 0 px tall.
+            Dim imageHeight As Integer = If(image Is Nothing, 0, image.Height)
+            Dim textBounds As Rectangle = New Rectangle(bounds.X, bounds.Y + imageHeight + 5, bounds.Width, bounds.Height - imageHeight - 10)
             graphics.DrawString(text, font, Brushes.White, textBounds, format)
             format.Dispose()
         Else
@@ -364,13 +365,13 @@ Public Class JungleIdeSkin
                 graphics.Transform.Reset()
                 ' In horizontal mode the icon is always drawn at a fixed 16x16, whatever the
                 ' scaling factor.
-                graphics.DrawImage(image, bounds.X + 2, bounds.Y + 2, 16, 16)
+                If image IsNot Nothing Then graphics.DrawImage(image, bounds.X + 2, bounds.Y + 2, 16, 16)
                 Dim farbe As SolidBrush = New SolidBrush(Color.FromArgb(150, Color.Gray))
                 graphics.FillRectangle(farbe, bounds)
                 farbe.Dispose()
             Else
                 graphics.FillRectangle(Brushes.DarkGray, bounds)
-                graphics.DrawImage(image, bounds.X + 2, bounds.Y + 2, 16, 16)
+                If image IsNot Nothing Then graphics.DrawImage(image, bounds.X + 2, bounds.Y + 2, 16, 16)
             End If
             Dim textbounds As New Rectangle(bounds.X, bounds.Y + 1, bounds.Width, bounds.Height - 2)
             Dim format As StringFormat = New StringFormat(StringFormatFlags.NoWrap)
@@ -404,8 +405,8 @@ Public Class JungleIdeSkin
         Else
             cBrush = Brushes.White
         End If
-        ' DrawImage throws on a Nothing image, so every strip tab needs an image.
-        graphics.DrawImage(image, bounds.X + 2, bounds.Y, 16 * StartUp.Padre.DPIScaling.Width, 16 * StartUp.Padre.DPIScaling.Height)
+        ' DrawImage throws on a Nothing image, so a strip tab without an image draws no icon.
+        If image IsNot Nothing Then graphics.DrawImage(image, bounds.X + 2, bounds.Y, 16 * StartUp.Padre.DPIScaling.Width, 16 * StartUp.Padre.DPIScaling.Height)
 
         ' The text box starts to the right of the scaled 16 px icon and is one font line tall.
         Dim fbounds As Rectangle = New Rectangle(bounds.X + (16 * StartUp.Padre.DPIScaling.Width), bounds.Y, bounds.Width - (16 * StartUp.Padre.DPIScaling.Height) - 2, font.GetHeight)
