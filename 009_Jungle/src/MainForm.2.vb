@@ -69,6 +69,7 @@ Partial Friend Class MainForm
 
             Dim dpix As Single = GetDeviceCaps(screenDpi, MainForm.LOGPIXELSX)
             Dim dpiy As Single = GetDeviceCaps(screenDpi, MainForm.LOGPIXELSY)
+            ReleaseScreenDC(System.IntPtr.Zero, screenDpi)
 
             Dim g = Me.CreateGraphics
             ' 96 DPI is 100%. For example, 144 DPI gives a factor of 1.5 and 192 DPI gives 2.0.
@@ -545,6 +546,8 @@ EndShowTip:
     ''' 1,1 means no scaling, and it stays in effect when the DPI query fails.
     ''' </summary>
     Public DPIScaling As SizeF = New SizeF(1, 1)
+
+    Private Declare Function ReleaseScreenDC Lib "user32" Alias "ReleaseDC" (ByVal hWnd As System.IntPtr, ByVal hDC As System.IntPtr) As Integer
 
     Private SolutionLoadedDocs As Integer = 0
     Friend Schema_BackColor As Color = SystemColors.Window
