@@ -288,7 +288,7 @@ Partial Class MainForm
                     txtDest.Undo()
 
                 ElseIf sender Is MnuRedo Then
-                    txtDest.Undo()
+                    If TypeOf txtDest Is RichTextBox Then DirectCast(txtDest, RichTextBox).Redo()
                 End If
             ElseIf TypeOf ActiveControl Is ComboBox Then
                 Dim CmbActiveControl = DirectCast(ActiveControl, ComboBox)
@@ -596,6 +596,7 @@ Partial Class MainForm
             End If
         Catch
             StartUp.WriteInConsole("Could not reload the solution layout.", True)
+            StartUp.Padre.DockingEngine.SerializeTabbedDocuments = False
         End Try
 
 
