@@ -73,7 +73,7 @@ Partial Friend Class MainForm
                     oldhandle.EditorControl.Close()
                 End If
                 Try
-                    If Not StrEquals(OldName, NewName, -1) Then
+                    If Not StrEquals(OldName, NewName, -1) AndAlso IO.File.Exists(NewName) Then
                         Kill(OldName)
                     End If
                 Catch
@@ -111,29 +111,31 @@ Partial Friend Class MainForm
                     oldhandle.FileName = NewName
                     oldhandle.SaveMe("")
                     Try
-                        If Not StrEquals(OldName, NewName, -1) And IO.File.Exists(OldName) Then
+                        If Not StrEquals(OldName, NewName, -1) And IO.File.Exists(OldName) AndAlso IO.File.Exists(NewName) Then
                             Kill(OldName)
                         End If
                     Catch : End Try
                     ' A new document is loaded for the new name. The open editor and its text
                     ' source move onto it, so the tab stays open with its current text.
                     NewDoc = DocCollection.LoadAFile(NewName, StandAlone)
-                    NewDoc.SaveMe("")
-                    NewDoc.EditorControl = oldhandle.EditorControl
-                    NewDoc.TextSource = oldhandle.TextSource
-                    ' The editor must point back at the new document, or edits would still reach
-                    ' the old handle.
-                    NewDoc.EditorControl.Document = NewDoc
-                    NewDoc.InternalDefs()
-                    ' Compiler settings carry over only when both names use the same parser, since
-                    ' a target from another language would not apply.
-                    If oldhandle.ParserName = NewDoc.ParserName Then
+                    If NewDoc IsNot Nothing Then
+                        NewDoc.SaveMe("")
+                        NewDoc.EditorControl = oldhandle.EditorControl
+                        NewDoc.TextSource = oldhandle.TextSource
+                        ' The editor must point back at the new document, or edits would still reach
+                        ' the old handle.
+                        NewDoc.EditorControl.Document = NewDoc
+                        NewDoc.InternalDefs()
+                        ' Compiler settings carry over only when both names use the same parser, since
+                        ' a target from another language would not apply.
+                        If oldhandle.ParserName = NewDoc.ParserName Then
 
-                        NewDoc.CompilerConfiguration = oldhandle.CompilerConfiguration
+                            NewDoc.CompilerConfiguration = oldhandle.CompilerConfiguration
 
+                        End If
+
+                        ColorSchemaEditor.ApplyColors(NewDoc)
                     End If
-
-                    ColorSchemaEditor.ApplyColors(NewDoc)
                     ' The old handle gives up the editor so it no longer refers to the control now
                     ' owned by NewDoc.
                     oldhandle.EditorControl = Nothing
@@ -145,16 +147,16 @@ Partial Friend Class MainForm
                     oldhandle.FileName = NewName
                     oldhandle.SaveMe("")
                     Try
-                        If Not StrEquals(OldName, NewName, -1) And IO.File.Exists(OldName) Then
+                        If Not StrEquals(OldName, NewName, -1) And IO.File.Exists(OldName) AndAlso IO.File.Exists(NewName) Then
                             Kill(OldName)
                         End If
                     Catch : End Try
                     NewDoc = DocCollection.LoadAFile(NewName, StandAlone)
-                    NewDoc.SaveMe("")
-                    If oldhandle.ParserName = NewDoc.ParserName Then
-                        NewDoc.CompilerConfiguration = oldhandle.CompilerConfiguration
-                    End If
                     If NewDoc IsNot Nothing Then
+                        NewDoc.SaveMe("")
+                        If oldhandle.ParserName = NewDoc.ParserName Then
+                            NewDoc.CompilerConfiguration = oldhandle.CompilerConfiguration
+                        End If
                         NewDoc.InternalDefs()
                     End If
                 End If
@@ -360,7 +362,7 @@ Partial Friend Class MainForm
             handle.SaveMe("")
         Catch
         End Try
-        If Not StrEquals(oldfilename, newfilename, -1) Then
+        If File.Exists(newfilename) AndAlso Not StrEquals(oldfilename, newfilename, -1) Then
             Try
                 Kill(oldfilename)
             Catch ex As Exception
