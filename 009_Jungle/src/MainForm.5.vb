@@ -112,10 +112,6 @@ Partial Friend Class MainForm
                         ' Forget about updates
                         Updater.UpdateModulesDialog.ModUpdates = Nothing
                     End If
-
-                    If Updater.UpdateModulesDialog.ModUpdates Is Nothing Then
-                        MsgBox("There are not module updates available.")
-                    End If
                 End If
             End If
             WriteInConsole("Done", True)
@@ -274,7 +270,9 @@ Partial Friend Class MainForm
         Dim prin As EditorControl = GetCodeControl()
         If prin Is Nothing Then IOUtils.Msg("There's no active document to print.") : Exit Sub
 
-        If prin.Codigo2.Printing.ExecutePrintDialog = Windows.Forms.DialogResult.OK Then
+        Dim printResult As Windows.Forms.DialogResult = Windows.Forms.DialogResult.None
+        printResult = prin.Codigo2.Printing.ExecutePrintDialog
+        If printResult = Windows.Forms.DialogResult.OK Then
             prin.Codigo2.Printing.Print()
         End If
 
@@ -399,7 +397,11 @@ Partial Friend Class MainForm
                     Catch
                         Continue For
                     End Try
-                    Dim file As String = LineInput(ff)
+                    Dim file As String = ""
+                    Try
+                        file = LineInput(ff)
+                    Catch
+                    End Try
 
                     ' One surrounding pair of quotes is removed; for example, "x.txt" in quotes
                     ' becomes x.txt.
@@ -414,6 +416,7 @@ Partial Friend Class MainForm
                     Catch ex As Exception
 
                     End Try
+                    If file = "" Then Continue For
 
                     Dim bf As BaseLanguage
 
@@ -482,10 +485,9 @@ Partial Friend Class MainForm
 
         Dim ext As String = ""
         Try
-            ' The extension is the text after the last dot. For example, main.monkey gives
+            ' The extension is the text after the last dot of the file name. For example, main.monkey gives
             ' ".monkey" and the filter ".monkey filename|*.monkey".
-            Dim spl() As String = db.Document.FileName.Split(CChar("."))
-            ext = spl(UBound(spl))
+            ext = Path.GetExtension(UltraStrings.GetShortFileName(db.Document.FileName))
         Catch
 
         End Try
