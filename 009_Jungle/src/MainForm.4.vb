@@ -560,7 +560,10 @@ carregapredeterminada:
         If Dialog.FileName = "" Then
             Return
         End If
-        LoadSolution(Dialog.FileName)
+        Try
+            LoadSolution(Dialog.FileName)
+        Catch ex As Exception
+        End Try
 
     End Sub
 

@@ -57,7 +57,10 @@ Partial Friend Class MainForm
                     If Padre.DCSolutionExplorer.SolutionLoaded Then Exit Sub
                 End If
 
-                LoadSolution(amu.Text)
+                Try
+                    LoadSolution(amu.Text)
+                Catch ex As Exception
+                End Try
             End If
 
         End If
@@ -84,7 +87,7 @@ Partial Friend Class MainForm
             Padre.DCSolutionExplorer.Solution.LoadSolution(Filename)
         Catch ex As Exception
             ' On failure the half-loaded solution is closed and the cursor reset, then the
-            ' exception is rethrown. MnuLoadSolutionHandler does not catch it.
+            ' exception is rethrown. MnuLoadSolutionHandler catches it.
             IOUtils.Msg("Error loading solution [" & Filename & "]" & vbCr & ex.Message)
             CloseSolution()
             Padre.Cursor = Cursors.Default
