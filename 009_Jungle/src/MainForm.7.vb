@@ -134,10 +134,9 @@ Friend Class EditorStatusPersistence
             Editor.View1.Position = Me.SerializerDocPos1
             Editor.View1.Selection.SelectionLength = Me.selection1
 
-            ' Both X and Y must be nonzero for the second pane to be restored, so a stored
-            ' position such as (0, 5) or (7, 0) leaves View2 where it is. And evaluates both
-            ' sides.
-            If Me.SerializerDocPos2.X <> 0 And Me.SerializerDocPos2.Y <> 0 Then
+            ' The second pane is restored unless its stored position is (0, 0), which leaves
+            ' View2 where it is. Or evaluates both sides.
+            If Me.SerializerDocPos2.X <> 0 Or Me.SerializerDocPos2.Y <> 0 Then
                 Editor.View2.Position = Me.SerializerDocPos2
                 Editor.View2.Selection.SelectionLength = Me.selection2
             End If
