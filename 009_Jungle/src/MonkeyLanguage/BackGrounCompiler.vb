@@ -151,7 +151,7 @@ Class ProcessGenericsIntoTemplate
                 ' then resolves its provider again.
                 For i = 0 To element.GenericsTemplate.Count - 1
                     Dim item As KeyWord = CType(element.GenericsTemplate(i), KeyWord)
-                    If TemplatePairing.ContainsKey(item.UnlexedReturns) Then
+                    If item.UnlexedReturns IsNot Nothing AndAlso TemplatePairing.ContainsKey(item.UnlexedReturns) Then
                         Dim kw As KeyWord = TemplatePairing(item.UnlexedReturns)
                         item.UnlexedReturns = kw.Shortname
                         item.Shortname = kw.Shortname
@@ -164,7 +164,7 @@ Class ProcessGenericsIntoTemplate
                 Next
 
             End If
-            If TemplatePairing.ContainsKey(element.UnlexedReturns) Then
+            If element.UnlexedReturns IsNot Nothing AndAlso TemplatePairing.ContainsKey(element.UnlexedReturns) Then
 
 
             End If

@@ -45,7 +45,7 @@ Public Class TemplateProviderSolver
     End Function
 
     Private Function GetFromPreviousGeneric(knownGenericsDictionary As Dictionary(Of String, KeyWord)) As KeyWord
-        If knownGenericsDictionary Is Nothing Then Return Nothing
+        If knownGenericsDictionary Is Nothing OrElse _unknownType.UnlexedReturns Is Nothing Then Return Nothing
         ' Keys are the unparsed type name text.
         If knownGenericsDictionary.ContainsKey(_unknownType.UnlexedReturns) Then
             Return knownGenericsDictionary(_unknownType.UnlexedReturns)
