@@ -110,6 +110,8 @@ Public Class ComboJumper : Implements iLangTool
             CmbClass.SelectedIndex = -1
             CmbMember.Items.Clear()
 
+            Me.ResumeLayout()
+
             UpdatingClasses = False
 
             Return
