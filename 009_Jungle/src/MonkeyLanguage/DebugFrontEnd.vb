@@ -257,6 +257,9 @@ Friend Class DebugFrontEnd
             invokeTheLastAction()
         Else
             DebugTree.Invalidate()
+            If (dumpStack.First IsNot Nothing) Then
+                PerformDumpNextItem()
+            End If
         End If
     End Sub
 
@@ -366,7 +369,7 @@ Friend Class DebugFrontEnd
             If node.Nodes(0).DisplayName = LoadingObjectText Then
                 If node.Expanded = True Then
                     AddDumpItemToStack(node, Nothing)
-                    PerformDumpNextItem()
+                    If dumpStack.Count = 1 Then PerformDumpNextItem()
                 End If
             End If
         End If
