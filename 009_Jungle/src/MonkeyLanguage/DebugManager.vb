@@ -32,6 +32,7 @@ Namespace MonkeyLanguage
                     .CloseAction = TD.SandDock.DockControlCloseAction.Dispose
                     .Close()
                 End With
+                DebuggersList.Remove(connection)
             End If
         End Sub
 
