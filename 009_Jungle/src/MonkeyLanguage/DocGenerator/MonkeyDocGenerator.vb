@@ -322,7 +322,7 @@ Module MonkeyDocGenerator
                         Case eKeywordType.Method, eKeywordType.Function, eKeywordType.Local, eKeywordType.Global, eKeywordType.Const
                             Contents.Append("<tr><td colspan='2'>")
                             DocumentFunction(kw1, Contents, True)
-                            Contents.Append("</tr></td>")
+                            Contents.Append("</td></tr>")
                     End Select
                 End If
             Next kw1
