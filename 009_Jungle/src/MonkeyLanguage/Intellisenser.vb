@@ -346,7 +346,7 @@ Friend Class Intellisenser
 
     Public Shared Function GetMonkeyExtensions() As String()
         Dim r As New List(Of String)
-        Dim s = Preferences.Prefs("Monkey").Value("Extensions", "").Split(vbCrLf)
+        Dim s = Preferences.Prefs("Monkey").Value("Extensions", "").Split(New String() {vbCrLf}, StringSplitOptions.None)
 
         ' ".cxs" is always tried first. Empty entries and lone line feeds from the preference are
         ' dropped.
