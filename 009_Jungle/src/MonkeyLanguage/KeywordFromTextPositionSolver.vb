@@ -297,8 +297,8 @@ Class KeywordFromTextPositionSolver
 
                     Result.ArrayPresent = IsArray
 
-                    ' Any other item takes the template of its declared data kind.
-                    Result.TemplateProvider = Result.RequestedItem.DataKind.DataKindTemplate
+                    ' Any other item takes the solved provider, or else the template of its declared data kind.
+                    Result.TemplateProvider = If(TempKeyword, Result.RequestedItem.DataKind.DataKindTemplate)
                     Dim Pr1 As New ProcessGenericsIntoTemplate(Result)
                     Pr1.ProcessTemplateAndArrays()
             End Select
@@ -522,6 +522,7 @@ Class KeywordFromTextPositionSolver
     End Function
     Private Sub CheckIfItsClass(ByVal Index As Integer, ByVal lastchar As Char)
 
+        Me.ItsClass = False
         ' A colon just left of the expression marks a type annotation, so only types may match.
         If lastchar = ":" Then
             Me.ItsClass = True
