@@ -84,6 +84,7 @@ Namespace MonkeyLanguage
 			Try
 				Task.WaitAll(fScop, fClss, fLocal)
 			Catch
+				RunningErrors = New Concurrent.ConcurrentBag(Of FoundError)
 				Analizing = False
 				Exit Sub
 			End Try
@@ -104,7 +105,6 @@ Namespace MonkeyLanguage
 			nL.Sort()
 
 			Dim differs As Boolean = False
-			Analizing = False
 
 			'Lets see what hapends if we just compare to the previous check result
 			If nL.Count <> LatestErrors.Count Then
@@ -126,6 +126,7 @@ Namespace MonkeyLanguage
 			If differs Then
 				LatestErrors = nL
 				RunningErrors = New Concurrent.ConcurrentBag(Of FoundError)
+				Analizing = False
 
 				'Lets return the errors snapshot. But just change events if required
 				Try
@@ -137,6 +138,7 @@ Namespace MonkeyLanguage
 			Else
 				'These results does not require a change of state
 				RunningErrors = New Concurrent.ConcurrentBag(Of FoundError)
+				Analizing = False
 			End If
 		End Sub
 		Public Class LineToken
@@ -539,7 +541,7 @@ Namespace MonkeyLanguage
 						Dim Lc As New KeyWord
 						lcaselocals.TryGetValue(ukn, Lc)
 						If Prefs.Page("MonkeyAnalyzer").Value("EqualNames", True) Then
-							AddError(ElemKind(kn) & " " & ControlChars.Quote & kn.Shortname & ControlChars.Quote & " could be easily confused with a " & ElemKind(kn) & " name " & ControlChars.Quote & Lc.Shortname & ControlChars.Quote & " in an enclosing block", snap, kn.DefinitionLine, True)
+							AddError(ElemKind(kn) & " " & ControlChars.Quote & kn.Shortname & ControlChars.Quote & " could be easily confused with a " & ElemKind(Lc) & " name " & ControlChars.Quote & Lc.Shortname & ControlChars.Quote & " in an enclosing block", snap, kn.DefinitionLine, True)
 						End If
 					End If
 				End If
