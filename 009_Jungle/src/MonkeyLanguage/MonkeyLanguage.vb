@@ -111,13 +111,14 @@ Namespace MonkeyLanguage
                     Throw New Exception("Monkey compiler was not found.")
 
                 End If
+                Return True
 
             Catch Eff As Exception
                 MsgBox("Could not load the monkey compiler tools" & vbCr & Eff.Message & vbCr & "Please set a correct Monkey location in the preferences dialog.", MsgBoxStyle.Critical, "Jungle Ide misconfigured")
                 StartUp.Padre.MnuPreferences.PerformActivate()
                 ' After the preferences dialog the check runs again. This repeats until both the
                 ' folder and a compiler are found.
-                CheckCorrectConfig()
+                Return CheckCorrectConfig()
             End Try
 
 
@@ -241,7 +242,7 @@ Namespace MonkeyLanguage
                     tmpFile &= "#" & srCW.RequestedItem.Shortname
                     sWhereToSearchHelp = tmpFile
                 End If
-                sWhereToSearchHelp = "file:///" & sWhereToSearchHelp.Replace("\", "/")
+                If (Not sWhereToSearchHelp.Contains("://")) Then sWhereToSearchHelp = "file:///" & sWhereToSearchHelp.Replace("\", "/")
             Else
 
 
@@ -255,7 +256,7 @@ Namespace MonkeyLanguage
                         End If
                     End If
                 Next
-                sWhereToSearchHelp = "file:///" & sWhereToSearchHelp.Replace("\", "/")
+                If (Not sWhereToSearchHelp.Contains("://")) Then sWhereToSearchHelp = "file:///" & sWhereToSearchHelp.Replace("\", "/")
             End If
 
             If (srCW IsNot Nothing) Then
@@ -284,7 +285,7 @@ Namespace MonkeyLanguage
                 Dim Proces As New Process()
                 Proces.StartInfo.FileName = NetBrowser.GetDefaultBrowser()
                 ' The target is quoted so a path with spaces stays one argument.
-                Proces.StartInfo.Arguments = """" & WebUtility.HtmlEncode(sWhereToSearchHelp.Replace("\", "/")) & """"
+                Proces.StartInfo.Arguments = """" & sWhereToSearchHelp.Replace("\", "/") & """"
                 Proces.StartInfo.UseShellExecute = False
 
                 Proces.Start()
@@ -791,7 +792,7 @@ Namespace MonkeyLanguage
                             NewCompletion.Text = Child.Shortname
                             NewCompletion.Image = AutolistImageIndex.Class
 
-                            If (Not (Child.ModulePath(0) = "$")) Then
+                            If Not String.IsNullOrEmpty(Child.ModulePath) AndAlso (Not (Child.ModulePath(0) = "$")) Then
                                 NewCompletion.Description = _
                                      "Class " & Child.ModulePath & ".<b>" & Child.Shortname & "</b><br>"
                             Else
@@ -818,7 +819,7 @@ Namespace MonkeyLanguage
                             NewCompletion.Text = Child.Shortname
                             NewCompletion.Image = AutolistImageIndex.Interface
 
-                            If (Not (Child.ModulePath(0) = "$")) Then
+                            If Not String.IsNullOrEmpty(Child.ModulePath) AndAlso (Not (Child.ModulePath(0) = "$")) Then
                                 NewCompletion.Description = _
                                      "Interface " & Child.ModulePath & ".<b>" & Child.Shortname & "</b><br>"
                             Else
@@ -1144,7 +1145,7 @@ Namespace MonkeyLanguage
                             CNew.Text = Child.Shortname
                             If (Child.Kind = eKeywordType.Class) Then
                                 CNew.Image = AutolistImageIndex.Class
-                                If (Not (Child.ModulePath(0) = "$")) Then
+                                If Not String.IsNullOrEmpty(Child.ModulePath) AndAlso (Not (Child.ModulePath(0) = "$")) Then
 
                                     CNew.Description = "Class " & Child.ModulePath & ".<b>" & Child.Shortname & "</b><br>"
                                 Else
@@ -1152,7 +1153,7 @@ Namespace MonkeyLanguage
                                 End If
                             Else
                                 CNew.Image = AutolistImageIndex.Interface
-                                If (Not (Child.ModulePath(0) = "$")) Then
+                                If Not String.IsNullOrEmpty(Child.ModulePath) AndAlso (Not (Child.ModulePath(0) = "$")) Then
 
                                     CNew.Description = "Interface " & Child.ModulePath & ".<b>" & Child.Shortname & "</b><br>"
                                 Else
@@ -1256,7 +1257,7 @@ Namespace MonkeyLanguage
                     ' never take part, either as source or as target.
                     If (daMonkeyLanguage IsNot Nothing) AndAlso (Not daMonkeyLanguage.IsStandAlone And Not IsStandAlone And Not daMonkeyLanguage Is Me) Then
                         If (StartUp.Padre.DCSolutionExplorer.SolutionLoaded) Then
-                            If StartUp.Padre.DCSolutionExplorer.Solution.GetMainFileFromFileName(daMonkeyLanguage.FileName) = StartUp.Padre.DCSolutionExplorer.Solution.GetMainFileFromFileName(FileName) Then
+                            If (daMonkeyLanguage.DocKeywords IsNot Nothing) AndAlso StartUp.Padre.DCSolutionExplorer.Solution.GetMainFileFromFileName(daMonkeyLanguage.FileName) = StartUp.Padre.DCSolutionExplorer.Solution.GetMainFileFromFileName(FileName) Then
                                 tempMonkeyKeyWord.Children.Add(daMonkeyLanguage.DocKeywords)
                             End If
                         Else
@@ -2656,6 +2657,7 @@ Namespace MonkeyLanguage
 
 
                 index = 0
+                num_parameters = 0
                 CurrentChar = ""
                 InsideAString = True
                 CParams = 1
@@ -2745,9 +2747,12 @@ L0:
             Dim MTG As New SetMonkeyTarget()
             MTG.SetData(CompilerConfiguration.TargetName, ValidTargets)
             MTG.Owner = My.Forms.MainForm
-            MTG.ShowDialog()
+            Dim result As System.Windows.Forms.DialogResult = MTG.ShowDialog()
+            Dim selected As Object = MTG.TargetsList.SelectedItem
+            MTG.Dispose()
+            If result <> System.Windows.Forms.DialogResult.OK OrElse selected Is Nothing Then Return
 
-            CompilerConfiguration = New JungleSolutionExplorer.CompilerConfiguration(MTG.TargetsList.SelectedItem.ToString, CompilerConfiguration.Configuration, CompilerConfiguration.BuildMode)
+            CompilerConfiguration = New JungleSolutionExplorer.CompilerConfiguration(selected.ToString, CompilerConfiguration.Configuration, CompilerConfiguration.BuildMode)
 
             Dim CC As EditorControl = StartUp.Padre.GetCodeControl()
             If CC IsNot Nothing Then
@@ -3359,7 +3364,7 @@ L0:
 
                 If gotModKeyword Is Nothing Then
 
-                    linia = PrevRendererCache.GetLine(id1.pos.Y, False)
+                    linia = If(PrevRendererCache IsNot Nothing, PrevRendererCache.GetLine(id1.pos.Y, False), Nothing)
                     If (linia IsNot Nothing) Then
                         Dim id2 As RendererTokenCache.Identifier = linia.Find(id1.pos.X, id1.text)
                         If (id2 IsNot Nothing) Then
