@@ -109,7 +109,7 @@ Partial Friend Class MonkeyLanguageDocument
 
                                 ilme.Image = AutolistImageIndex.Interface
 
-                                If Token.ModulePath(0) <> "$" Then
+                                If Not String.IsNullOrEmpty(Token.ModulePath) AndAlso Token.ModulePath(0) <> "$" Then
                                     ilme.Description = "Interface " & Token.ModulePath & ".<b>" & Token.Shortname & "</b><br>"
                                 Else
                                     ilme.Description = "Interface <b>" & Token.Shortname & "</b><br>"
@@ -424,7 +424,7 @@ Partial Friend Class MonkeyLanguageDocument
 
                                 'declaración de la clase
 
-                                If currentkw.ModulePath(0) <> "$" Then
+                                If Not String.IsNullOrEmpty(currentkw.ModulePath) AndAlso currentkw.ModulePath(0) <> "$" Then
                                     mentecaptada.Description = "Class " & currentkw.ModulePath & ".<b>" & currentkw.Shortname & "</b><br>"
                                 Else
                                     mentecaptada.Description = "Class <b>" & currentkw.Shortname & "</b><br>"
@@ -432,7 +432,7 @@ Partial Friend Class MonkeyLanguageDocument
                             Else
                                 mentecaptada.Image = AutolistImageIndex.Interface
 
-                                If currentkw.ModulePath(0) <> "$" Then
+                                If Not String.IsNullOrEmpty(currentkw.ModulePath) AndAlso currentkw.ModulePath(0) <> "$" Then
                                     mentecaptada.Description = "Interface " & currentkw.ModulePath & ".<b>" & currentkw.Shortname & "</b><br>"
                                 Else
                                     mentecaptada.Description = "Interface <b>" & currentkw.Shortname & "</b><br>"
@@ -569,7 +569,7 @@ Partial Friend Class MonkeyLanguageDocument
 
 
                     If (StartUp.Padre.DCSolutionExplorer.SolutionLoaded = True) Then
-                        If (StartUp.Padre.DCSolutionExplorer.Solution.GetMainFileFromFileName(D.FileName) = StartUp.Padre.DCSolutionExplorer.Solution.GetMainFileFromFileName(FileName)) Then
+                        If (D.DocKeywords IsNot Nothing) AndAlso (StartUp.Padre.DCSolutionExplorer.Solution.GetMainFileFromFileName(D.FileName) = StartUp.Padre.DCSolutionExplorer.Solution.GetMainFileFromFileName(FileName)) Then
                             DummyKey.Children.Add(D.DocKeywords)
                         End If
                     Else
