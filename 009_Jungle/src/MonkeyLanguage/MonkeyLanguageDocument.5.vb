@@ -564,6 +564,7 @@ Partial Friend Class MonkeyLanguageDocument
             ' cp2 limits this to a single retry.
             If Not encomillas OrElse cp2 Then Exit While
             cx = 0
+            col = 0
             chr = ""
             encomillas = True
             PCont = 1
