@@ -1,7 +1,7 @@
 Public Class SetMonkeyTarget
 
 	Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButClose.Click
-		Close()
+		Me.DialogResult = DialogResult.OK
 	End Sub
 
 	''' <summary>

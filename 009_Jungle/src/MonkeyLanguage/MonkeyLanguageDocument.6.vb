@@ -160,10 +160,13 @@ Partial Friend Class MonkeyLanguageDocument
 		Dim frm As New SetMonkeyTarget
 		frm.SetData(CompilerConfiguration.TargetName, ValidTargets)
 		frm.Owner = My.Forms.MainForm
-		frm.ShowDialog()
+		Dim result As System.Windows.Forms.DialogResult = frm.ShowDialog()
+		Dim selected As Object = frm.TargetsList.SelectedItem
+		frm.Dispose()
+		If result <> System.Windows.Forms.DialogResult.OK OrElse selected Is Nothing Then Return
 
 		' Only the target changes; the configuration and build mode are carried over.
-		CompilerConfiguration = New JungleSolutionExplorer.CompilerConfiguration(frm.TargetsList.SelectedItem.ToString(), CompilerConfiguration.Configuration, CompilerConfiguration.BuildMode)
+		CompilerConfiguration = New JungleSolutionExplorer.CompilerConfiguration(selected.ToString(), CompilerConfiguration.Configuration, CompilerConfiguration.BuildMode)
 
 		Dim contr As EditorControl = StartUp.Padre.GetCodeControl()
 
