@@ -182,17 +182,17 @@ Partial Friend Class MonkeyLanguageDocument
                                     If ArrayCounter = 0 Then InKeywordNew = 0
                                     IsFirstOnLine = True
                                 Case "="
-                                    InKeywordNew = 0
                                     ' '=' is spaced after a name or a closing bracket. It is
-                                    ' joined to any other operator, so the split tokens of "+=" or
-                                    ' "<=" are written back together.
+                                    ' joined to any other operator, so the split tokens of "+=",
+                                    ' "<=" or ">=" are written back together.
                                     If prev.kind <> TokenizedParser.TokenKind.Operator Then
                                         AddSpace = True
-                                    ElseIf prev.text = ")" OrElse prev.text = "]" OrElse prev.text = "}" OrElse prev.text = ">" Then
+                                    ElseIf prev.text = ")" OrElse prev.text = "]" OrElse prev.text = "}" OrElse (prev.text = ">" AndAlso InKeywordNew = 1) Then
                                         AddSpace = True
                                     Else
                                         AddSpace = False
                                     End If
+                                    InKeywordNew = 0
                                     IsFirstOnLine = True
                                 Case "("
                                     ' '(' right after an identifier is a call and gets no space.
