@@ -247,8 +247,6 @@ Partial Class MonkeyLanguageDocument
                     Dim NewParsedKey = New RendererTokenCache.Identifier
                     If Not Raw Is Nothing Then
                         Keyword = Raw.RequestedItem
-                    Else
-                        Keyword = Nothing
                     End If
                     NewParsedKey.keyword = Keyword
 
@@ -389,16 +387,17 @@ Partial Class MonkeyLanguageDocument
             MsgBox("The package could not be created due to an unexpected error")
             Exit Sub
         End If
-        Dim SaveWhere As New SaveFileDialog()
-        SaveWhere.Filter = "Zip package|*.zip"
-        SaveWhere.Title = "Select the package save location"
-        SaveWhere.ShowDialog()
-        ' An empty FileName means the dialog was cancelled. Otherwise, an existing file at the
-        ' chosen path is overwritten.
-        If SaveWhere.FileName <> "" Then
-            My.Computer.FileSystem.CopyFile(OutputZipFile, SaveWhere.FileName, True)
-            MsgBox("Package stored at " & SaveWhere.FileName)
-        End If
+        Using SaveWhere As New SaveFileDialog()
+            SaveWhere.Filter = "Zip package|*.zip"
+            SaveWhere.Title = "Select the package save location"
+            SaveWhere.ShowDialog()
+            ' An empty FileName means the dialog was cancelled. Otherwise, an existing file at the
+            ' chosen path is overwritten.
+            If SaveWhere.FileName <> "" Then
+                My.Computer.FileSystem.CopyFile(OutputZipFile, SaveWhere.FileName, True)
+                MsgBox("Package stored at " & SaveWhere.FileName)
+            End If
+        End Using
     End Sub
 
 End Class
