@@ -230,11 +230,12 @@ Namespace MonkeyLanguage
             Try
                 If Not Directory.Exists(MonkeyLoader.MonkeyLocation()) Then Throw New System.Exception("Cerberus X directory was not found.")
                 If Not File.Exists(Preferences.MonkeyTransFile()) Then Throw New System.Exception("Cerberus X compiler was not found at the given path.")
+                Return True
             Catch ex As System.Exception
                 MsgBox("Could not load the Cerberus X compiler tools" + vbCr + ex.Message + vbCr + "Please set a correct compiler location in the preferences dialog.", MsgBoxStyle.Critical, "Jungle Ide misconfigured")
                 ' Open the preferences, then check again. This repeats until both paths exist.
                 StartUp.Padre.MnuPreferences.PerformActivate()
-                Me.CheckCorrectConfig()
+                Return Me.CheckCorrectConfig()
             End Try
         End Function
 
@@ -290,6 +291,7 @@ Namespace MonkeyLanguage
             Me.TextSource.BeginUndoUpdate()
             Dim pos As Point = Me.TextSource.Position
             Static sb As New StringBuilder
+            Try
 
             Dim checkString = Function(param As String) As String
                                   sb.Clear()
@@ -310,7 +312,7 @@ Namespace MonkeyLanguage
 
             Dim checkDel = Function(param As String) As Boolean
                                param = param.ToUpper()
-                               Return Left(param, 4) = "END " Or Left(param, 6) = "WEND " Or Left(param, 6) = "LOOP "
+                               Return Left(param, 4) = "END " Or Left(param, 5) = "WEND " Or Left(param, 5) = "LOOP "
 
                            End Function
 
@@ -329,7 +331,7 @@ Namespace MonkeyLanguage
             ' Take SpaceOnce from the line just above the range, so formatting a selection gives
             ' the same indent as formatting the whole file.
             If FromLine > 0 Then SpaceOnce = checkDel(Me.TextSource.Lines(FromLine - 1))
-            For n As Integer = FromLine To ToLine
+            For n As Integer = FromLine To Math.Min(ToLine, Me.TextSource.Lines.Count - 1)
                 Dim linea As String = Me.TextSource.Lines(n)
                 Dim linea2 As String = UltraStrings.MTrim(linea)
                 ' Blank lines are left untouched and do not reset SpaceOnce.
@@ -402,8 +404,10 @@ Namespace MonkeyLanguage
 
             ' Restore the caret, which the per-line Position changes moved.
             Me.TextSource.Position = pos
+            Finally
             Me.TextSource.EndUpdate()
             Me.TextSource.EndUndoUpdate()
+            End Try
         End Sub
 
         Public Overrides Sub ev_Paste()
@@ -519,7 +523,7 @@ Namespace MonkeyLanguage
                         Url = UserDocument2
                     End If
 
-                    Url = "file:///" + Url.Replace("\", "/")
+                    If Not Url.Contains("://") Then Url = "file:///" + Url.Replace("\", "/")
                 Else
                     For Each resword As String In AutoListLanguageResWords
                         If UltraStrings.StrEquals(LastWord, resword, -1) Then
@@ -529,7 +533,7 @@ Namespace MonkeyLanguage
                             End If
                         End If
                     Next
-                    Url = "file:///" + Url.Replace("\", "/")
+                    If Not Url.Contains("://") Then Url = "file:///" + Url.Replace("\", "/")
                 End If
                 If IntelliWordz IsNot Nothing Then
                     ' An index.txt match takes precedence over every URL chosen above.
@@ -552,9 +556,9 @@ Namespace MonkeyLanguage
                     Dim sPSI As New ProcessStartInfo()
                     Dim myProcess As New System.Diagnostics.Process
                     sPSI.FileName = NetBrowser.GetDefaultBrowser()
-                    ' The URL is HTML-encoded and quoted so that spaces and special characters
+                    ' The URL is quoted so that spaces and special characters
                     ' reach the browser as one argument.
-                    sPSI.Arguments = """" + System.Net.WebUtility.HtmlEncode(Url.Replace("\", "/")) + """"
+                    sPSI.Arguments = """" + Url.Replace("\", "/") + """"
                     sPSI.UseShellExecute = False
 
                     myProcess.StartInfo = sPSI
