@@ -37,6 +37,7 @@ Public Class OfficialDocBuilder
                 Do While Now < waitTill And MonkeyLanguageDocument.MonkModsFramework Is Nothing
                 Loop
                 If MonkeyLanguageDocument.MonkModsFramework Is Nothing Then
+                    DocsBuildCounter -= 1
                     Exit Sub
                 End If
             End If
@@ -57,6 +58,7 @@ Public Class OfficialDocBuilder
         docsBuilder.StartInfo.RedirectStandardOutput = True
         docsBuilder.StartInfo.UseShellExecute = False
         docsBuilder.Start()
+        docsBuilder.BeginErrorReadLine()
         WriteInConsole("Running MakeDocs...", True)
         Dim allText As New System.Text.StringBuilder
         ' Output gathered since the last flush is written after a line is read and more than 5 ms
@@ -74,6 +76,7 @@ Public Class OfficialDocBuilder
         End While
         ' Picks up whatever the builder printed after the loop saw it exit.
         allText.Append(docsBuilder.StandardOutput.ReadToEnd)
+        docsBuilder.Dispose()
         If VerboseDocMods = True Then WriteInConsole(allText.ToString, False)
         WriteInConsole("DocMods process done.", True)
         DocsBuildCounter -= 1
