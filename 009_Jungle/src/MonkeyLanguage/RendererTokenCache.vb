@@ -21,7 +21,7 @@ Public Class RendererTokenCache
         Public Function Find(charNum As Integer, Text As String) As Identifier
             If Items Is Nothing Then Items = New LinkedList(Of RendererTokenCache.Identifier)
             Dim Node = Items.First()
-            While (Node IsNot Nothing) And Not (Node Is Items.Last)
+            While Node IsNot Nothing
                 Dim Ident = Node.Value
                 If Ident IsNot Nothing AndAlso Ident.pos.X = charNum Then
                     If Ident.text = Text Then Return Ident
