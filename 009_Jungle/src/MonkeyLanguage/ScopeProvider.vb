@@ -388,7 +388,6 @@ Namespace MonkeyLanguage
     ''' <param name="extensionName">The name of the class to be returned including namespace</param>
     ''' <returns>A new instance representing a child-class in the original document</returns>
     Public Shared Function DetermineExtensionProvider(ByVal Document As KeyWord, ByVal BaseClass As KeyWord, ByVal extensionName As String) As KeyWord
-      If BaseClass._extensionProviderCache IsNot Nothing Then Return BaseClass._extensionProviderCache
       'Never search for extensions of "Object"
       If BaseClass.Shortname = "Object" Then Return Nothing
       If extensionName Is Nothing OrElse extensionName.Length = 0 OrElse extensionName = "Object" Then Return Nothing
@@ -404,6 +403,7 @@ Namespace MonkeyLanguage
         namespacename = Microsoft.VisualBasic.Left(shortname, InStr(shortname, ".") - 1)
         shortname = Microsoft.VisualBasic.Mid(shortname, InStr(shortname, ".") + 1)
       End If
+      If BaseClass._extensionProviderCache IsNot Nothing AndAlso BaseClass._extensionProviderCache.Shortname = shortname AndAlso (namespacename = "" OrElse BaseClass._extensionProviderCache.ModPrefix = namespacename) Then Return BaseClass._extensionProviderCache
 
       ' The search tries the document's own classes first and then every module in scope. Only a
       ' found result is cached on BaseClass.
