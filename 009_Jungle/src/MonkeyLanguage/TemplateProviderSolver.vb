@@ -11,6 +11,7 @@ Public Class TemplateProviderSolver
     Public Sub New(ModuleName As String, UnknownType As KeyWord)
         ' Takes the first framework child whose ModulePath equals ModuleName, or Nothing when none
         ' does.
+        _unknownType = UnknownType
         Dim retval = From keywordToFind In MonkeyLanguageDocument.MonkModsFramework.Framework.Children Where keywordToFind.ModulePath = ModuleName
         If retval.Any Then
             _document = retval.First
