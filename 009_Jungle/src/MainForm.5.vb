@@ -34,7 +34,7 @@ Partial Friend Class MainForm
 
                     If System.IO.File.Exists(Persistence.Folders.Settings() + "\junglelayout.xml") Then
                         Try
-                            Dim fr As New FileStream(Persistence.Folders.Settings() & "\junglelayout.xml", FileMode.Open)
+                            Dim fr As New FileStream(Persistence.Folders.Settings() & "\junglelayout.xml", FileMode.Open, FileAccess.Read)
                             Dim ls As New StreamReader(fr)
 
 
@@ -55,7 +55,7 @@ Partial Friend Class MainForm
                     FactoryBarLayout = Me.ToolbarEngine.GetLayout
                     If System.IO.File.Exists(Persistence.Folders.Settings() & "\junglebarlayout.xml") Then
                         Try
-                            Dim bfr As New FileStream(Persistence.Folders.Settings() & "\junglebarlayout.xml", FileMode.Open)
+                            Dim bfr As New FileStream(Persistence.Folders.Settings() & "\junglebarlayout.xml", FileMode.Open, FileAccess.Read)
                             Dim bls As New StreamReader(bfr)
 
                             Try

@@ -80,7 +80,7 @@ Public Class Preferences
             ' ends once the file opens.
             While Not FSOk
                 Try
-                    fs = New FileStream(settfile, FileMode.Open)
+                    fs = New FileStream(settfile, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                     FSOk = True
                 Catch
                     If Retries < 20 Then
