@@ -160,6 +160,7 @@ Friend Class SearchManager
                 'saving the results in the range collection
                 Dim FirstKey As String = ""
                 For Each d As BaseLanguage In DocCollection.Files
+                    If d Is Nothing Then Continue For
                     ' Every project file is searched through its TextSource, whether or not it is
                     ' open.
                     Dim ranges = GetRanges(d, Text, FindOptions)
@@ -169,12 +170,14 @@ Friend Class SearchManager
                         lista.AddLast(r)
                     Next
 
-                    ' FileName must be unique across DocCollection.Files; Add throws on a
-                    ' duplicate key.
-                    Me.Files.Add(d.FileName, lista)
+                    ' When two project files share a FileName, only the first file's matches are
+                    ' kept.
+                    If Not Me.Files.ContainsKey(d.FileName) Then
+                        Me.Files.Add(d.FileName, lista)
 
-                    If FirstKey = "" Then
-                        FirstKey = d.FileName
+                        If FirstKey = "" Then
+                            FirstKey = d.FileName
+                        End If
                     End If
                 Next
 
@@ -246,7 +249,7 @@ Friend Class SearchManager
         ' empty result.
         If (Options And TextSource.SearchOptions.UseRegex) <> 0 Then
             Try
-                reg = New Regex(Text, RegexOptions.IgnoreCase Or RegexOptions.IgnorePatternWhitespace)
+                reg = New Regex(Text, If((Options And TextSource.SearchOptions.MatchCase) <> 0, RegexOptions.None, RegexOptions.IgnoreCase))
 
             Catch ex As Exception
                 IOUtils.Msg("Error compiling the regex expression." & ex.Message)
