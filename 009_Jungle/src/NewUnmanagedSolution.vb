@@ -10,20 +10,21 @@ Partial Friend Class NewUnmanagedSolution
 
     Private Sub JungleNewSolution(ByVal sender As Object, ByVal e As System.EventArgs) Handles JungleBut11.Click
 
-        Dim dlgfile As New SaveFileDialog
-        With dlgfile
-            .Title = "Create the solution file, in the working solution folder."
-            .Filter = "Jungle IDE Solution|*.jungle"
-        End With
-        Me.ActiveControl = Page2
-        dlgfile.ShowDialog()
-        ' FileName is empty when the dialog is cancelled, so Next stays disabled until a file is
-        ' chosen.
-        If dlgfile.FileName <> "" Then
-            SolutionFileName = dlgfile.FileName
-            Page2.AllowMoveNext = True
-            lblfilename.Text = SolutionFileName
-        End If
+        Using dlgfile As New SaveFileDialog
+            With dlgfile
+                .Title = "Create the solution file, in the working solution folder."
+                .Filter = "Jungle IDE Solution|*.jungle"
+            End With
+            Me.ActiveControl = Page2
+            dlgfile.ShowDialog()
+            ' FileName is empty when the dialog is cancelled, so Next stays disabled until a file is
+            ' chosen.
+            If dlgfile.FileName <> "" Then
+                SolutionFileName = dlgfile.FileName
+                Page2.AllowMoveNext = True
+                lblfilename.Text = SolutionFileName
+            End If
+        End Using
 
     End Sub
 

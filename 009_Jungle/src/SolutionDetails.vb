@@ -40,18 +40,19 @@ Public Class SolutionDetails
     End Sub
 
     Private Sub ButSelectFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButSelectFile.Click
-        Dim sd As New SaveFileDialog()
-        sd.Filter = "Jungle Solution|*.jungle"
-        sd.ShowDialog()
-        ' A new dialog starts with an empty FileName, so an empty name here means the user
-        ' cancelled.
-        If sd.FileName <> "" Then
-            solutionfilename = sd.FileName
-            LblSolutionFileName.Text = solutionfilename
-            ' parentBrowser is set in PageSetInBrowser, so this page must be placed in a browser
-            ' before the button is clicked.
-            parentBrowser.ButNext.Enabled = True
-        End If
+        Using sd As New SaveFileDialog()
+            sd.Filter = "Jungle Solution|*.jungle"
+            sd.ShowDialog()
+            ' A new dialog starts with an empty FileName, so an empty name here means the user
+            ' cancelled.
+            If sd.FileName <> "" Then
+                solutionfilename = sd.FileName
+                LblSolutionFileName.Text = solutionfilename
+                ' parentBrowser is set in PageSetInBrowser, so this page must be placed in a browser
+                ' before the button is clicked.
+                parentBrowser.ButNext.Enabled = True
+            End If
+        End Using
 
     End Sub
 End Class
