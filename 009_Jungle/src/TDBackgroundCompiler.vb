@@ -29,6 +29,8 @@ Public Class TDBackgroundCompiler
         Dim cc As New MonkeyCompilationCluster()
         If Not Me.Clusters.ContainsKey(ID) Then
             Me.Clusters.Add(ID, cc)
+        Else
+            cc = Me.Clusters(ID)
         End If
         cc.ClusterID = ID
         cc.CompilationNeeded = True
