@@ -39,13 +39,12 @@ Friend Class TokenizedParser
 
         Init(source)
         While Not EOL()
-            NextLetter()
-            If Not EOL() Then
-                Select Case Letter()
-                    Case "a"c To "z"c, "A"c To "Z"c, "_"c
-                        ProcessIdent()
-                End Select
-            End If
+            Select Case Letter()
+                Case "a"c To "z"c, "A"c To "Z"c, "_"c
+                    ProcessIdent()
+                Case Else
+                    NextLetter()
+            End Select
         End While
 
         Return Tokens
@@ -375,12 +374,13 @@ Friend Class TokenizedParser
                         Select Case txtStream.Chars(x)
                             Case vbTab, " "c
                                 x += 1
-                            ' The comment token runs from the first blank to the end of the whole
-                            ' text, not just the line, and keeps the leading blanks. RTrim then
+                            ' The comment token runs from the first blank to the end of the line,
+                            ' and keeps the leading blanks. RTrim then
                             ' drops trailing spaces.
                             Case "'"c
                                 'Monkey comment... Man! Inside Whitespaces?!
-                                x = txtStream.Length
+                                x = txtStream.IndexOfAny(New Char() {ControlChars.Cr, ControlChars.Lf}, x)
+                                If x < 0 Then x = txtStream.Length
                                 submecArameditas = TokenKind.Comment
                                 brk = True
                             Case Else
