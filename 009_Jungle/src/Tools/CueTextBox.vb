@@ -67,10 +67,10 @@ Namespace Tools
 
         Private Sub updateCue()
             ' This checks IsHandleCreated first because reading Handle would otherwise force the
-            ' window to be created early. An empty or Nothing cue sends no message.
-            If Me.IsHandleCreated AndAlso Not String.IsNullOrEmpty(Me.mCue) Then
+            ' window to be created early. An empty or Nothing cue is sent as an empty string.
+            If Me.IsHandleCreated Then
                 ' Create Unicode string suitable for LPARAM
-                Dim cueLPARAM As IntPtr = Marshal.StringToHGlobalUni(Me.mCue)
+                Dim cueLPARAM As IntPtr = Marshal.StringToHGlobalUni(If(Me.mCue, String.Empty))
 
                 ' Create LPARAM with value of 1 for TRUE, turning 
                 ' on the visibility of the cue when the control is not 
