@@ -289,8 +289,8 @@ Module Updater
         End If
 
         Dim FileToDownload As String
-        FileToDownload = "Update " & GetShortFileName(url.Replace("/", "\"))
         url = Trim(url)
+        FileToDownload = "Update " & GetShortFileName(url.Replace("/", "\"))
         Try
             If IO.File.Exists(JungleCore.Persistence.Folders.Updates & "\" & FileToDownload) Then
                 Kill(JungleCore.Persistence.Folders.Updates & "\" & FileToDownload)
