@@ -25,8 +25,15 @@ Public Class WizBrowser
             End If
             'We add the new page here.
             If Not newPage Is Nothing Then
-                ' Clear removes the old page from the panel without disposing it.
+                ' Clear removes the old page from the panel, and the old page is then disposed.
+                Dim oldControls(Me.PageBrowser.Controls.Count - 1) As System.Windows.Forms.Control
+                Me.PageBrowser.Controls.CopyTo(oldControls, 0)
                 Me.PageBrowser.Controls.Clear()
+                For Each oldControl As System.Windows.Forms.Control In oldControls
+                    If Not oldControl Is newPage Then
+                        oldControl.Dispose()
+                    End If
+                Next
                 ' PageSetInBrowser is called after the page is added, so the page's changes to
                 ' ButNext, such as disabling it, are made last.
                 Me.PageBrowser.Controls.Add(newPage)
