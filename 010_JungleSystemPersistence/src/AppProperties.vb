@@ -45,6 +45,8 @@ Public Class AppProperties
             ' The page is renamed to the key and added unless Pages already contains it.
             value.PageName = Name
             If Not Pages.Contains(value) Then Pages.Add(value)
+            PagesCache.Clear()
+            PagesCache(Name.ToLowerInvariant) = value
         End Set
     End Property
 
