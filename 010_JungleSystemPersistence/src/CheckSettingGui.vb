@@ -27,13 +27,15 @@ Public Class CheckSettingGui
             _S = value
             ChkSetting.Text = value.Label
             Try
-                ' If value.Value cannot be converted to Boolean, the empty Catch leaves the
-                ' checkbox in its previous state and the assignment still succeeds.
+                ' If value.Value cannot be converted to Boolean, the Catch clears the
+                ' checkbox without writing back to the setting, and the assignment still succeeds.
                 ChkSetting.Checked = value.Value
 
 
             Catch
-
+                RemoveHandler ChkSetting.CheckedChanged, AddressOf ChkSetting_CheckedChanged
+                ChkSetting.Checked = False
+                AddHandler ChkSetting.CheckedChanged, AddressOf ChkSetting_CheckedChanged
             End Try
         End Set
     End Property
