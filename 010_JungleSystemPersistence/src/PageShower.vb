@@ -8,7 +8,12 @@ Public Class PageShower
         Me.AutoScrollPosition = New System.Drawing.Point(0, 0)
         ' Hidden while controls are added so the page appears once rather than piece by piece.
         Me.Visible = False
+        Dim oldControls(Me.Controls.Count - 1) As Control
+        Me.Controls.CopyTo(oldControls, 0)
         Me.Controls.Clear()
+        For Each oldControl As Control In oldControls
+            oldControl.Dispose()
+        Next
         Dim maxHeight As Integer = 0
         ' Clears tips tied to the previous page's controls.
         Me.InfoTip.RemoveAll()
