@@ -104,8 +104,8 @@ Public Class SettingsExplorer
                     Dim GUI As SettingGui = TryCast(C, SettingGui)
 
                     If Not GUI Is Nothing Then
-                        Me.ActiveControl = C
                         If StrEquals(GUI.Setting.Name, SettingName, -1) Then
+                            Me.ActiveControl = C
                             GUI.RequestActivation()
                         End If
                     End If
