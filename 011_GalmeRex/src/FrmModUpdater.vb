@@ -79,16 +79,16 @@ Public Class FrmModUpdater
             If Q.UpdateRequired Or Not OnlyUpdates Then
                 Dim W As Integer = Me.DataGridView1.Rows.Add
                 Me.DataGridView1.Rows(W).Cells(0).Value = Q.SourceModule.Name
-                Me.DataGridView1.Rows(W).Cells(1).Value = Q.RemoteModule.VersionString
+                Me.DataGridView1.Rows(W).Cells(1).Value = If(Q.RemoteModule IsNot Nothing, Q.RemoteModule.VersionString, Nothing)
                 Me.DataGridView1.Rows(W).Cells(2).Value = Q.SourceModule.VersionString
                 Me.DataGridView1.Rows(W).Cells(3).Value = Q.UpdateRequired
-                Me.DataGridView1.Rows(W).Cells(4).Value = Q.RemoteModule.ShortDescription
-                Me.DataGridView1.Rows(W).Cells(5).Value = Q.RemoteModule.UpdateURL
+                Me.DataGridView1.Rows(W).Cells(4).Value = If(Q.RemoteModule IsNot Nothing, Q.RemoteModule.ShortDescription, Nothing)
+                Me.DataGridView1.Rows(W).Cells(5).Value = If(Q.RemoteModule IsNot Nothing, Q.RemoteModule.UpdateURL, Nothing)
 
                 ' Every listed module starts with a backup selected.
                 Q.KeepBackup = True
                 Me.DataGridView1.Rows(W).Cells(6).Value = Q.KeepBackup
-                Me.DataGridView1.Rows(W).Cells(7).Value = Q.RemoteModule.MoreInfoURL
+                Me.DataGridView1.Rows(W).Cells(7).Value = If(Q.RemoteModule IsNot Nothing, Q.RemoteModule.MoreInfoURL, Nothing)
                 ' The click and Done handlers read the updater back from the row's Tag.
                 Me.DataGridView1.Rows(W).Tag = Q
             End If
@@ -119,7 +119,7 @@ Public Class FrmModUpdater
         ElseIf e.ColumnIndex = 7 Then
             Dim link As Uri = Nothing
             ' Only absolute http or https links are passed to the shell.
-            If Not Uri.TryCreate(m.RemoteModule.MoreInfoURL, UriKind.Absolute, link) OrElse (link.Scheme <> Uri.UriSchemeHttp AndAlso link.Scheme <> Uri.UriSchemeHttps) Then Exit Sub
+            If m.RemoteModule Is Nothing OrElse Not Uri.TryCreate(m.RemoteModule.MoreInfoURL, UriKind.Absolute, link) OrElse (link.Scheme <> Uri.UriSchemeHttp AndAlso link.Scheme <> Uri.UriSchemeHttps) Then Exit Sub
             Dim prc As New Process
             prc.StartInfo.FileName = link.AbsoluteUri
             Try
