@@ -36,6 +36,10 @@ Public Class DocumentJobsTests
             Assert.True(doc.EditorOpen)
             Assert.Contains(doc, DocCollection.Files)
             Assert.Equal("Global a:Int", doc.EditorControl.View1.Source.Lines(1))
+            ' Saved after another document opened, it comes first among the recent documents again.
+            OpenMonkey(form, "other.monkey", "")
+            doc.SaveMe()
+            Assert.Equal(doc.FileName, DocCollection.RecentDocuments.FirstItem)
         Finally
             form.Dispose()
         End Try

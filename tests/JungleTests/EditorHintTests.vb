@@ -63,6 +63,12 @@ Public Class EditorHintTests
             doc.ShowParamHint()
             Assert.True(ed.CodeCompletionHint.IsVisible)
             Assert.Equal("Add", ed.CodeCompletionHint.Provider.GetColumnText(0, 0))
+            ' A bracket inside a string before the caret: the hint is still that of Add.
+            ed.CodeCompletionHint.Close(False)
+            doc.TextSource.Text = doc.TextSource.Text.Replace("  Add(", "  Add(1, ""x)")
+            ed.Position = New Point(12, 4)
+            doc.ShowParamHint()
+            Assert.True(ed.CodeCompletionHint.IsVisible)
         Finally
             form.Dispose()
         End Try

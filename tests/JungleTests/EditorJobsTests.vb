@@ -27,6 +27,26 @@ Public Class EditorJobsTests
         End Try
     End Sub
 
+    ''' <summary>Edit > Find: Find previous after two Find next goes back to the first match; a regex search keeps its case and its spaces.</summary>
+    <Fact>
+    Public Sub FindPreviousGoesBackAndARegexKeepsItsCaseAndSpaces()
+        Dim form = StartForm()
+        Try
+            Dim doc = OpenMonkey(form, "find.monkey", "foo" & vbLf & "foo" & vbLf & "ab Foo" & vbLf & "a b foo" & vbLf)
+            Dim panel = form.DCFindAndReplace
+            panel.CmbTextToFind.Text = "foo"
+            panel.PerformSearch(True)
+            panel.PerformSearch(True)
+            panel.PerformSearch(False)
+            Assert.Equal(0, doc.EditorControl.Codigo2.Selection.SelectionStart)
+            Dim lines = Function(pattern As String, options As QWhale.Editor.TextSource.SearchOptions) SearchManager.GetRanges(doc, pattern, options Or QWhale.Editor.TextSource.SearchOptions.UseRegex).Select(Function(r) r.StartPoint.Y)
+            Assert.Equal({2}, lines("Foo", QWhale.Editor.TextSource.SearchOptions.MatchCase))
+            Assert.Equal({3}, lines("a b", QWhale.Editor.TextSource.SearchOptions.None))
+        Finally
+            form.Dispose()
+        End Try
+    End Sub
+
     ''' <summary>Enter after a "#Rem" line closes the comment block with "#End" below it ('#' is no digit wildcard here).</summary>
     <Fact>
     Public Sub EnterAfterARemLineClosesTheCommentBlock()

@@ -23,6 +23,9 @@ Public Class EditorTypingTests
             Next
             Assert.Equal("Import ", view.Lines(0))
             Assert.True(view.CodeCompletionBox.Visible)
+            ' A second module extension in the preferences is looked for as written there.
+            Preferences.Prefs("Monkey").Value("Extensions", "") = ".monkey" & vbCrLf & ".mx" & vbCrLf
+            Assert.Contains(".mx", Intellisenser.GetMonkeyExtensions())
         Finally
             form.Dispose()
         End Try

@@ -43,6 +43,12 @@ Public Class SolutionExplorerTests
         Assert.Equal("game.monkey", Roots(0).Nodes(0).Text)
         Assert.Equal("tools.cxs", Roots(1).Nodes(0).Text)
         Assert.Equal(CustomImageList.ImageType.MainSourceFile, CType(Roots(1).Nodes(0).ImageIndex, CustomImageList.ImageType))
+
+        ' A project that lists one document twice loads with one node for it.
+        Dim Twice As New JiProj With {.ProjectName = "Twice", .MainFile = "game.monkey", .OriginalDiskLocation = Folder & "Game\"}
+        Twice.Files.AddRange({New Document With {.Filename = "game.monkey"}, New Document With {.Filename = "game.monkey"}})
+        Ex.Solution.GenerateProjectNode(Twice)
+        Assert.Equal(1, Roots(2).Nodes.Count)
     End Sub
 
     <Fact>
