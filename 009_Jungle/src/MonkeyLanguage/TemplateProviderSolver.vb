@@ -11,6 +11,7 @@ Public Class TemplateProviderSolver
     Public Sub New(ModuleName As String, UnknownType As KeyWord)
         ' Takes the first framework child whose ModulePath equals ModuleName, or Nothing when none
         ' does.
+        _unknownType = UnknownType
         Dim retval = From keywordToFind In MonkeyLanguageDocument.MonkModsFramework.Framework.Children Where keywordToFind.ModulePath = ModuleName
         If retval.Any Then
             _document = retval.First
@@ -45,7 +46,7 @@ Public Class TemplateProviderSolver
     End Function
 
     Private Function GetFromPreviousGeneric(knownGenericsDictionary As Dictionary(Of String, KeyWord)) As KeyWord
-        If knownGenericsDictionary Is Nothing Then Return Nothing
+        If knownGenericsDictionary Is Nothing OrElse _unknownType.UnlexedReturns Is Nothing Then Return Nothing
         ' Keys are the unparsed type name text.
         If knownGenericsDictionary.ContainsKey(_unknownType.UnlexedReturns) Then
             Return knownGenericsDictionary(_unknownType.UnlexedReturns)
