@@ -69,9 +69,9 @@ Public Class SolutionManager
             ' The comparison ignores case. A root node yields its Name with nothing appended, so
             ' for Name "C:\P\" and Text "Demo" the path is "C:\P\Demo.jiproj".
             If LCase(mpn) = LCase(MyExplorer.ProjectsList(0)) Then
-                N.ImageIndex = 4
+                N.ImageIndex = CustomImageList.ImageType.MainProject
             Else
-                N.ImageIndex = 2
+                N.ImageIndex = CustomImageList.ImageType.Project
             End If
             N.SelectedImageIndex = N.ImageIndex
         Next
@@ -200,7 +200,7 @@ Public Class SolutionManager
             ' One compilation cluster is announced for each main-file node, keyed by the folder
             ' that contains it. ClearAll removes the same keys.
             For Each nod In GenerateFullNodesList()
-                If nod.SelectedImageIndex = 3 Then
+                If nod.SelectedImageIndex = CustomImageList.ImageType.MainSourceFile Then
                     Dim nc As String = GetNodeLocationInDisk(nod)
                     If nc.EndsWith("\") Then nc = Microsoft.VisualBasic.Left(nc, Len(nc) - 1)
                     RaiseEvent NewCompilationCluster(nc)
@@ -314,7 +314,7 @@ Public Class SolutionManager
 
                 If MyExplorer.ProjectsList IsNot Nothing AndAlso MyExplorer.ProjectsList.GetLength(0) > 0 AndAlso MyExplorer.ProjectsList(0) = ProjectFileName Then
                     'this project was the main project.
-                    rootnode.ImageIndex = 4
+                    rootnode.ImageIndex = CustomImageList.ImageType.MainProject
                     rootnode.SelectedImageIndex = rootnode.ImageIndex
 
                 End If
@@ -367,7 +367,7 @@ Public Class SolutionManager
         For Each FileNode As TreeNode In GenerateProjectNodesList(Node)
             ' Gray "show all files" nodes share the one UnselectedFont instance. This check
             ' compares by reference, so those nodes are never saved as project files.
-            If (FileNode.ImageIndex = 1 Or FileNode.ImageIndex = 3) AndAlso FileNode.NodeFont IsNot UnselectedFont Then
+            If (FileNode.ImageIndex = CustomImageList.ImageType.SourceFile Or FileNode.ImageIndex = CustomImageList.ImageType.MainSourceFile) AndAlso FileNode.NodeFont IsNot UnselectedFont Then
                 Dim DocF As New Document
                 Dim DocO As New DocUserOptions
                 DocF.Filename = GetNodeLocationInDisk(FileNode)
@@ -390,7 +390,7 @@ Public Class SolutionManager
                 DocO.Bookmarks = DocF.Bookmarks
                 OptionsProject.Files.Add(DocO)
                 Project.Files.Add(DocF)
-                If FileNode.ImageIndex = 3 Then
+                If FileNode.ImageIndex = CustomImageList.ImageType.MainSourceFile Then
                     Project.MainFile = DocF.Filename
                     Dim CCO As New CompilerOptionsRequester
                     CCO.Filename = fn
@@ -398,7 +398,7 @@ Public Class SolutionManager
                     RaiseEvent RequestFillCompilerOptions(CCO)
                     Project.CompilerConfig = CCO.CompilerOptions
                 End If
-            ElseIf FileNode.ImageIndex = 0 Then 'Meaning, its a folder.
+            ElseIf FileNode.ImageIndex = CustomImageList.ImageType.Folder Then 'Meaning, its a folder.
                 Dim F As New JiProjUserOptions.FolderStatus
                 F.NodePath = FileNode.FullPath
                 F.Expanded = FileNode.IsExpanded
@@ -456,7 +456,7 @@ Public Class SolutionManager
         ' Clusters are removed before Nodes.Clear, because the keys are derived from the nodes
         ' that are about to be dropped.
         For Each n As TreeNode In GenerateFullNodesList()
-            If n.SelectedImageIndex = 3 Then
+            If n.SelectedImageIndex = CustomImageList.ImageType.MainSourceFile Then
                 Dim t As String = GetNodeLocationInDisk(n)
                 If t.EndsWith("\") Then t = Microsoft.VisualBasic.Left(t, Len(t) - 1)
                 RaiseEvent RemoveCompilationCluster(t)
@@ -474,7 +474,7 @@ Public Class SolutionManager
         Dim nodo As New TreeNode
         nodo.Name = Project.OriginalDiskLocation
         nodo.Text = Project.ProjectName
-        nodo.ImageIndex = 2
+        nodo.ImageIndex = CustomImageList.ImageType.Project
 
         nodo.SelectedImageIndex = nodo.ImageIndex
         MyExplorer.SolutionTree.Nodes.Add(nodo)
@@ -511,7 +511,7 @@ Public Class SolutionManager
                 ' Overwrites the Name set above. For folder nodes GetNodeLocationInDisk never
                 ' reads Name, so the value has no effect on paths.
                 ni.Name = UltraStrings.GetFolder(sename)
-                ni.ImageIndex = 0
+                ni.ImageIndex = CustomImageList.ImageType.Folder
                 ni.SelectedImageIndex = ni.ImageIndex
                 ' LoadFolders ends by calling LoadFiles on ni, so the next line loads ni's files a
                 ' second time. That second call relies on the cleanup in LoadFiles to avoid
@@ -588,7 +588,7 @@ Public Class SolutionManager
         MyExplorer.ProjectsList(UBound(MyExplorer.ProjectsList)) = GetNodeLocationInDisk(nd) & nd.Text & ".jiproj"
         RaiseEvent RefreshCompiler()
         For Each n As TreeNode In GenerateProjectNodesList(nd)
-            If n.SelectedImageIndex = 3 Then
+            If n.SelectedImageIndex = CustomImageList.ImageType.MainSourceFile Then
                 Dim nc As String = GetNodeLocationInDisk(n)
                 If nc.EndsWith("\") Then nc = Microsoft.VisualBasic.Left(nc, Len(nc) - 1)
                 RaiseEvent NewCompilationCluster(nc)
@@ -643,17 +643,17 @@ Public Class SolutionManager
                     ' The main file is matched by absolute path, built as the root location plus
                     ' Project.MainFile, with the trailing "\" trimmed on both sides.
                     If nl = mainfname Then
-                        MyNode.ImageIndex = 3
+                        MyNode.ImageIndex = CustomImageList.ImageType.MainSourceFile
                         RaiseEvent RequestSetCompilerConfiguration(Doc, Project.CompilerConfig)
                     Else
-                        MyNode.ImageIndex = 1
+                        MyNode.ImageIndex = CustomImageList.ImageType.SourceFile
                     End If
                     MyNode.SelectedImageIndex = MyNode.ImageIndex
                 End If
             ElseIf MyExplorer.ButShowAllFiles.Checked Then
                 'Se agregará el archivo con las propiedades de archivo no cargado.
                 Dim MyNode As TreeNode = Node.Nodes.Add(UltraStrings.GetShortFileName(sFic))
-                MyNode.ImageIndex = 1
+                MyNode.ImageIndex = CustomImageList.ImageType.SourceFile
                 MyNode.SelectedImageIndex = MyNode.ImageIndex
                 ' Gray nodes carry two markers. The shared font excludes them from saving, and
                 ' GrayText lets GetNodeFromFileName skip them.
@@ -679,7 +679,7 @@ Public Class SolutionManager
                 Nd.Text = UltraStrings.GetShortFileName(sname)
                 BaseTreeNode.Nodes.Add(Nd)
                 LoadFolders(Nd, Project, FilesCache)
-                Nd.ImageIndex = 0
+                Nd.ImageIndex = CustomImageList.ImageType.Folder
                 Nd.SelectedImageIndex = Nd.ImageIndex
             End If
         Next
@@ -834,7 +834,7 @@ Public Class SolutionManager
         If nf Is Nothing Then Return ""
         Dim MyNodes As List(Of TreeNode) = GenerateProjectNodesList(nf)
         For Each N As TreeNode In MyNodes
-            If N.ImageIndex = 3 Then
+            If N.ImageIndex = CustomImageList.ImageType.MainSourceFile Then
                 Dim str As String = GetNodeLocationInDisk(N)
                 If str.EndsWith("\") Then str = Microsoft.VisualBasic.Left(str, Len(str) - 1)
                 Return str
@@ -849,12 +849,12 @@ Public Class SolutionManager
         If mainFileCache <> "" Then Return mainFileCache
         Dim RNode As TreeNode = Nothing
         For Each N As TreeNode In MyExplorer.SolutionTree.Nodes
-            If N.ImageIndex = 4 Then RNode = N : Exit For
+            If N.ImageIndex = CustomImageList.ImageType.MainProject Then RNode = N : Exit For
         Next
 
         If RNode Is Nothing Then Return ""
         For Each N As TreeNode In GenerateProjectNodesList(RNode)
-            If N.ImageIndex = 3 Then
+            If N.ImageIndex = CustomImageList.ImageType.MainSourceFile Then
                 Dim str As String = GetNodeLocationInDisk(N)
                 If str.EndsWith("\") Then str = Microsoft.VisualBasic.Left(str, Len(str) - 1)
                 mainFileCache = str

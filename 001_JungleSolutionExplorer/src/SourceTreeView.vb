@@ -57,8 +57,8 @@ Friend Class TreeViewNodeSorter
         End If
 
         ' Image index 0 is CustomImageList.ImageType.Folder; nodes with any other image sort as files.
-        IsFolderSource = (SourceNode.ImageIndex = 0)
-        IsFolderDestination = (DestinationNode.ImageIndex = 0)
+        IsFolderSource = (SourceNode.ImageIndex = CustomImageList.ImageType.Folder)
+        IsFolderDestination = (DestinationNode.ImageIndex = CustomImageList.ImageType.Folder)
 
         If IsFolderSource And IsFolderDestination Then
             If SourceName < DestinationName Then
