@@ -96,22 +96,22 @@ Friend Class DCSuperTree
         For Each sn As SuperTreeNode In node.Nodes
             If sn.DisplayName = "Functions" Then
                 functions = sn
-                functions.ImageIndex = 3
+                functions.ImageIndex = AutolistImageIndex.Function
             ElseIf sn.DisplayName = "Classes" Then
                 classes = sn
-                classes.ImageIndex = 1
+                classes.ImageIndex = AutolistImageIndex.Class
             ElseIf sn.DisplayName = "Constants" Then
                 constants = sn
-                constants.ImageIndex = 2
+                constants.ImageIndex = AutolistImageIndex.Const
             ElseIf sn.DisplayName = "Globals" Then
                 globals = sn
-                globals.ImageIndex = 7
+                globals.ImageIndex = AutolistImageIndex.Global
             ElseIf sn.DisplayName = "Interfaces" Then
                 interfaces = sn
-                interfaces.ImageIndex = 8
+                interfaces.ImageIndex = AutolistImageIndex.Interface
             ElseIf sn.DisplayName = "Notes" Then
                 notes = sn
-                notes.ImageIndex = 10
+                notes.ImageIndex = AutolistImageIndex.Mark
             End If
         Next
 
@@ -159,19 +159,19 @@ Friend Class DCSuperTree
                                 NewNode.DisplayName = Mid(mKeyword.Declaration, 10)
                                 NewNode.ClickLink = file.FileName & "?" & mKeyword.DefinitionLine
                                 functions.Nodes.Add(NewNode)
-                                NewNode.ImageIndex = 3
+                                NewNode.ImageIndex = AutolistImageIndex.Function
                             Case MonkeyLanguage.eKeywordType.Const
                                 NewNode = New SuperTreeNode
                                 NewNode.DisplayName = Mid(mKeyword.Declaration, 7)
                                 NewNode.ClickLink = file.FileName & "?" & mKeyword.DefinitionLine
-                                NewNode.ImageIndex = 2
+                                NewNode.ImageIndex = AutolistImageIndex.Const
                                 constants.Nodes.Add(NewNode)
                             Case MonkeyLanguage.eKeywordType.Global
                                 NewNode = New SuperTreeNode
                                 NewNode.DisplayName = Mid(mKeyword.Declaration, 8)
                                 NewNode.ClickLink = file.FileName & "?" & mKeyword.DefinitionLine
                                 globals.Nodes.Add(NewNode)
-                                NewNode.ImageIndex = 7
+                                NewNode.ImageIndex = AutolistImageIndex.Global
                             Case MonkeyLanguage.eKeywordType.Class
                                 Dim newclass As New SuperTreeNode
                                 ' The expanded-state lookup below uses this shortened name. It
@@ -179,7 +179,7 @@ Friend Class DCSuperTree
                                 newclass.DisplayName = Mid(mKeyword.Declaration, 7)
                                 newclass.ClickLink = file.FileName & "?" & mKeyword.DefinitionLine
                                 classes.Nodes.Add(newclass)
-                                newclass.ImageIndex = 1
+                                newclass.ImageIndex = AutolistImageIndex.Class
 
                                 If mKeyword.Children IsNot Nothing Then
                                     For Each mSubKeyword In mKeyword.Children
@@ -212,7 +212,7 @@ Friend Class DCSuperTree
                                 newinterface.DisplayName = mKeyword.Declaration
                                 newinterface.ClickLink = file.FileName & "?" & mKeyword.DefinitionLine
                                 interfaces.Nodes.Add(newinterface)
-                                newinterface.ImageIndex = 8
+                                newinterface.ImageIndex = AutolistImageIndex.Interface
                                 If mKeyword.Children IsNot Nothing Then
                                     For Each mSubKeyword In mKeyword.Children
                                         If Not ultraStrings.StrEquals(mSubKeyword.Shortname, "super") AndAlso Not ultraStrings.StrEquals(mSubKeyword.Shortname, "self") Then
@@ -283,26 +283,26 @@ Friend Class DCSuperTree
     Private Sub SetIconAndShortenDisplayName(ByVal SubNode As MonkeyLanguage.KeyWord, ByVal NewNode2 As SuperTreeNode)
         Select Case SubNode.Kind
             Case MonkeyLanguage.eKeywordType.Class
-                NewNode2.ImageIndex = 1
+                NewNode2.ImageIndex = AutolistImageIndex.Class
                 NewNode2.DisplayName = Mid(NewNode2.DisplayName, 7)
             Case MonkeyLanguage.eKeywordType.Const
-                NewNode2.ImageIndex = 2
+                NewNode2.ImageIndex = AutolistImageIndex.Const
                 NewNode2.DisplayName = Mid(NewNode2.DisplayName, 7)
             Case MonkeyLanguage.eKeywordType.Field
-                NewNode2.ImageIndex = 5
+                NewNode2.ImageIndex = AutolistImageIndex.Field
                 NewNode2.DisplayName = Mid(NewNode2.DisplayName, 7)
             Case MonkeyLanguage.eKeywordType.Function
-                NewNode2.ImageIndex = 3
+                NewNode2.ImageIndex = AutolistImageIndex.Function
                 NewNode2.DisplayName = Mid(NewNode2.DisplayName, 10)
             Case MonkeyLanguage.eKeywordType.Global
-                NewNode2.ImageIndex = 7
+                NewNode2.ImageIndex = AutolistImageIndex.Global
                 NewNode2.DisplayName = Mid(NewNode2.DisplayName, 8)
             Case MonkeyLanguage.eKeywordType.Method
-                NewNode2.ImageIndex = 4
+                NewNode2.ImageIndex = AutolistImageIndex.Method
                 NewNode2.DisplayName = Mid(NewNode2.DisplayName, 8)
             ' These kinds keep their full declaration text and share icon 6.
             Case MonkeyLanguage.eKeywordType.Module, MonkeyLanguage.eKeywordType.Local, MonkeyLanguage.eKeywordType.Parameter, MonkeyLanguage.eKeywordType.Framework, MonkeyLanguage.eKeywordType.LocalScope, MonkeyLanguage.eKeywordType.ResWord
-                NewNode2.ImageIndex = 6
+                NewNode2.ImageIndex = AutolistImageIndex.Local
         End Select
     End Sub
 

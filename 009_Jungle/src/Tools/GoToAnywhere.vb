@@ -68,21 +68,21 @@ Public Class GoToAnywhere
                 newNode.ImageIndex = -1
                 Select Case kw.Kind
                     Case MonkeyLanguage.eKeywordType.Class
-                        newNode.ImageIndex = 1
+                        newNode.ImageIndex = AutolistImageIndex.Class
                     Case MonkeyLanguage.eKeywordType.Const
-                        newNode.ImageIndex = 2
+                        newNode.ImageIndex = AutolistImageIndex.Const
                     Case MonkeyLanguage.eKeywordType.Global
-                        newNode.ImageIndex = 7
+                        newNode.ImageIndex = AutolistImageIndex.Global
                     Case MonkeyLanguage.eKeywordType.Function
-                        newNode.ImageIndex = 3
+                        newNode.ImageIndex = AutolistImageIndex.Function
                     Case MonkeyLanguage.eKeywordType.Method
-                        newNode.ImageIndex = 4
+                        newNode.ImageIndex = AutolistImageIndex.Method
                     Case MonkeyLanguage.eKeywordType.Field
-                        newNode.ImageIndex = 5
+                        newNode.ImageIndex = AutolistImageIndex.Field
                     Case MonkeyLanguage.eKeywordType.Local, MonkeyLanguage.eKeywordType.Parameter
-                        newNode.ImageIndex = 6
+                        newNode.ImageIndex = AutolistImageIndex.Local
                     Case MonkeyLanguage.eKeywordType.Interface
-                        newNode.ImageIndex = 8
+                        newNode.ImageIndex = AutolistImageIndex.Interface
                 End Select
 
                 If newNode.ImageIndex >= 0 Then
