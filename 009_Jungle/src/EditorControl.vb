@@ -188,8 +188,8 @@ Partial Class EditorControl
 
             ' Errors are always drawn red; warnings use the foreground colour of scheme style 2
             ' when the style count check passes.
-            If e.DrawStage = CType(1, QWhale.Editor.DrawStage) AndAlso _
-             e.DrawState = CType(2, QWhale.Editor.DrawState) AndAlso TDBackgroundCompiler.ErrorFiles.ContainsKey(Document.FileName) Then
+            If e.DrawStage = QWhale.Editor.DrawStage.After AndAlso _
+             e.DrawState = QWhale.Editor.DrawState.Text AndAlso TDBackgroundCompiler.ErrorFiles.ContainsKey(Document.FileName) Then
                 Dim ErrFiles As Dictionary(Of Integer, ErrorDetails) = TDBackgroundCompiler.ErrorFiles(Document.FileName)
                 If SyntaxEdit1 Is Nothing Then
                     StartUp.WriteInConsole("Something is wrong!", True)
@@ -1031,11 +1031,11 @@ Partial Class EditorControl
         ' Nothing happens when no bookmark qualifies.
         If found >= 0 AndAlso found < TextSource.BookMarks.Count Then
             Dim bm As QWhale.Editor.TextSource.IBookMark = TextSource.BookMarks(found)
-            TextSource.BeginUpdate(CType(0, QWhale.Editor.TextSource.UpdateReason))
+            TextSource.BeginUpdate(QWhale.Editor.TextSource.UpdateReason.Other)
             ' EndUpdate in Finally keeps BeginUpdate and EndUpdate balanced even if the jump
             ' throws.
             Try
-                TextSource.State = TextSource.State Or CType(294912, QWhale.Editor.TextSource.NotifyState)
+                TextSource.State = TextSource.State Or (QWhale.Editor.TextSource.NotifyState.CenterLine Or QWhale.Editor.TextSource.NotifyState.KeepOrigin)
                 StartUp.Padre.Jumps.JumpTo(Document.FileName, New Point(bm.Pos, bm.Line), JumpManager.JumpPosition.Centered, True)
 
             Finally
