@@ -260,8 +260,8 @@ Friend Class SearchManager
 
         End If
 
-        Options = Options Or CType(2048, TextSource.SearchOptions)
-        Options = Options Or CType(1024, TextSource.SearchOptions)
+        Options = Options Or TextSource.SearchOptions.FindAll
+        Options = Options Or TextSource.SearchOptions.EntireScope
 
         If Source Is Nothing Then
             Source = New SyntaxEdit()
