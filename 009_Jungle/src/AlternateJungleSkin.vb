@@ -65,7 +65,7 @@ Public Class AlternateJungleSkin
                     graphics.DrawString("2", marlett, fore, bounds)
                 End If
                 marlett.Dispose()
-            Case CType(4, Rendering.SandDockButtonType)
+            Case Rendering.SandDockButtonType.WindowPosition
                 Dim marlett As New Font("marlett", 9)
                 graphics.DrawString("u", marlett, fore, bounds)
                 marlett.Dispose()
