@@ -87,7 +87,7 @@ Class DocCollection
                 loadedEditor.EditorOpen = True ' we do not like this , should be activated automatically by the open method of the editor control
             Else
                 'Editor already loaded and visible
-                CType(loadedEditor.EditorControl, TD.SandDock.DockControl).Open(TD.SandDock.WindowOpenMethod.Activate)
+                loadedEditor.EditorControl.Open(TD.SandDock.WindowOpenMethod.Activate)
             End If
 
 
@@ -111,7 +111,7 @@ Class DocCollection
                 If Editor.EditorOpen = False Then
                     Editor.EditorOpen = True
                 Else
-                    CType(Editor.EditorControl, TD.SandDock.TabbedDocument).Open()
+                    Editor.EditorControl.Open()
                 End If
 
                 Return Editor
@@ -166,9 +166,9 @@ Class DocCollection
         If Editor.EditorOpen Then
             ' Only an open editor has a dock control to update. An empty DocGUID keeps the
             ' control's own Guid, and PersistState is set only when the Guid is replaced.
-            If Not CType(Editor.EditorControl, TD.SandDock.DockControl).Guid.ToString = Doc.DocGUID AndAlso Doc.DocGUID <> "" Then
-                CType(Editor.EditorControl, TD.SandDock.DockControl).Guid = New Guid(Doc.DocGUID)
-                CType(Editor.EditorControl, TD.SandDock.TabbedDocument).PersistState = True
+            If Not Editor.EditorControl.Guid.ToString = Doc.DocGUID AndAlso Doc.DocGUID <> "" Then
+                Editor.EditorControl.Guid = New Guid(Doc.DocGUID)
+                Editor.EditorControl.PersistState = True
             End If
         End If
 
@@ -359,8 +359,8 @@ Class DocCollection
 
                 '---- Alinear la GUId del control con el documento
                 If [Each].EditorControl IsNot Nothing Then
-                    If [Each].EditorControl IsNot Nothing AndAlso Not CType([Each].EditorControl, TD.SandDock.DockControl).Guid.ToString = Doc.DocGUID Then
-                        Doc.DocGUID = CType([Each].EditorControl, TD.SandDock.DockControl).Guid.ToString
+                    If [Each].EditorControl IsNot Nothing AndAlso Not [Each].EditorControl.Guid.ToString = Doc.DocGUID Then
+                        Doc.DocGUID = [Each].EditorControl.Guid.ToString
                     End If
                 Else
                     If [Each].Serializer IsNot Nothing Then
