@@ -100,7 +100,7 @@ Class KeywordFromTextPositionSolver
             Call MonkeyDocParser.ParseVariable(TempKeyword, Params(0), False)
 
             If UpdateStatus Then
-                CType(StartUp.Padre.Status, TD.SandBar.LabelItem).Text = "Could not determine intelliprompt for " & Params(0)
+                StartUp.Padre.Status.Text = "Could not determine intelliprompt for " & Params(0)
             End If
 
 
@@ -313,9 +313,9 @@ Class KeywordFromTextPositionSolver
             Dim elem As ElementRequest = ResultList.First.Value
             If ((elem.RequestedItem IsNot Nothing) And elem.TemplateProvider IsNot Nothing AndAlso elem.RequestedItem.DataKind.SemantedMembers IsNot Nothing) Then
                 Dim Desc As String = "Data provider for " & elem.RequestedItem.Shortname & " is " & elem.RequestedItem.DataKind.SemantedMembers.Shortname
-                CType(StartUp.Padre.Status, TD.SandBar.LabelItem).Text = Desc
+                StartUp.Padre.Status.Text = Desc
             Else
-                CType(StartUp.Padre.Status, TD.SandBar.LabelItem).Text = "Could not determine data provider."
+                StartUp.Padre.Status.Text = "Could not determine data provider."
             End If
 
         End If
