@@ -41,7 +41,7 @@ Partial Friend Class MainForm
                             ' A layout that SetLayout rejects is ignored and the current layout
                             ' stays. The reader and stream are still closed afterwards.
                             Try
-                                CType(Padre.DockingEngine, TD.SandDock.SandDockManager).SetLayout(ls.ReadToEnd)
+                                Padre.DockingEngine.SetLayout(ls.ReadToEnd)
                             Catch
                             End Try
 
@@ -59,7 +59,7 @@ Partial Friend Class MainForm
                             Dim bls As New StreamReader(bfr)
 
                             Try
-                                CType(Padre.ToolbarEngine, TD.SandBar.SandBarManager).SetLayout(bls.ReadToEnd)
+                                Padre.ToolbarEngine.SetLayout(bls.ReadToEnd)
                             Catch
                             End Try
 
