@@ -1184,7 +1184,7 @@ Partial Class EditorControl
         If e.Button = Windows.Forms.MouseButtons.Right And Codigo2.Selection.SelectionLength = 0 Then
             Codigo2.GetHitTest(e.X, e.Y, hit)
             If hit IsNot Nothing Then
-                Codigo2.Position = New Point(hit.Pos, CInt(hit.Line))
+                Codigo2.Position = New Point(hit.Pos, hit.Line)
             End If
         End If
     End Sub
