@@ -181,7 +181,6 @@ Friend NotInheritable Class BitCThreadedReader
         Dim B As Long
         Dim buffer(4096) As Byte
         Dim Ar As IAsyncResult
-        Dim hinome As Object = Nothing
         Dim Read As String = ""
         Try
             Do Until Process.HasExited
