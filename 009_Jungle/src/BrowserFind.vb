@@ -10,7 +10,6 @@ Public Class BrowserFind
                 Exit Sub
             End If
         End If
-        Dim f As String = TxtToFind.Text
         StartUp.Padre.GetCodeControl()
 
     End Sub
