@@ -922,7 +922,6 @@ Partial Class EditorControl
                     View1.Braces.BracesOptions = QWhale.Editor.TextSource.BracesOptions.InArea
                     View1.Braces.FontStyle = Drawing.FontStyle.Regular
                     View1.Braces.UseRoundRect = False
-                    Dim A As New ColorConverter
                     Try
                         ' FromHtml accepts colour names or #RRGGBB; an unreadable value falls back
                         ' to red.
