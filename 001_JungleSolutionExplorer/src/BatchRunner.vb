@@ -38,7 +38,6 @@ Public Class BatchRunner
         ' Set before the worker starts, so the %VAR% expansion and the commands launched
         ' afterwards see these values.
         SetEnvironmentVars(project)
-        Dim newLista As List(Of JiProj.JIProBatch) = lista.ToList()
         Dim pts As New ParameterizedThreadStart(AddressOf ThreadedProcessList)
         Dim t As New Thread(pts)
         ' A background thread does not keep the application alive on exit.
