@@ -21,7 +21,6 @@ Module MonkeyDocGenerator
         ' Zero-based count of lines read, including lines read inside a #rem block. Messages and
         ' FindItemAt add 1 to it.
         Dim LineNum As Integer = 0
-        Dim ReadingRaw As Boolean = False
         Dim RemData As String = ""
         Dim footer As String = ""
         Dim header As String = ""
