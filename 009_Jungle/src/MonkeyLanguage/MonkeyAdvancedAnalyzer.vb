@@ -67,8 +67,6 @@ Namespace MonkeyLanguage
 			Dim snap As Snapshot = TryCast(objSnap, Snapshot)
 			If snap Is Nothing Then Exit Sub
 
-			Dim we As Date = Now
-
 			Dim fScop As New Task(Sub() CheckLocalShadowing(snap, snap.docKeyword))
 			fScop.Start()
 
