@@ -1,6 +1,6 @@
 Public Class SetMonkeyTarget
 
-	Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButClose.Click
+	Private Sub ButClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButClose.Click
 		Me.DialogResult = DialogResult.OK
 	End Sub
 

@@ -47,14 +47,14 @@ Public Class WizBrowser
             End If
         End Set
     End Property
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButCancel.Click
+    Private Sub ButCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButCancel.Click
         ' Page must be set before either button is used.
         If Me.Page.CancelRequested() Then
             RaiseEvent CloseRequested(Me, New EventArgs)
         End If
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButNext.Click
+    Private Sub ButNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButNext.Click
         ' NextRequested runs before NextPage, so a page can store its selection first. NextPage
         ' builds a new page on every call.
         If Page.NextRequested() Then
