@@ -345,7 +345,7 @@ Class JungleConnection
 	''' <summary>
 	''' The process is stopped first, then the panel is removed from its language.
 	''' </summary>
-	Private Sub ButtonItem1_Activate(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButClose.Click
+	Private Sub ButClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButClose.Click
 		If IsRunning() Then
 			ButStopExecution.PerformActivate()
 		End If
@@ -623,7 +623,7 @@ Class JungleConnection
 		Next
 	End Sub
 
-	Private Sub ButtonItem1_Activate_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButHighPriority.Activate
+	Private Sub ButHighPriority_Activate(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButHighPriority.Activate
 		BoostPriority(Reader.Process, Reader.Process.Id, Diagnostics.ProcessPriorityClass.AboveNormal)
 	End Sub
 
@@ -653,7 +653,7 @@ Class JungleConnection
 		End If
 	End Sub
 
-	Private Sub ButtonItem1_Activate_2(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButOpenDebugWindow.Activate
+	Private Sub ButOpenDebugWindow_Activate(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButOpenDebugWindow.Activate
 		RaiseEvent RequestDebuger(Me)
 	End Sub
 	''' <summary>
