@@ -469,7 +469,7 @@ Friend Class DCSuperTree
         RefreshTreeMode()
     End Sub
 
-    Private Sub ButtonItem1_Activate(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButShowAllFiles.Activate
+    Private Sub ButShowAllFiles_Activate(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButShowAllFiles.Activate
         ' The toggle is saved to the AllFilesShortcuts preference before the tree is re-filtered.
         ButShowAllFiles.Checked = Not ButShowAllFiles.Checked
         Prefs.Page("General").Value("AllFilesShortcuts", "True") = ButShowAllFiles.Checked
