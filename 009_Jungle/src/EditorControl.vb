@@ -1269,7 +1269,7 @@ Partial Class EditorControl
     End Sub
 
     Private Sub View1_DragDrop(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles View1.DragDrop
-        StartUp.Padre.Form1_DragDrop(sender, e)
+        StartUp.Padre.MainForm_DragDrop(sender, e)
     End Sub
 
     Private Sub View1_DragEnter(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles View1.DragEnter
@@ -1277,7 +1277,7 @@ Partial Class EditorControl
         View1.AllowDrop = True
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then
             e.Effect = DragDropEffects.All
-            StartUp.Padre.Form1_DragEnter(sender, e)
+            StartUp.Padre.MainForm_DragEnter(sender, e)
             ' Set again after the main window's handler so file drops stay accepted whatever it
             ' set.
             e.Effect = DragDropEffects.All

@@ -469,7 +469,7 @@ Partial Class MainForm
     ''' No is treated as discard. CloseSolution runs before the template dialog opens, so cancelling
     ''' that dialog still leaves no solution open.
     ''' </summary>
-    Private Sub MenuButtonItem1_Activate_1(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuNewsolution.Activate, TBNewSolution.Activate
+    Private Sub MnuNewSolution_Activate(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuNewsolution.Activate, TBNewSolution.Activate
 
 
         If DCSolutionExplorer.Solution.LoadingSolution Then

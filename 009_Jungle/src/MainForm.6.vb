@@ -275,7 +275,7 @@ Partial Friend Class MainForm
 
     End Sub
 
-    Friend Sub Form1_DragEnter(ByVal sender As Object, _
+    Friend Sub MainForm_DragEnter(ByVal sender As Object, _
         ByVal e As System.Windows.Forms.DragEventArgs) Handles _
         Me.DragEnter
 
@@ -290,7 +290,7 @@ Partial Friend Class MainForm
         End If
     End Sub
 
-    Friend Sub Form1_DragDrop(ByVal sender As Object, _
+    Friend Sub MainForm_DragDrop(ByVal sender As Object, _
         ByVal e As System.Windows.Forms.DragEventArgs) Handles _
         Me.DragDrop
         ' Process all the dropped files.
@@ -816,7 +816,7 @@ Partial Friend Class MainForm
         TrackWindowState()
     End Sub
 
-    Private Sub MenuButtonItem1_Activate(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuGotoAnywhere.Activate
+    Private Sub MnuGotoAnywhere_Activate(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuGotoAnywhere.Activate
         Dim xasd As New Tools.GoToAnywhere
         xasd.ShowDialog()
     End Sub
