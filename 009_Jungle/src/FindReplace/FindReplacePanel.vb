@@ -385,7 +385,7 @@ Public Class FindReplacePanel
         End If
     End Sub
 
-    Private Sub CmbTextToFind_KeyPress1(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles CmbReplace.KeyPress, CmbTextToFind.KeyPress
+    Private Sub FindCombos_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles CmbReplace.KeyPress, CmbTextToFind.KeyPress
         ' Enter runs Find next only from the find box; Enter in the replace box is left alone.
         If e.KeyChar = ChrW(13) And sender Is CmbTextToFind Then
             e.Handled = True
