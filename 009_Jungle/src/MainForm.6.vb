@@ -817,8 +817,8 @@ Partial Friend Class MainForm
     End Sub
 
     Private Sub MnuGotoAnywhere_Activate(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuGotoAnywhere.Activate
-        Dim xasd As New Tools.GoToAnywhere
-        xasd.ShowDialog()
+        Dim goToAnywhere As New Tools.GoToAnywhere
+        goToAnywhere.ShowDialog()
     End Sub
 
 
@@ -833,10 +833,5 @@ Partial Friend Class MainForm
             MyBase.Dispose(disposing)
         End Try
     End Sub
-
-#Region "3.0 Split components"
-
-
-#End Region
 
 End Class
