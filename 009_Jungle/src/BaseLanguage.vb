@@ -481,8 +481,7 @@ SaveAgain:
   ''' </summary>
   Public Shared Function GetSaveEncoding(ByVal Text As TextSource) As Encoding
     Dim Unicode As Boolean = False
-    Dim dsalj As String = Text.Text
-    Dim reader As New StringReader(dsalj)
+    Dim reader As New StringReader(Text.Text)
     If CBool(Preferences.Prefs.Page("Editor").Value("ForceUnicode", "False")) Then
       If CBool(Preferences.Prefs.Page("Editor").Value("BigEndian", "False")) = True Then
         reader.Close()
@@ -753,7 +752,7 @@ SaveAgain:
     End If
   End Sub
   Public Overridable Sub ClearResources()
-    ClearConnections_FIX()
+    ClearConnections()
     If StartUp.Padre.DCBackgroundCompiler.HasCluster(FileName) Then
       StartUp.Padre.DCBackgroundCompiler.RemoveCompilationCluster(FileName)
     End If
@@ -762,7 +761,7 @@ SaveAgain:
   ''' <summary>
   ''' Iterates a copy because RemoveConnection removes each item from Connections.
   ''' </summary>
-  Public Sub ClearConnections_FIX()
+  Public Sub ClearConnections()
     Dim ConnectionsCopy As List(Of JungleConnection)
     If Connections IsNot Nothing AndAlso Connections.Count > 0 Then
       ConnectionsCopy = Connections.ToList

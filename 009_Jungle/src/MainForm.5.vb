@@ -517,7 +517,7 @@ Partial Friend Class MainForm
 
                     cod.TextSource.Modified = False
                     DocCollection.Files.Remove(db.Document)
-                    cod.ClearConnections_FIX()
+                    cod.ClearConnections()
                     Try
                         ' This still runs under the old FileName, so it removes the compilation
                         ' cluster keyed by the old path. Moving it after the rename below would
