@@ -66,14 +66,14 @@ Class JungleConnection
 		Padre.RefreshCompilerToolbar()
 		' A new reader is made for every run. Assigning it to the WithEvents Reader also hooks
 		' Reader_EndDebug and Reader_EndStandardOutput to this reader.
-		Dim Readx As New TReader
-		Reader = Readx
-		Readx.AsyncEvents = False
+		Dim newReader As New TReader
+		Reader = newReader
+		newReader.AsyncEvents = False
 
 
-		AddHandler Readx.NewOutputData, AddressOf Ev_NewOutputByte
-		AddHandler Readx.NewErrorByte, AddressOf Ev_NewErrorByte
-		AddHandler Readx.EndStandardOutput, AddressOf Ev_EndOutPut
+		AddHandler newReader.NewOutputData, AddressOf Ev_NewOutputByte
+		AddHandler newReader.NewErrorByte, AddressOf Ev_NewErrorByte
+		AddHandler newReader.EndStandardOutput, AddressOf Ev_EndOutPut
 
 
 		AddWarning(Compiler & " " & Params)
@@ -84,7 +84,7 @@ Class JungleConnection
 			SetStatus(CurrentStatus.Running)
 			' The memory guard setting is read again on each run and defaults to off.
 			FlagCheckProtection = CType(Preferences.Prefs.Page("General").Value("ConnectionsMemProtection", False), Boolean)
-			Readx.EmpezarLectura(Compiler, UltraStrings.GetFolder(Compiler), Params, ProcessPriorityClass.Normal, "")
+			newReader.EmpezarLectura(Compiler, UltraStrings.GetFolder(Compiler), Params, ProcessPriorityClass.Normal, "")
 			' Set after the reader has started; IsRunning depends on this flag once a process
 			' exists.
 			ended = False
@@ -360,7 +360,7 @@ Class JungleConnection
 				' process; otherwise only the main process is killed.
 				If CType(Preferences.Prefs.Page("General").Value("DeleteAllTree", "true"), Boolean) Then
 					AddError("Sending Kill signal...")
-                    TerminateProcessTree2(Reader.Process)
+                    TerminateProcessTree(Reader.Process)
                     If Not Reader.Process.WaitForExit(1500) Then ' a kill is not carried out at once
                         AddWarning("Connection could not be closed.")
                     Else
@@ -392,7 +392,7 @@ Class JungleConnection
 	End Sub
 
 
-	Private Sub TerminateProcessTree2(ByVal P As Process)
+	Private Sub TerminateProcessTree(ByVal P As Process)
 		Dim Proc = GenerateProcessTree(P)
 
 		If Proc.Any(Function(childproc)
@@ -607,10 +607,10 @@ Class JungleConnection
 		Dim x1 As IntPtr = MainP.Handle
 		For Each p In Prox
 			Dim pbi As New PROCESS_BASIC_INFORMATION()
-			Dim OutpArameter As UInt32
+			Dim returnLength As UInt32
 			Try
 				If p.HasExited Then Continue For
-				NtQueryInformationProcess(p.Handle, 0, pbi, Marshal.SizeOf(pbi), OutpArameter)
+				NtQueryInformationProcess(p.Handle, 0, pbi, Marshal.SizeOf(pbi), returnLength)
 				If pbi.InheritedFromUniqueProcessId = ProcessID Then
 					BoostPriority(p, pbi.UniqueProcessId, Priority)
 
