@@ -807,11 +807,11 @@ Public Class Preferences
 
         ' This value comes from RoundTabs. The window is invalidated only when the renderer's flag
         ' actually changes.
-        Dim darkTabs As Boolean = CBool(Prefs.Page("General").Value("RoundTabs", "False"))
-        Dim skinnier As JungleIdeSkin = TryCast(StartUp.Padre.DockingEngine.Renderer, JungleIdeSkin)
-        If Not skinnier Is Nothing Then
-            If darkTabs <> skinnier.RoundTabs Then
-                skinnier.RoundTabs = darkTabs
+        Dim roundTabs As Boolean = CBool(Prefs.Page("General").Value("RoundTabs", "False"))
+        Dim skin As JungleIdeSkin = TryCast(StartUp.Padre.DockingEngine.Renderer, JungleIdeSkin)
+        If Not skin Is Nothing Then
+            If roundTabs <> skin.RoundTabs Then
+                skin.RoundTabs = roundTabs
                 StartUp.Padre.Invalidate(False)
             End If
         End If
