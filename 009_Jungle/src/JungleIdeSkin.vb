@@ -297,7 +297,7 @@ Public Class JungleIdeSkin
     Private Function IsInactive(ByVal state As DrawItemState) As Boolean
         Return (state And DrawItemState.Inactive) = DrawItemState.Inactive
     End Function
-    Private Function IsChecked(ByVal state As DrawItemState) As Boolean
+    Private Function HasNoAccelerator(ByVal state As DrawItemState) As Boolean
         Return (state And DrawItemState.NoAccelerator) = DrawItemState.NoAccelerator
     End Function
     Protected Overrides Sub DrawTitleBarBackground(ByVal graphics As System.Drawing.Graphics, ByVal bounds As System.Drawing.Rectangle, ByVal focused As Boolean)
