@@ -20,7 +20,7 @@ Public Class ColorSchemaEditor
         InitializeComponent()
         'Add any initialization after the InitializeComponent() call.
 
-        Dim CurrencyMaster As String = Persistence.Folders.ColorDefinitions
+        Dim userSchemesFolder As String = Persistence.Folders.ColorDefinitions
         Try
             ' Shipped schemes are copied into the user's folder when missing there or older than
             ' the shipped file. Every failure is swallowed, so a file that cannot be read or
@@ -30,10 +30,10 @@ Public Class ColorSchemaEditor
                 Try
                     Dim FileName As String = UltraStrings.GetShortFileName(sdfile)
                     Dim update As Boolean = False
-                    If Not IO.File.Exists(CurrencyMaster & "\" & FileName) Then
+                    If Not IO.File.Exists(userSchemesFolder & "\" & FileName) Then
                         update = True
                     Else
-                        Dim targetmodified As DateTime = IO.File.GetLastWriteTime(CurrencyMaster & "\" & FileName)
+                        Dim targetmodified As DateTime = IO.File.GetLastWriteTime(userSchemesFolder & "\" & FileName)
                         Dim srctmodified As DateTime = IO.File.GetLastWriteTime(sdfile)
                         ' Only a strictly newer shipped file replaces the user's copy. A copy with
                         ' an equal or later write time is kept.
@@ -41,10 +41,10 @@ Public Class ColorSchemaEditor
                     End If
                     If update Then
                         Try
-                            If IO.File.Exists(CurrencyMaster & "\" & FileName) Then
-                                Kill(CurrencyMaster & "\" & FileName)
+                            If IO.File.Exists(userSchemesFolder & "\" & FileName) Then
+                                Kill(userSchemesFolder & "\" & FileName)
                             End If
-                            FileCopy(sdfile, CurrencyMaster & "\" & FileName)
+                            FileCopy(sdfile, userSchemesFolder & "\" & FileName)
                             StartUp.WriteInConsole("Color scheme " & FileName & " has been installed or updated.", True)
                         Catch
                         End Try
