@@ -520,12 +520,12 @@ Friend Module LanguagesManager
         If ext.StartsWith(".") Then
             ext = Mid(ext, 2)
         End If
-        For Each mang In Languages
-            If mang.Extensions.Count > 0 Then
+        For Each language In Languages
+            If language.Extensions.Count > 0 Then
                 ' Languages are checked in list order, and the first matching extension decides
                 ' the result. If that language's StartLanguage returns False, Nothing is returned
                 ' and later languages are not tried.
-                For Each extension In mang.Extensions
+                For Each extension In language.Extensions
                     If extension.StartsWith(".") Then
                         extension = Mid(extension, 2)
                     End If
@@ -533,7 +533,7 @@ Friend Module LanguagesManager
 
                         ' Each call returns a fresh instance of the registered language's type,
                         ' not the registered instance.
-                        Dim spInstance As BaseLanguage = CType(mang.LanguageInstance.Instantiate(mang.LanguageInstance.GetType()), BaseLanguage)
+                        Dim spInstance As BaseLanguage = CType(language.LanguageInstance.Instantiate(language.LanguageInstance.GetType()), BaseLanguage)
                         If spInstance.StartLanguage Then
                             Return spInstance
                         Else
