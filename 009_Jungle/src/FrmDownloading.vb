@@ -155,7 +155,7 @@ Public Class FrmDownloading
         If Ret Then JungleTaskBar.SetProgressState(TaskBarStatus.Normal)
 
         Dim old As Date = Now
-        Dim Ole As Date = Now
+        Dim downloadStart As Date = Now
         While True
 
             Dim r As Integer
@@ -190,13 +190,13 @@ Public Class FrmDownloading
                     Return False
                 End If
                 If Now > old.AddSeconds(0.1) Then
-                    Dim sp As TimeSpan = Now - Ole
+                    Dim sp As TimeSpan = Now - downloadStart
                     Dim ls As Double
 
                     sp = sp.Duration
                     ls = sp.TotalMilliseconds
                     ' Waits until 100 ms have passed to avoid dividing by a tiny time. The rate is
-                    ' the average since the start, because Ole is never reset.
+                    ' the average since the start, because downloadStart is never reset.
                     If ls > 100 Then
                         Dim s As Double = ls / 1000
                         Dim kbs As Double
