@@ -387,7 +387,7 @@ Public Class FindReplacePanel
 
     Private Sub FindCombos_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles CmbReplace.KeyPress, CmbTextToFind.KeyPress
         ' Enter runs Find next only from the find box; Enter in the replace box is left alone.
-        If e.KeyChar = ChrW(13) And sender Is CmbTextToFind Then
+        If e.KeyChar = vbCr And sender Is CmbTextToFind Then
             e.Handled = True
             Me.ButFindNext.PerformClick()
         ElseIf e.KeyChar = ChrW(27) Then
@@ -433,14 +433,14 @@ Public Class FindReplacePanel
             ' history is dropped.
             SearchCue.Clear()
 
-            Dim getd As LinkedList(Of IRange)
+            Dim fileRanges As LinkedList(Of IRange)
             If SRManager.Files.ContainsKey(CData.Document.FileName) Then
-                getd = SRManager.Files(CData.Document.FileName)
-                If getd Is Nothing = False Then
+                fileRanges = SRManager.Files(CData.Document.FileName)
+                If fileRanges Is Nothing = False Then
                     ' Only matches on the caret's line and to the right of the caret are shifted.
                     ' Other lines keep their columns, since a replacement without line breaks
                     ' changes no other line.
-                    For Each current As IRange In getd
+                    For Each current As IRange In fileRanges
                         If current.StartPoint.Y = CData.Codigo2.Position.Y Then
                             If current.StartPoint.X > CData.Codigo2.Position.X Then
                                 current.StartPoint = New Point(current.StartPoint.X - CStart, current.StartPoint.Y)
@@ -472,15 +472,15 @@ Public Class FindReplacePanel
             If CFile Is Nothing = False Then
                 ' VB array bounds are upper indexes, so this holds Count + 1 slots and one stays
                 ' Nothing; the Nothing check in the loop skips it.
-                Dim getrag As Range() = New Range(current.Value.Count) {}
-                current.Value.CopyTo(getrag, 0)
-                Array.Sort(getrag, New RangeComparer)
+                Dim sortedRanges As Range() = New Range(current.Value.Count) {}
+                current.Value.CopyTo(sortedRanges, 0)
+                Array.Sort(sortedRanges, New RangeComparer)
                 ' Replacing in reverse document order keeps the positions of matches not yet
                 ' replaced valid, since each edit only shifts text that follows it.
-                Array.Reverse(getrag)
+                Array.Reverse(sortedRanges)
                 CFile.TextSource.BeginUpdate()
-                For i As Integer = 0 To UBound(getrag)
-                    Dim CRange As Range = getrag(i)
+                For i As Integer = 0 To UBound(sortedRanges)
+                    Dim CRange As Range = sortedRanges(i)
                     If CRange Is Nothing = False AndAlso CFile Is Nothing = False Then
                         ' Each delete and insert pair is grouped as one undo update; BeginUpdate
                         ' covers the whole file.
