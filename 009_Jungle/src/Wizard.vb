@@ -167,14 +167,14 @@ Public Class Wizard
 
             RTM.Refresh()
             ' Ok, downloaded monkey... now, what?
-            Dim CarFol As New FolderBrowserDialog
+            Dim folderDialog As New FolderBrowserDialog
 
-            CarFol.Description = "Select the folder to install the Monkey Demo"
-            CarFol.SelectedPath = My.Computer.FileSystem.SpecialDirectories.MyDocuments
+            folderDialog.Description = "Select the folder to install the Monkey Demo"
+            folderDialog.SelectedPath = My.Computer.FileSystem.SpecialDirectories.MyDocuments
 
-            Dim FolderResult As DialogResult = CarFol.ShowDialog()
+            Dim FolderResult As DialogResult = folderDialog.ShowDialog()
 
-            If FolderResult <> System.Windows.Forms.DialogResult.OK OrElse CarFol.SelectedPath = "" Then
+            If FolderResult <> System.Windows.Forms.DialogResult.OK OrElse folderDialog.SelectedPath = "" Then
                 e.Cancel = True : RTM.Dispose()
                 Exit Sub
             End If
@@ -183,18 +183,18 @@ Public Class Wizard
             RTM.Refresh()
 
             ' Decompress the ZIP file here...
-            JungleCore.ZipUtil.UnZipFiles(JungleCore.Persistence.Folders.Temp & "\monkey_demo.zip", CarFol.SelectedPath, "", False)
+            JungleCore.ZipUtil.UnZipFiles(JungleCore.Persistence.Folders.Temp & "\monkey_demo.zip", folderDialog.SelectedPath, "", False)
 
             ' Set the folder of mokey here... search the first folder of the zip file to search for the monkey demo
-            Dim Carp$ = JungleCore.ZipUtil.GetFirstFolder(JungleCore.Persistence.Folders.Temp & "\monkey_demo.zip", "")
-            Carp = Carp.Replace("/", "\")
-            If Carp.EndsWith("\") Then Carp = Strings.Left(Carp, Carp.Length - 1)
+            Dim zipRootFolder$ = JungleCore.ZipUtil.GetFirstFolder(JungleCore.Persistence.Folders.Temp & "\monkey_demo.zip", "")
+            zipRootFolder = zipRootFolder.Replace("/", "\")
+            If zipRootFolder.EndsWith("\") Then zipRootFolder = Strings.Left(zipRootFolder, zipRootFolder.Length - 1)
 
             RTM.Dispose()
 
-            Dim Carp2$ = CarFol.SelectedPath
-            If Not Carp2.EndsWith("\") Then Carp2 += "\"
-            LblMonkeyPath.Text = Carp2 & Carp
+            Dim installFolder$ = folderDialog.SelectedPath
+            If Not installFolder.EndsWith("\") Then installFolder += "\"
+            LblMonkeyPath.Text = installFolder & zipRootFolder
 
             PageInstallKind.NextPage = PageInstallKind.NextPage.NextPage
             PageInstallKind.NextPage.AllowMovePrevious = False
