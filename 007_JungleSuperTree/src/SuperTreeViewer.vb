@@ -252,10 +252,10 @@ Public Class SuperTreeViewer
             If Target IsNot Nothing Then
                 ' justerer skaleringen af siden i forhold til DPI i .NET i win7 og forventeligt Win8
                 Try
-                    Dim _Graps As Graphics = Target.CreateGraphics
+                    Dim TargetGraphics As Graphics = Target.CreateGraphics
                     ' 96 DPI is 100% scaling; 144 DPI gives 1.5.
-                    DPIScaling = _Graps.DpiX / 96
-                    _Graps.Dispose()
+                    DPIScaling = TargetGraphics.DpiX / 96
+                    TargetGraphics.Dispose()
                 Catch ex As Exception
 
                 End Try
