@@ -165,7 +165,7 @@ Friend NotInheritable Class BitCThreadedReader
         Dim th1 As New Thread(AddressOf Readoutput)
         Dim th2 As New Thread(AddressOf readerror)
         ' The extension test is case-insensitive. .blpi targets get lowest-priority readers.
-        If ends(Process.StartInfo.FileName, ".blpi") Then
+        If EndsWithIgnoreCase(Process.StartInfo.FileName, ".blpi") Then
             th1.Priority = ThreadPriority.Lowest
             th2.Priority = ThreadPriority.Lowest
         Else
@@ -191,7 +191,7 @@ Friend NotInheritable Class BitCThreadedReader
                     ' BeginRead followed by EndRead is a blocking read of up to 4095 bytes. The 10
                     ' ms pause lets more output collect into one event.
                     Ar = Process.StandardOutput.BaseStream.BeginRead(buffer, 0, 4095, Nothing, Nothing)
-                    If ends(Process.StartInfo.FileName, ".blpi") = False Then
+                    If EndsWithIgnoreCase(Process.StartInfo.FileName, ".blpi") = False Then
 
                         System.Threading.Thread.Sleep(10)
                     End If

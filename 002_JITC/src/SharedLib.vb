@@ -4,17 +4,15 @@
 Module SharedLib
     Friend Padre As BitCForm
     'Functions for reading strings directly from the ending of the file
-    Public Function ends(ByVal t As String, ByVal b As String) As Boolean
-        Dim istheend As Boolean = (rucase(t, Len(b)) = LCase(b))
-        Return istheend
+    Public Function EndsWithIgnoreCase(ByVal t As String, ByVal b As String) As Boolean
+        Return (RightLowerCase(t, Len(b)) = LCase(b))
     End Function
 
     ''' <summary>
-    ''' Right returns the whole string when l exceeds its length, so ends("pi", ".blpi") is False.
+    ''' Right returns the whole string when l exceeds its length, so EndsWithIgnoreCase("pi", ".blpi") is False.
     ''' </summary>
-    Public Function rucase(ByVal t As String, ByVal l As Integer) As String
-        Dim ri As String = LCase(Strings.Right(t, l))
-        Return ri
+    Public Function RightLowerCase(ByVal t As String, ByVal l As Integer) As String
+        Return LCase(Strings.Right(t, l))
     End Function
     Public Sub WriteInConsole(ByVal Text As String, Optional ByVal AddEnter As Boolean = True)
         ' Without a form, text is dropped.
