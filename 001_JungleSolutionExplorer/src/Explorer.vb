@@ -64,14 +64,14 @@ Public Class Explorer
     ''' that other callers remove.
     ''' </summary>
     Public Function ListMainFiles() As List(Of String)
-        Dim Temp As New List(Of String)
-        Dim GG = Solution.GenerateFullNodesList
-        For Each fff In GG
-            If fff.SelectedImageIndex = 3 Then
-                Temp.Add(Solution.GetNodeLocationInDisk(fff))
+        Dim mainFiles As New List(Of String)
+        Dim allNodes = Solution.GenerateFullNodesList
+        For Each node In allNodes
+            If node.SelectedImageIndex = CustomImageList.ImageType.MainSourceFile Then
+                mainFiles.Add(Solution.GetNodeLocationInDisk(node))
             End If
         Next
-        Return Temp
+        Return mainFiles
     End Function
     Private Sub Explorer_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
         Try
@@ -799,8 +799,8 @@ Public Class Explorer
             Next
             If NotAddedFiles.Count > 0 Then
                 Dim Z As String = "The following file(s) could not be added to the solution because they are already loaded:" & Chr(13)
-                For Each ZZ In NotAddedFiles
-                    Z &= ZZ & Chr(13)
+                For Each fileName In NotAddedFiles
+                    Z &= fileName & Chr(13)
                 Next
                 IOUtils.Msg(Z)
             End If
@@ -1052,8 +1052,8 @@ Public Class Explorer
             Dim Carpeta As String
             Dim z As TreeNode = CType(sender, TreeView).SelectedNode
 
-            For Each TTTT In FileList
-                Carpeta = CType(TTTT, String)
+            For Each droppedFile In FileList
+                Carpeta = CType(droppedFile, String)
             Next
         End If
     End Sub
@@ -1084,17 +1084,17 @@ Public Class Explorer
             Dim Nodos = Solution.GenerateProjectNodesList(Root)
             ' Keeps exactly one entry point per project. The chosen node is promoted and any
             ' previous MainSourceFile in the same project is demoted.
-            For Each JN In Nodos
-                If JN Is Node Then
-                    JN.ImageIndex = CustomImageList.ImageType.MainSourceFile
+            For Each ListNode In Nodos
+                If ListNode Is Node Then
+                    ListNode.ImageIndex = CustomImageList.ImageType.MainSourceFile
                 Else
-                    If JN.ImageIndex = CustomImageList.ImageType.MainSourceFile Then
-                        JN.ImageIndex = CustomImageList.ImageType.SourceFile
+                    If ListNode.ImageIndex = CustomImageList.ImageType.MainSourceFile Then
+                        ListNode.ImageIndex = CustomImageList.ImageType.SourceFile
                     End If
                 End If
                 ' Kept equal to ImageIndex because ListMainFiles, NodeDoubleClick and MnuSetTarget
                 ' test SelectedImageIndex.
-                JN.SelectedImageIndex = JN.ImageIndex
+                ListNode.SelectedImageIndex = ListNode.ImageIndex
             Next
             RaiseEvent RefreshCompiler()
             Solution.Modified = True
