@@ -95,18 +95,18 @@ Public Class TDBackgroundCompiler
                 ' While this preference is set, nothing is scheduled as long as any connection is
                 ' running.
                 If Preferences.Prefs.Page("Monkey").Value("DisableBackgroundOnConnection", "False") Then
-                    For Each tmp2 As JungleConnection In StartUp.Padre.DCConsole.GenerateConnectionsList()
-                        If tmp2.IsRunning Then Return
+                    For Each connection As JungleConnection In StartUp.Padre.DCConsole.GenerateConnectionsList()
+                        If connection.IsRunning Then Return
                     Next
                 End If
 
-                Dim th1 As Boolean = False
+                Dim anyRunning As Boolean = False
 
                 Dim done As New LinkedList(Of MonkeyCompilationCluster)
                 Dim runCount = CountRunningClusters()
                 Dim activeCount As Integer = 0
                 Dim pending As Integer = 0
-                Dim tot As Integer = 0
+                Dim startedCount As Integer = 0
                 For Each cc As MonkeyCompilationCluster In Me.Clusters.Values
                     If cc.ClusterID Is Nothing Or cc.ClusterID = "" Then Continue For
 
@@ -120,10 +120,10 @@ Public Class TDBackgroundCompiler
 
                     If Not cc.Running And cc.CompilationNeeded Then
                         ' No more than two clusters compile at once. runCount is taken before the
-                        ' loop and tot counts the clusters started during it. With one cluster
+                        ' loop and startedCount counts the clusters started during it. With one cluster
                         ' already running, one more starts and every later candidate counts as
                         ' pending.
-                        If runCount + tot < 2 Then
+                        If runCount + startedCount < 2 Then
                             Dim res As MonkeyCompilationCluster.CompResult = cc.PerformCompilation()
                             ' Unmatched clusters are only collected here and removed after the
                             ' loop, because removing from Clusters while enumerating its Values
@@ -131,7 +131,7 @@ Public Class TDBackgroundCompiler
                             If res = MonkeyCompilationCluster.CompResult.Unmatched Then
                                 done.AddLast(cc)
                             Else
-                                tot += 1
+                                startedCount += 1
                             End If
                         Else
                             pending += 1
@@ -139,7 +139,7 @@ Public Class TDBackgroundCompiler
                     End If
 
                     If cc.Running Then
-                        th1 = True
+                        anyRunning = True
                         activeCount += 1
                     End If
 
@@ -236,9 +236,9 @@ Public Class TDBackgroundCompiler
                     FlagNeedRefresh = False
                 End If
 
-                ' th1 also counts clusters started during this tick, so the status bar switches to
+                ' anyRunning also counts clusters started during this tick, so the status bar switches to
                 ' compiling immediately.
-                If th1 Then
+                If anyRunning Then
                     If pending = 0 Then
                         Me.Label1.Text = "Checking source code (" & activeCount & " clusters)"
                     Else
