@@ -24,135 +24,135 @@ Public Class PageShower
             ' leading gap is added only once something is laid out, so after two 39-pixel editors
             ' the height goes from 78 to 100.
             If s.BeginGroup Then
-                Dim _L As New System.Windows.Forms.Label
+                Dim separator As New System.Windows.Forms.Label
                 If maxHeight > 0 Then
-                    _L.Parent = Me
-                    _L.BorderStyle = Windows.Forms.BorderStyle.None
-                    _L.AutoSize = False
-                    _L.Dock = DockStyle.Top
+                    separator.Parent = Me
+                    separator.BorderStyle = Windows.Forms.BorderStyle.None
+                    separator.AutoSize = False
+                    separator.Dock = DockStyle.Top
                     ' With top docking, the control brought to front last docks last, so each new
                     ' control lands below the earlier ones.
-                    _L.BringToFront()
-                    _L.Height = 10
-                    maxHeight += _L.Height
+                    separator.BringToFront()
+                    separator.Height = 10
+                    maxHeight += separator.Height
                 End If
-                _L = New System.Windows.Forms.Label
-                _L.Parent = Me
-                _L.BorderStyle = Windows.Forms.BorderStyle.Fixed3D
-                _L.AutoSize = False
-                _L.Dock = DockStyle.Top
-                _L.BringToFront()
-                _L.Height = 2
-                maxHeight += _L.Height
-                _L = New System.Windows.Forms.Label
+                separator = New System.Windows.Forms.Label
+                separator.Parent = Me
+                separator.BorderStyle = Windows.Forms.BorderStyle.Fixed3D
+                separator.AutoSize = False
+                separator.Dock = DockStyle.Top
+                separator.BringToFront()
+                separator.Height = 2
+                maxHeight += separator.Height
+                separator = New System.Windows.Forms.Label
                 If maxHeight > 0 Then
-                    _L.Parent = Me
-                    _L.BorderStyle = Windows.Forms.BorderStyle.None
-                    _L.AutoSize = False
-                    _L.Dock = DockStyle.Top
-                    _L.BringToFront()
-                    _L.Height = 10
-                    maxHeight += _L.Height
+                    separator.Parent = Me
+                    separator.BorderStyle = Windows.Forms.BorderStyle.None
+                    separator.AutoSize = False
+                    separator.Dock = DockStyle.Top
+                    separator.BringToFront()
+                    separator.Height = 10
+                    maxHeight += separator.Height
                 End If
             End If
             ' A kind with no case gets no editor, but its group separator is still drawn.
             Select Case s.Kind
                 Case eKind.Check
-                    Dim S2 As New CheckSettingGui
-                    S2.Parent = Me
+                    Dim editor As New CheckSettingGui
+                    editor.Parent = Me
                     ' Top follows the running height, but the final position comes from docking
                     ' once Dock is set.
-                    S2.Top = maxHeight
-                    maxHeight += S2.Height
-                    S2.Setting = s
-                    S2.Dock = DockStyle.Top
-                    S2.BringToFront()
-                    AddToolTips(S2, s.ToolTip)
+                    editor.Top = maxHeight
+                    maxHeight += editor.Height
+                    editor.Setting = s
+                    editor.Dock = DockStyle.Top
+                    editor.BringToFront()
+                    AddToolTips(editor, s.ToolTip)
                 Case eKind.Combo
-                    Dim S2 As New ComboSettingGui
-                    S2.Parent = Me
-                    S2.Top = maxHeight
-                    maxHeight += S2.Height
-                    S2.Setting = s
-                    S2.Dock = DockStyle.Top
-                    S2.BringToFront()
-                    AddToolTips(S2, s.ToolTip)
+                    Dim editor As New ComboSettingGui
+                    editor.Parent = Me
+                    editor.Top = maxHeight
+                    maxHeight += editor.Height
+                    editor.Setting = s
+                    editor.Dock = DockStyle.Top
+                    editor.BringToFront()
+                    AddToolTips(editor, s.ToolTip)
                 Case eKind.Font, eKind.EditorFont
-                    Dim S2 As New FontSettingGui
-                    S2.Parent = Me
-                    S2.Top = maxHeight
-                    maxHeight += S2.Height
-                    S2.Setting = s
-                    S2.Dock = DockStyle.Top
-                    S2.BringToFront()
-                    AddToolTips(S2, s.ToolTip)
+                    Dim editor As New FontSettingGui
+                    editor.Parent = Me
+                    editor.Top = maxHeight
+                    maxHeight += editor.Height
+                    editor.Setting = s
+                    editor.Dock = DockStyle.Top
+                    editor.BringToFront()
+                    AddToolTips(editor, s.ToolTip)
                     ' The flag is set after Setting is assigned.
                     If s.Kind = eKind.EditorFont Then
-                        S2.ShowEditorCompatible = True
+                        editor.ShowEditorCompatible = True
                     End If
                 Case eKind.Folder
-                    Dim S2 As New FolderSettingGui
-                    S2.Parent = Me
-                    S2.Top = maxHeight
-                    maxHeight += S2.Height
-                    S2.Setting = s
-                    S2.Dock = DockStyle.Top
-                    S2.BringToFront()
-                    AddToolTips(S2, s.ToolTip)
+                    Dim editor As New FolderSettingGui
+                    editor.Parent = Me
+                    editor.Top = maxHeight
+                    maxHeight += editor.Height
+                    editor.Setting = s
+                    editor.Dock = DockStyle.Top
+                    editor.BringToFront()
+                    AddToolTips(editor, s.ToolTip)
                 Case eKind.InputField
-                    Dim S2 As New InputSettingGui
-                    S2.Parent = Me
-                    S2.Top = maxHeight
-                    maxHeight += S2.Height
-                    S2.Setting = s
-                    S2.Dock = DockStyle.Top
-                    S2.BringToFront()
-                    AddToolTips(S2, s.ToolTip)
+                    Dim editor As New InputSettingGui
+                    editor.Parent = Me
+                    editor.Top = maxHeight
+                    maxHeight += editor.Height
+                    editor.Setting = s
+                    editor.Dock = DockStyle.Top
+                    editor.BringToFront()
+                    AddToolTips(editor, s.ToolTip)
                 Case eKind.PasswordInputField
-                    Dim S2 As New PasswordSettingGui
-                    S2.Parent = Me
-                    S2.Top = maxHeight
-                    maxHeight += S2.Height
-                    S2.Setting = s
-                    S2.Dock = DockStyle.Top
-                    S2.BringToFront()
-                    AddToolTips(S2, s.ToolTip)
+                    Dim editor As New PasswordSettingGui
+                    editor.Parent = Me
+                    editor.Top = maxHeight
+                    maxHeight += editor.Height
+                    editor.Setting = s
+                    editor.Dock = DockStyle.Top
+                    editor.BringToFront()
+                    AddToolTips(editor, s.ToolTip)
                 Case eKind.Slider
-                    Dim S2 As New SliderSettingGui
-                    S2.Parent = Me
-                    S2.Top = maxHeight
-                    maxHeight += S2.Height
-                    S2.Setting = s
-                    S2.Dock = DockStyle.Top
-                    S2.BringToFront()
-                    AddToolTips(S2, s.ToolTip)
+                    Dim editor As New SliderSettingGui
+                    editor.Parent = Me
+                    editor.Top = maxHeight
+                    maxHeight += editor.Height
+                    editor.Setting = s
+                    editor.Dock = DockStyle.Top
+                    editor.BringToFront()
+                    AddToolTips(editor, s.ToolTip)
                 Case eKind.FontSize
-                    Dim S2 As New FontSizeGui
-                    S2.Parent = Me
-                    S2.Top = maxHeight
-                    maxHeight += S2.Height
-                    S2.Setting = s
-                    S2.Dock = DockStyle.Top
-                    S2.BringToFront()
-                    AddToolTips(S2, s.ToolTip)
+                    Dim editor As New FontSizeGui
+                    editor.Parent = Me
+                    editor.Top = maxHeight
+                    maxHeight += editor.Height
+                    editor.Setting = s
+                    editor.Dock = DockStyle.Top
+                    editor.BringToFront()
+                    AddToolTips(editor, s.ToolTip)
                 Case eKind.Color
-                    Dim S2 As New GuiColor
-                    S2.Parent = Me
-                    S2.Top = maxHeight
-                    maxHeight += S2.Height
-                    S2.Setting = s
-                    S2.Dock = DockStyle.Top
-                    S2.BringToFront()
-                    AddToolTips(S2, s.ToolTip)
+                    Dim editor As New GuiColor
+                    editor.Parent = Me
+                    editor.Top = maxHeight
+                    maxHeight += editor.Height
+                    editor.Setting = s
+                    editor.Dock = DockStyle.Top
+                    editor.BringToFront()
+                    AddToolTips(editor, s.ToolTip)
                 Case eKind.MultilineInput
-                    Dim S2 As New MultilineTextSetting
-                    S2.Parent = Me
-                    S2.Top = maxHeight
-                    maxHeight += S2.Height
-                    S2.Setting = s
-                    S2.Dock = DockStyle.Top
-                    S2.BringToFront()
-                    AddToolTips(S2, s.ToolTip)
+                    Dim editor As New MultilineTextSetting
+                    editor.Parent = Me
+                    editor.Top = maxHeight
+                    maxHeight += editor.Height
+                    editor.Setting = s
+                    editor.Dock = DockStyle.Top
+                    editor.BringToFront()
+                    AddToolTips(editor, s.ToolTip)
             End Select
         Next
         Me.ResumeLayout(False)
