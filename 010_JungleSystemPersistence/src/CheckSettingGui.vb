@@ -18,13 +18,13 @@ Public Class CheckSettingGui
     ''' The setting to associate withe the cbk
     ''' </summary>
     ''' <remarks></remarks>
-    Private _S As Setting
+    Private _Setting As Setting
     Public Property Setting() As Setting Implements SettingGui.Setting
         Get
-            Return _S
+            Return _Setting
         End Get
         Set(ByVal value As Setting)
-            _S = value
+            _Setting = value
             ChkSetting.Text = value.Label
             Try
                 ' If value.Value cannot be converted to Boolean, the Catch clears the
@@ -48,9 +48,9 @@ Public Class CheckSettingGui
 
 
     Private Sub ChkSetting_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChkSetting.CheckedChanged
-        ' This also runs when the Setting setter changes Checked. That setter assigns _S first, so
+        ' This also runs when the Setting setter changes Checked. That setter assigns _Setting first, so
         ' the converted value is written back into the new setting.
-        _S.Value = ChkSetting.Checked
+        _Setting.Value = ChkSetting.Checked
 
     End Sub
 

@@ -15,7 +15,7 @@ Public Class ComboSettingGui
     End Sub
 
 
-    Private _s As Setting
+    Private _Setting As Setting
     ''' <summary>
     ''' The linked setting gui
     ''' </summary>
@@ -24,21 +24,21 @@ Public Class ComboSettingGui
     ''' <remarks></remarks>
     Public Property Setting() As Setting Implements SettingGui.Setting
         Get
-            Return _s
+            Return _Setting
         End Get
         Set(ByVal value As Setting)
-            ' _s is assigned before the items and Text change, because SelectedIndexChanged writes
-            ' back into _s.
-            _s = value
+            ' _Setting is assigned before the items and Text change, because SelectedIndexChanged writes
+            ' back into _Setting.
+            _Setting = value
             Label1.Text = value.Label
             Combo.Items.Clear()
             ' OptionsList holds the allowed values separated by "|". For example, "Low|High" gives
             ' two items.
-            For Each v As String In _s.OptionsList.Split("|")
+            For Each v As String In _Setting.OptionsList.Split("|")
                 Combo.Items.Add(v)
             Next
 
-            Combo.Text = _s.Value
+            Combo.Text = _Setting.Value
         End Set
     End Property
 
@@ -48,7 +48,7 @@ Public Class ComboSettingGui
     
     Private Sub Combo_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Combo.SelectedIndexChanged
         ' This also runs when the setter selects the stored value, writing that same text back.
-        _s.Value = Combo.Text
+        _Setting.Value = Combo.Text
     End Sub
 
 #End Region

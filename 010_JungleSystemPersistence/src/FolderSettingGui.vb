@@ -37,7 +37,7 @@ Public Class FolderSettingGui
 
 
 
-    Private _s As Setting
+    Private _Setting As Setting
     ''' <summary>
     ''' the linked setting setting gui
     ''' </summary>
@@ -46,21 +46,21 @@ Public Class FolderSettingGui
     ''' <remarks></remarks>
     Public Property Setting() As Setting Implements SettingGui.Setting
         Get
-            Return _s
+            Return _Setting
         End Get
         Set(ByVal value As Setting)
             Label1.Text = value.Label
-            _s = value
-            ' _s must already be assigned here, because changing the text raises TextChanged,
-            ' which writes into _s.
-            SelectedFolder.Text = _s.Value
-            ButReset.Visible = _s.AllowReset
+            _Setting = value
+            ' _Setting must already be assigned here, because changing the text raises TextChanged,
+            ' which writes into _Setting.
+            SelectedFolder.Text = _Setting.Value
+            ButReset.Visible = _Setting.AllowReset
         End Set
     End Property
     
     Private Sub SelectedFolder_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SelectedFolder.TextChanged
         ' Every edit, typed or chosen, is stored at once, with no check that the folder exists.
-        _s.Value = SelectedFolder.Text
+        _Setting.Value = SelectedFolder.Text
     End Sub
 
 #End Region
@@ -85,17 +85,17 @@ Public Class FolderSettingGui
     Public Property AllowReset() As Boolean
         Get
             ' Reading or setting this needs Setting assigned first.
-            Return _s.AllowReset
+            Return _Setting.AllowReset
         End Get
         Set(ByVal b As Boolean)
-            _s.AllowReset = b
-            Me.ButReset.Visible = _s.AllowReset
+            _Setting.AllowReset = b
+            Me.ButReset.Visible = _Setting.AllowReset
         End Set
     End Property
 
     Private Sub FolderSettingGui_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The reset button starts hidden. This shows it to match the setting; where the control
         ' loads as soon as it gets a parent (Mono), before Setting is assigned, the setter does.
-        If _s IsNot Nothing Then AllowReset = _s.AllowReset
+        If _Setting IsNot Nothing Then AllowReset = _Setting.AllowReset
     End Sub
 End Class

@@ -17,13 +17,13 @@ Public Class FontSettingGui
         Size = New Size(462, 25)
     End Sub
 
-    Private _S As Setting
+    Private _Setting As Setting
     Public Property Setting() As Setting Implements SettingGui.Setting
         Get
-            Return _S
+            Return _Setting
         End Get
         Set(ByVal value As Setting)
-            _S = value
+            _Setting = value
             Label1.Text = value.Label
             FillFonts()
         End Set
@@ -36,7 +36,7 @@ Public Class FontSettingGui
         End Get
         Set(value As Boolean)
             _ShowEditorCompatible = value
-            If _S IsNot Nothing Then FillFonts()
+            If _Setting IsNot Nothing Then FillFonts()
         End Set
     End Property
 
@@ -45,7 +45,7 @@ Public Class FontSettingGui
     ''' so it is not lost.
     ''' </summary>
     Private Sub FillFonts()
-        Dim current As String = _S.Value
+        Dim current As String = _Setting.Value
         Combo.Items.Clear()
         Using fonts As New InstalledFontCollection
             For Each f As FontFamily In fonts.Families
@@ -64,7 +64,7 @@ Public Class FontSettingGui
     End Function
 
     Private Sub Combo_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Combo.SelectedIndexChanged
-        _S.Value = Combo.Text
+        _Setting.Value = Combo.Text
     End Sub
 
     Public Sub RequestActivation() Implements SettingGui.RequestActivation

@@ -16,13 +16,13 @@ Public Class GuiColor
         Size = New Size(462, 25)
     End Sub
 
-    Private _S As Setting
+    Private _Setting As Setting
     Public Property Setting() As Setting Implements SettingGui.Setting
         Get
-            Return _S
+            Return _Setting
         End Get
         Set(ByVal value As Setting)
-            _S = value
+            _Setting = value
             Label1.Text = value.Label
             ' A value that is no color leaves the swatch as it was.
             Try
@@ -36,7 +36,7 @@ Public Class GuiColor
         Using cd As New ColorDialog With {.Color = ButColor.BackColor, .FullOpen = True}
             If cd.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
             ButColor.BackColor = cd.Color
-            _S.Value = ColorTranslator.ToHtml(cd.Color)
+            _Setting.Value = ColorTranslator.ToHtml(cd.Color)
         End Using
     End Sub
 

@@ -14,21 +14,21 @@ Public Class InputSettingGui
         Size = New Size(462, 25)
     End Sub
 
-    Private _S As Setting
+    Private _Setting As Setting
     Public Property Setting() As Setting Implements SettingGui.Setting
         Get
-            Return _S
+            Return _Setting
         End Get
         Set(ByVal value As Setting)
-            ' Assigned first: filling the box raises TextChanged, which writes through _S.
-            _S = value
+            ' Assigned first: filling the box raises TextChanged, which writes through _Setting.
+            _Setting = value
             Label1.Text = value.Label
             TextValue.Text = value.Value
         End Set
     End Property
 
     Private Sub TextValue_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TextValue.TextChanged
-        _S.Value = TextValue.Text
+        _Setting.Value = TextValue.Text
     End Sub
 
     Public Sub RequestActivation() Implements SettingGui.RequestActivation

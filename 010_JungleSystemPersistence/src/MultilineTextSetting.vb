@@ -1,14 +1,14 @@
 Public Class MultilineTextSetting
     Implements SettingGui
-    Private _S As Setting
+    Private _Setting As Setting
     Public Property Setting() As Setting Implements SettingGui.Setting
         Get
-            Return _S
+            Return _Setting
         End Get
         Set(ByVal value As Setting)
             ' Assign before filling the box: setting the text raises TextChanged, which writes
-            ' back through _S.
-            _S = value
+            ' back through _Setting.
+            _Setting = value
             Label1.Text = value.Label
             ' A failed copy is ignored and leaves the box unchanged, but the label is already set.
             Try
@@ -24,7 +24,7 @@ Public Class MultilineTextSetting
     End Sub
 
     Private Sub ChangeText(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox1.TextChanged
-        _S.Value = TextBox1.Text
+        _Setting.Value = TextBox1.Text
     End Sub
 
     Public Sub RequestActivation() Implements SettingGui.RequestActivation

@@ -1,22 +1,22 @@
 Public Class PasswordSettingGui
     Implements SettingGui
 
-    Private _S As Setting
+    Private _Setting As Setting
     Public Property Setting() As Setting Implements SettingGui.Setting
         Get
-            Return _S
+            Return _Setting
         End Get
         Set(ByVal value As Setting)
             ' Must come before the text assignment below, because that raises TextChanged, which
-            ' writes through _S.
-            _S = value
+            ' writes through _Setting.
+            _Setting = value
             Label1.Text = value.Label
             TextValue.Text = value.Value
         End Set
     End Property
 
     Private Sub TextValue_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextValue.TextChanged
-        _S.Value = TextValue.Text
+        _Setting.Value = TextValue.Text
     End Sub
 
     Public Sub RequestActivation() Implements SettingGui.RequestActivation

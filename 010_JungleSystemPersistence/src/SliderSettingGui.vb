@@ -15,21 +15,21 @@ Public Class SliderSettingGui
     ''' </summary>
     Private Sub Slider_Scroll(sender As Object, e As EventArgs) Handles Slider.Scroll
         Me.LblValue.Text = CStr(Me.Slider.Value)
-        Me._S.Value = CStr(Me.Slider.Value)
+        Me._Setting.Value = CStr(Me.Slider.Value)
     End Sub
-    Private _S As Setting
+    Private _Setting As Setting
     Public Property Setting As Setting Implements JungleSystemPersistence.SettingGui.Setting
         Get
-            Return _S
+            Return _Setting
         End Get
         Set(value As Setting)
-            _S = value
+            _Setting = value
             ' Value must be an integer string within MinValue..MaxValue, or the TrackBar rejects
             ' it.
-            Slider.Minimum = _S.MinValue
-            Slider.Maximum = _S.MaxValue
-            Slider.Value = CInt(_S.Value)
-            Label1.Text = _S.Label
+            Slider.Minimum = _Setting.MinValue
+            Slider.Maximum = _Setting.MaxValue
+            Slider.Value = CInt(_Setting.Value)
+            Label1.Text = _Setting.Label
             LblValue.Text = CStr(Slider.Value)
 
         End Set
