@@ -18,7 +18,7 @@ Public NotInheritable Class TReader
     ''' The process that controls the TExeReader.
     ''' </summary>
     Public Process As Process
-    Private _BFK As Boolean = False
+    Private _BruteForceKilled As Boolean = False
     ''' <summary>
     ''' Defines whether we should generate async events.
     ''' </summary>
@@ -41,7 +41,7 @@ Public NotInheritable Class TReader
         Catch
         End Try
         ' The flag is set even when Kill throws. EmpezarLectura clears it on the next start.
-        _BFK = True
+        _BruteForceKilled = True
     End Sub
 
     ''' <summary>
@@ -49,7 +49,7 @@ Public NotInheritable Class TReader
     ''' </summary>
     Public ReadOnly Property HasBeenBruteforceKilled() As Boolean
         Get
-            Return _BFK
+            Return _BruteForceKilled
         End Get
     End Property
     ''' <summary>
@@ -77,7 +77,7 @@ Public NotInheritable Class TReader
         End With
         ' Set before Start, and reset only at the end of readerror.
         Reading = True
-        _BFK = False
+        _BruteForceKilled = False
         ' Start is not guarded here, so a missing executable raises to the caller.
         Process.Start()
         If Priority <> ProcessPriorityClass.Normal Then
