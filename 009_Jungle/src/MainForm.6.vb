@@ -275,7 +275,7 @@ Partial Friend Class MainForm
 
     End Sub
 
-    Friend Sub Form1_DragEnter(ByVal sender As Object, _
+    Friend Sub MainForm_DragEnter(ByVal sender As Object, _
         ByVal e As System.Windows.Forms.DragEventArgs) Handles _
         Me.DragEnter
 
@@ -290,7 +290,7 @@ Partial Friend Class MainForm
         End If
     End Sub
 
-    Friend Sub Form1_DragDrop(ByVal sender As Object, _
+    Friend Sub MainForm_DragDrop(ByVal sender As Object, _
         ByVal e As System.Windows.Forms.DragEventArgs) Handles _
         Me.DragDrop
         ' Process all the dropped files.
@@ -816,9 +816,9 @@ Partial Friend Class MainForm
         TrackWindowState()
     End Sub
 
-    Private Sub MenuButtonItem1_Activate(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuGotoAnywhere.Activate
-        Dim xasd As New Tools.GoToAnywhere
-        xasd.ShowDialog()
+    Private Sub MnuGotoAnywhere_Activate(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuGotoAnywhere.Activate
+        Dim goToAnywhere As New Tools.GoToAnywhere
+        goToAnywhere.ShowDialog()
     End Sub
 
 
@@ -833,10 +833,5 @@ Partial Friend Class MainForm
             MyBase.Dispose(disposing)
         End Try
     End Sub
-
-#Region "3.0 Split components"
-
-
-#End Region
 
 End Class
