@@ -15,13 +15,13 @@ Public Class FontSizeGui
         Size = New Size(462, 25)
     End Sub
 
-    Private _S As Setting
+    Private _Setting As Setting
     Public Property Setting() As Setting Implements SettingGui.Setting
         Get
-            Return _S
+            Return _Setting
         End Get
         Set(ByVal value As Setting)
-            _S = value
+            _Setting = value
             Label1.Text = value.Label
             ' A value that is not a number in range leaves the box as it was.
             Try
@@ -32,7 +32,7 @@ Public Class FontSizeGui
     End Property
 
     Private Sub Size1_ValueChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Size1.ValueChanged
-        _S.Value = CStr(CSng(Size1.Value))
+        _Setting.Value = CStr(CSng(Size1.Value))
     End Sub
 
     Public Sub RequestActivation() Implements SettingGui.RequestActivation
