@@ -336,9 +336,7 @@ Namespace MonkeyLanguage
                 Dim linea2 As String = UltraStrings.MTrim(linea)
                 ' Blank lines are left untouched and do not reset SpaceOnce.
                 If linea2 <> "" Then
-                    Dim Pepe As New Point(0, n)
-                    Dim pepe2 As New Size(linea.Length, 0)
-                    Dim pepe3 As New Rectangle(Pepe, pepe2)
+                    Dim lineRange As New Rectangle(New Point(0, n), New Size(linea.Length, 0))
 
                     Dim NameSpaceParts() As KeyWord = Intellisenser.GetLocalScope(Me.DocKeywords, n)
                     ' Drop innermost scopes that open on this same line as their parent, so
@@ -349,20 +347,20 @@ Namespace MonkeyLanguage
                     ' The outermost scope entry adds no indent, so depth is the entry count minus
                     ' one.
                     Dim NameSpacingIndent As Integer = NameSpaceParts.GetLength(0) - 1
-                    Dim Qw As KeyWord = NameSpaceParts(NameSpaceParts.GetUpperBound(0))
+                    Dim innermostScope As KeyWord = NameSpaceParts(NameSpaceParts.GetUpperBound(0))
 
-                    If Qw IsNot Nothing Then
-                        If Qw.DefinitionLine - 1 = n Then
+                    If innermostScope IsNot Nothing Then
+                        If innermostScope.DefinitionLine - 1 = n Then
                             NameSpacingIndent -= 1
-                        ElseIf Qw.ClosureLine - 1 + Qw.VisualArrangeCloseLines = n Then
+                        ElseIf innermostScope.ClosureLine - 1 + innermostScope.VisualArrangeCloseLines = n Then
                             NameSpacingIndent -= 1
                             ' When a Case or Default block and its Select end on the same line,
                             ' that line drops one more level so it lines up with the Select.
-                            If Qw.Shortname = "Case" Or Qw.Shortname = "Default" Then
+                            If innermostScope.Shortname = "Case" Or innermostScope.Shortname = "Default" Then
                                 If NameSpaceParts.GetLength(0) > 2 Then
-                                    Dim preQw As KeyWord = NameSpaceParts(NameSpaceParts.GetLength(0) - 2)
-                                    If preQw.ClosureLine - 1 = n Then
-                                        If preQw.Shortname = "Select" Then
+                                    Dim outerScope As KeyWord = NameSpaceParts(NameSpaceParts.GetLength(0) - 2)
+                                    If outerScope.ClosureLine - 1 = n Then
+                                        If outerScope.Shortname = "Select" Then
                                             'but a little more
                                             NameSpacingIndent -= 1
                                         End If
@@ -385,7 +383,7 @@ Namespace MonkeyLanguage
 
                     ' Only lines whose indent actually changes are rewritten.
                     If linea2 <> linea Then
-                        Me.TextSource.DeleteBlock(pepe3)
+                        Me.TextSource.DeleteBlock(lineRange)
                         Me.TextSource.Position = New Point(0, n)
                         Me.TextSource.InsertBlock(linea2)
                     End If
@@ -469,7 +467,7 @@ Namespace MonkeyLanguage
                 Else
                     Url = MonkeyLoader.MonkeyLocation() + "\docs\html\Home.html"
                     If Not File.Exists(Url) Then
-                        Url = CStr(Preferences.Prefs.Page("Monkey").Value("MonkeyHelpIndex", "http://blitz-wiki.appspot.com/w/index?format=mobile"))
+                        Url = Preferences.Prefs.Page("Monkey").Value("MonkeyHelpIndex", "http://blitz-wiki.appspot.com/w/index?format=mobile")
                     End If
                 End If
                 Dim IntelliWord As ElementRequest = Me.GetCurrentWordKW(True)
@@ -479,22 +477,22 @@ Namespace MonkeyLanguage
                         Url = UserDocument + "#" + CStr(IntelliWord.RequestedItem.DefinitionLine) + IntelliWord.RequestedItem.Shortname
                     End If
                 End If
-                Dim IntelliWordz As ElementRequest = Me.GetCurrentWordKW(True)
+                Dim helpWord As ElementRequest = Me.GetCurrentWordKW(True)
 
-                If IntelliWordz IsNot Nothing Then
-                    Dim UserDocument2 As String = MonkeyLoader.MonkeyLocation() + "\docs\html"
+                If helpWord IsNot Nothing Then
+                    Dim modulePagePath As String = MonkeyLoader.MonkeyLocation() + "\docs\html"
                     ' Strip the install path plus "/modules/" to get the module-relative path. For
                     ' example, "C:\mx/modules/mojo/app.monkey" becomes "mojo/app.monkey", then
                     ' "_mojo.app".
-                    Dim PathForcePart1 As String = Mid(IntelliWordz.RequestedItem.DefinitionFile, MonkeyLoader.MonkeyLocation().Length() + "/modules/".Length() + 1)
-                    PathForcePart1 = "_" + PathForcePart1.Replace("/", ".").Replace("\", ".")
+                    Dim modulePageName As String = Mid(helpWord.RequestedItem.DefinitionFile, MonkeyLoader.MonkeyLocation().Length() + "/modules/".Length() + 1)
+                    modulePageName = "_" + modulePageName.Replace("/", ".").Replace("\", ".")
 
-                    If PathForcePart1.EndsWith(".monkey", StringComparison.OrdinalIgnoreCase) Then
-                        PathForcePart1 = Left(PathForcePart1, Len(PathForcePart1) - Len(".monkey"))
+                    If modulePageName.EndsWith(".monkey", StringComparison.OrdinalIgnoreCase) Then
+                        modulePageName = Left(modulePageName, Len(modulePageName) - Len(".monkey"))
                     End If
-                    Dim mainDoc As KeyWord = Intellisenser.GetDocument(IntelliWordz.RequestedItem)
+                    Dim mainDoc As KeyWord = Intellisenser.GetDocument(helpWord.RequestedItem)
                     If mainDoc IsNot Nothing Then
-                        Dim MyscopeCache As KeyWord() = Intellisenser.GetLocalScope(mainDoc, IntelliWordz.RequestedItem.DefinitionLine)
+                        Dim MyscopeCache As KeyWord() = Intellisenser.GetLocalScope(mainDoc, helpWord.RequestedItem.DefinitionLine)
                         If MyscopeCache.Length >= 2 Then
                             ' Append the names of enclosing classes and interfaces, skipping entry
                             ' 0, to match the page naming of the generated docs.
@@ -502,49 +500,49 @@ Namespace MonkeyLanguage
                                 If (MyscopeCache(i).Kind <> eKeywordType.Class And MyscopeCache(i).Kind <> eKeywordType.Interface And MyscopeCache(i).Kind <> eKeywordType.Null) Then
                                     Continue For
                                 End If
-                                PathForcePart1 += "." + MyscopeCache(i).Shortname
+                                modulePageName += "." + MyscopeCache(i).Shortname
                             Next
                         End If
                     End If
-                    Dim QPartz() As String = PathForcePart1.Split(CChar("."))
-                    If QPartz IsNot Nothing Then
-                        If QPartz.Length >= 2 Then
+                    Dim pageNameParts() As String = modulePageName.Split(CChar("."))
+                    If pageNameParts IsNot Nothing Then
+                        If pageNameParts.Length >= 2 Then
                             ' Collapse a repeated leading part, e.g. "_mojo.mojo.App" becomes
                             ' "_mojo.App".
-                            If QPartz(0) = "_" + QPartz(1) Then
-                                PathForcePart1 = "_" + Mid(PathForcePart1, InStr(PathForcePart1, ".") + 1)
+                            If pageNameParts(0) = "_" + pageNameParts(1) Then
+                                modulePageName = "_" + Mid(modulePageName, InStr(modulePageName, ".") + 1)
                             End If
                         End If
                     End If
 
-                    UserDocument2 += "\" + PathForcePart1 + ".html"
-                    If File.Exists(UserDocument2) Then
-                        UserDocument2 += "#" + IntelliWordz.RequestedItem.Shortname
-                        Url = UserDocument2
+                    modulePagePath += "\" + modulePageName + ".html"
+                    If File.Exists(modulePagePath) Then
+                        modulePagePath += "#" + helpWord.RequestedItem.Shortname
+                        Url = modulePagePath
                     End If
 
                     If Not Url.Contains("://") Then Url = "file:///" + Url.Replace("\", "/")
                 Else
                     For Each resword As String In AutoListLanguageResWords
                         If UltraStrings.StrEquals(LastWord, resword, -1) Then
-                            Dim OldurlHoax As String = MonkeyLoader.MonkeyLocation() + "\docs\html\" + resword + ".html"
-                            If File.Exists(OldurlHoax) Then
-                                Url = OldurlHoax + "#" + resword
+                            Dim keywordPagePath As String = MonkeyLoader.MonkeyLocation() + "\docs\html\" + resword + ".html"
+                            If File.Exists(keywordPagePath) Then
+                                Url = keywordPagePath + "#" + resword
                             End If
                         End If
                     Next
                     If Not Url.Contains("://") Then Url = "file:///" + Url.Replace("\", "/")
                 End If
-                If IntelliWordz IsNot Nothing Then
+                If helpWord IsNot Nothing Then
                     ' An index.txt match takes precedence over every URL chosen above.
-                    Dim Dummy5 As String = Me.SolveHelpDocMods(IntelliWordz.RequestedItem.Shortname)
-                    If Dummy5 <> "" Then
-                        Url = Dummy5
+                    Dim indexUrl As String = Me.SolveHelpDocMods(helpWord.RequestedItem.Shortname)
+                    If indexUrl <> "" Then
+                        Url = indexUrl
                     End If
                 Else
-                    Dim Dummy5 As String = Me.SolveHelpDocMods(LastWord)
-                    If Dummy5 <> "" Then
-                        Url = Dummy5
+                    Dim indexUrl As String = Me.SolveHelpDocMods(LastWord)
+                    If indexUrl <> "" Then
+                        Url = indexUrl
                     End If
                 End If
                 If File.Exists(Url) Then
@@ -567,20 +565,20 @@ Namespace MonkeyLanguage
 
                     ' Reuse the first browser pane that is already docked, and create one only
                     ' when none exists.
-                    For Each juju2 As DockControl In StartUp.Padre.DockingEngine.GetDockControls()
-                        If juju2 IsNot Nothing Then
-                            If TypeOf juju2 Is NetBrowser Then
-                                Dim nav As NetBrowser = TryCast(juju2, NetBrowser)
+                    For Each pane As DockControl In StartUp.Padre.DockingEngine.GetDockControls()
+                        If pane IsNot Nothing Then
+                            If TypeOf pane Is NetBrowser Then
+                                Dim nav As NetBrowser = TryCast(pane, NetBrowser)
                                 nav.Open()
                                 nav.NavigateTo(Url)
                                 Exit Sub
                             End If
                         End If
                     Next
-                    Dim nn As New NetBrowser
-                    nn.Manager = StartUp.Padre.DockingEngine
-                    nn.Open(WindowOpenMethod.OnScreenActivate)
-                    nn.NavigateTo(Url)
+                    Dim browser As New NetBrowser
+                    browser.Manager = StartUp.Padre.DockingEngine
+                    browser.Open(WindowOpenMethod.OnScreenActivate)
+                    browser.NavigateTo(Url)
                 End If
             End If
         End Sub
