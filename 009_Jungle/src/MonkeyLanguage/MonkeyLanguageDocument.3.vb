@@ -303,10 +303,10 @@ Partial Friend Class MonkeyLanguageDocument
     Sub SuspendThreadParser()
 
         PreviouslybBlocked = True
-        ' Clears option bits 1 and 1024 on the parser so it stops reparsing while the completion
+        ' Clears Outline and UseCores on the parser so it stops reparsing while the completion
         ' list is open. PreviouslybBlocked records this so ResumeThreadParser knows a reset is
         ' owed.
-        _mnkLexer.Options = _mnkLexer.Options And Not CType(1, SyntaxOptions) And Not CType(1024, SyntaxOptions)
+        _mnkLexer.Options = _mnkLexer.Options And Not SyntaxOptions.Outline And Not SyntaxOptions.UseCores
 
     End Sub
     'Antes de mostar el inteliprompt debemos esperar a actualizar el parser
@@ -417,60 +417,60 @@ Partial Friend Class MonkeyLanguageDocument
 
                         If currentkw.Kind = eKeywordType.Class Or currentkw.Kind = eKeywordType.Interface Then
 
-                            Dim mentecaptada = New AutoListITem
-                            mentecaptada.Text = currentkw.Shortname
+                            Dim typeItem = New AutoListITem
+                            typeItem.Text = currentkw.Shortname
                             If currentkw.Kind = eKeywordType.Class Then
-                                mentecaptada.Image = AutolistImageIndex.Class
+                                typeItem.Image = AutolistImageIndex.Class
 
                                 'declaración de la clase
 
                                 If Not String.IsNullOrEmpty(currentkw.ModulePath) AndAlso currentkw.ModulePath(0) <> "$" Then
-                                    mentecaptada.Description = "Class " & currentkw.ModulePath & ".<b>" & currentkw.Shortname & "</b><br>"
+                                    typeItem.Description = "Class " & currentkw.ModulePath & ".<b>" & currentkw.Shortname & "</b><br>"
                                 Else
-                                    mentecaptada.Description = "Class <b>" & currentkw.Shortname & "</b><br>"
+                                    typeItem.Description = "Class <b>" & currentkw.Shortname & "</b><br>"
                                 End If
                             Else
-                                mentecaptada.Image = AutolistImageIndex.Interface
+                                typeItem.Image = AutolistImageIndex.Interface
 
                                 If Not String.IsNullOrEmpty(currentkw.ModulePath) AndAlso currentkw.ModulePath(0) <> "$" Then
-                                    mentecaptada.Description = "Interface " & currentkw.ModulePath & ".<b>" & currentkw.Shortname & "</b><br>"
+                                    typeItem.Description = "Interface " & currentkw.ModulePath & ".<b>" & currentkw.Shortname & "</b><br>"
                                 Else
-                                    mentecaptada.Description = "Interface <b>" & currentkw.Shortname & "</b><br>"
+                                    typeItem.Description = "Interface <b>" & currentkw.Shortname & "</b><br>"
                                 End If
                             End If
 
                             If currentkw.Abstract Then
-                                mentecaptada.Description &= "Abstract "
+                                typeItem.Description &= "Abstract "
                             End If
                             If currentkw.InheritsFrom IsNot Nothing AndAlso currentkw.InheritsFrom.Count > 0 Then
-                                mentecaptada.Description &= "Extends " & currentkw.ExtensionStringList & " "
+                                typeItem.Description &= "Extends " & currentkw.ExtensionStringList & " "
                             End If
 
                             'si estamos en monkey.lang, encontramos la OBJECT no la mostramos ya que en realidad escapa al ámbito del usuario medio
-                            Dim IsHouse As Boolean = False
+                            Dim isBuiltInType As Boolean = False
                             ' In monkey.lang the built-in types are never listed. Only the
                             ' all-lowercase and all-uppercase spellings are matched.
                             If KW.ModulePath = "monkey.lang" Then
                                 If (currentkw.Shortname = "OBJECT" Or currentkw.Shortname = "object") _
                                     Or (currentkw.Shortname = "ARRAY" Or currentkw.Shortname = "array") _
                                     Or (currentkw.Shortname = "STRING" Or currentkw.Shortname = "string") Then
-                                    IsHouse = True
+                                    isBuiltInType = True
                                 End If
 
                                 If (currentkw.Shortname = "int" Or currentkw.Shortname = "INT") _
                                     Or (currentkw.Shortname = "float" Or currentkw.Shortname = "FLOAT") _
                                     Or (currentkw.Shortname = "void" Or currentkw.Shortname = "VOID") _
                                     Or (currentkw.Shortname = "bool" Or currentkw.Shortname = "BOOL") Then
-                                    IsHouse = True
+                                    isBuiltInType = True
                                 End If
 
                             End If
 
                             If currentkw.Final Then
-                                mentecaptada.Description &= "Final "
+                                typeItem.Description &= "Final "
                             End If
                             If currentkw.Docs <> "" Then
-                                mentecaptada.Description &= "<br><font color=green><i>" & currentkw.Docs & "</i></font>"
+                                typeItem.Description &= "<br><font color=green><i>" & currentkw.Docs & "</i></font>"
                             End If
                             ' These filters run after the description is built. A skipped entry
                             ' costs only the string work.
@@ -487,8 +487,8 @@ Partial Friend Class MonkeyLanguageDocument
                                 Continue For
                             End If
                             ' Hidden keywords are listed only when ShowHiddenKeywords allows it.
-                            If (Not IsHouse) AndAlso mentecaptada IsNot Nothing AndAlso (currentkw.Hidden = False Or ShowHiddenKeywords()) Then
-                                CompletionList.AddLast(mentecaptada)
+                            If (Not isBuiltInType) AndAlso typeItem IsNot Nothing AndAlso (currentkw.Hidden = False Or ShowHiddenKeywords()) Then
+                                CompletionList.AddLast(typeItem)
                                 StructsFound += 1
                             End If
                         End If
@@ -549,16 +549,16 @@ Partial Friend Class MonkeyLanguageDocument
         End If
 
         'VISIBLILIDAD POR PARCHEO
-        Dim DummyKey As New KeyWord
+        Dim importCandidates As New KeyWord
         ' Candidates are every framework module plus the keywords of other open, non-standalone
         ' documents. Those documents are taken only when they resolve to the same main file as
         ' this one, so sibling files of one project can import each other.
-        DummyKey.Children = New List(Of KeyWord)
+        importCandidates.Children = New List(Of KeyWord)
         ' MonkModsFramework is shared by all documents and must be set before the first import
         ' completion, since its Framework is read with no check.
         If MonkModsFramework.Framework.Children IsNot Nothing Then
-            For Each leonardo As KeyWord In MonkModsFramework.Framework.Children
-                DummyKey.Children.Add(leonardo)
+            For Each frameworkModule As KeyWord In MonkModsFramework.Framework.Children
+                importCandidates.Children.Add(frameworkModule)
             Next
         End If
 
@@ -570,7 +570,7 @@ Partial Friend Class MonkeyLanguageDocument
 
                     If (StartUp.Padre.DCSolutionExplorer.SolutionLoaded = True) Then
                         If (D.DocKeywords IsNot Nothing) AndAlso (StartUp.Padre.DCSolutionExplorer.Solution.GetMainFileFromFileName(D.FileName) = StartUp.Padre.DCSolutionExplorer.Solution.GetMainFileFromFileName(FileName)) Then
-                            DummyKey.Children.Add(D.DocKeywords)
+                            importCandidates.Children.Add(D.DocKeywords)
                         End If
                     Else
                         ' The document is left out of the candidates when this state is found, and
@@ -583,7 +583,7 @@ Partial Friend Class MonkeyLanguageDocument
         Else
             IOUtils.Msg("Error in internal structure. Documents collection has been destroyed. Please restart Jungle Ide.")
         End If
-        For Each KeyWord As KeyWord In DummyKey.Children
+        For Each KeyWord As KeyWord In importCandidates.Children
 
             If KeyWord.Kind = eKeywordType.Module AndAlso UltraStrings.Begins(KeyWord.ModulePath, CurrentText) Then
                 'comprobamos que el módulo no ha sido añadido previamente y, si no, lo añadimos a la lista utilizando una hashtable
@@ -626,13 +626,13 @@ Partial Friend Class MonkeyLanguageDocument
                 ElseIf ((Item.Text <> "") AndAlso alredydone.ContainsKey(Item.Text)) And Not Already.ContainsKey(KeyWord.ModulePath) Then
 
                     'intentamos actualizar la descripción del item
-                    Dim Jouma = TryCast(alredydone.Item(Item.Text), BaseLanguage.AutoListITem)
-                    If Jouma IsNot Nothing Then
+                    Dim existingItem = TryCast(alredydone.Item(Item.Text), BaseLanguage.AutoListITem)
+                    If existingItem IsNot Nothing Then
                         'intentamos evitar que la descripción del mensaje se dispare
-                        If Jouma.Description.Length < 1024 Then
-                            Jouma.Description = Item.Description & "<br>" & Jouma.Description
-                        ElseIf Not Jouma.Description.EndsWith("...</i>") Then
-                            Jouma.Description &= "<br><br><i>and more...</i>"
+                        If existingItem.Description.Length < 1024 Then
+                            existingItem.Description = Item.Description & "<br>" & existingItem.Description
+                        ElseIf Not existingItem.Description.EndsWith("...</i>") Then
+                            existingItem.Description &= "<br><br><i>and more...</i>"
                         End If
                     End If
 
