@@ -40,9 +40,9 @@ Namespace MonkeyLanguage
 								' loop.
 								For Each ModuleFile As String In DepFiles.Keys
 									If UltraStrings.StrEquals(ModuleFile, Me.FileName, -1) Then
-										Dim DogCluster As MonkeyCompilationCluster = Padre.DCBackgroundCompiler.GetClusterByName(pFileName)
-										If DogCluster IsNot Nothing Then
-											DogCluster.CompilationNeeded = True
+										Dim MainCluster As MonkeyCompilationCluster = Padre.DCBackgroundCompiler.GetClusterByName(pFileName)
+										If MainCluster IsNot Nothing Then
+											MainCluster.CompilationNeeded = True
 											Exit For
 										End If
 									End If
@@ -123,12 +123,12 @@ Namespace MonkeyLanguage
 					Data.ModuleName = Left(Data.ModuleName, InStr(Data.ModuleName, ".") - 1)
 				End If
 				Data.ContextPath = Me.FileName
-				Dim CurrentSolutionXX As String = StartUp.Padre.DCSolutionExplorer.Solution.GetMainFileFromFileName(Me.FileName)
-				CurrentSolutionXX = UltraStrings.GetFolder(CurrentSolutionXX)
-				If CurrentSolutionXX.Length > 0 Then
+				Dim MainFileFolder As String = StartUp.Padre.DCSolutionExplorer.Solution.GetMainFileFromFileName(Me.FileName)
+				MainFileFolder = UltraStrings.GetFolder(MainFileFolder)
+				If MainFileFolder.Length > 0 Then
 					' Mid starting at Len(folder) keeps the folder's last character, so when the
 					' folder ends in a backslash the remainder starts with one.
-					Data.ContextPath = Mid(Data.ContextPath, Len(CurrentSolutionXX))
+					Data.ContextPath = Mid(Data.ContextPath, Len(MainFileFolder))
 				End If
 				' The first element (before that backslash) and the last (the file name) are
 				' skipped, and the folders between are joined with dots. "\sub\gfx\a.monkey" gives
@@ -305,13 +305,13 @@ Namespace MonkeyLanguage
 					End If
 				Else
 					' Only the first resolved element is shown.
-					Dim Jokos As LinkedList(Of ElementRequest) = Me.GetMemeberKeyword(WholeLine, TextBox.Position, False, True)
-					Dim JokoItem As ElementRequest = Nothing
-					If Jokos IsNot Nothing AndAlso Jokos.Count > 0 Then
-						JokoItem = Jokos.First.Value
+					Dim Requests As LinkedList(Of ElementRequest) = Me.GetMemeberKeyword(WholeLine, TextBox.Position, False, True)
+					Dim FirstRequest As ElementRequest = Nothing
+					If Requests IsNot Nothing AndAlso Requests.Count > 0 Then
+						FirstRequest = Requests.First.Value
 					End If
-					If JokoItem IsNot Nothing Then
-						Me.IntellipromptShowItem(JokoItem, 0)
+					If FirstRequest IsNot Nothing Then
+						Me.IntellipromptShowItem(FirstRequest, 0)
 					End If
 				End If
 			End If
