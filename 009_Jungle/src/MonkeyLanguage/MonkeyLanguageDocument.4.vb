@@ -218,8 +218,8 @@ Partial Class MonkeyLanguageDocument
                 ' Only the last line of all output is checked for a compiler error, since it is
                 ' the one that can carry the "> : Error :" report. A non-zero exit with any other
                 ' last line only shows the exit code.
-                Dim OutBput = Connection.OutputStringBuilder.ToString
-                Dim StringRead As New IO.StringReader(OutBput)
+                Dim output = Connection.OutputStringBuilder.ToString
+                Dim StringRead As New IO.StringReader(output)
                 Dim ll As String = ""
                 While StringRead.Peek <> -1
                     ll = StringRead.ReadLine
