@@ -195,7 +195,7 @@ Partial Friend Class MonkeyLanguageDocument
 				d.EditorOpen = True
 			Else
 				' The editor is already open, so its tab is opened again instead.
-				CType(d.EditorControl, TD.SandDock.TabbedDocument).Open()
+				d.EditorControl.Open()
 			End If
 		End If
 
