@@ -251,12 +251,12 @@ Partial Class MonkeyLanguageDocument
                     NewParsedKey.keyword = Keyword
 
                     CurrentLine = RendererCache.GetLine(LineCol.Y, True) 'This one always gets a line to look up if the keyword is already on the cache
-                    Dim RawParssed = New RendererTokenCache.Identifier
-                    RawParssed.pos = LineCol
-                    RawParssed.text = RawIdentifier.text
-                    RawParssed.keyword = Keyword
+                    Dim cachedIdentifier = New RendererTokenCache.Identifier
+                    cachedIdentifier.pos = LineCol
+                    cachedIdentifier.text = RawIdentifier.text
+                    cachedIdentifier.keyword = Keyword
 
-                    CurrentLine.AddIdentifier(RawParssed) 'Add always a new mark to the cache, even if the keyword is nothing, this way we prevent to look it up.
+                    CurrentLine.AddIdentifier(cachedIdentifier) 'Add always a new mark to the cache, even if the keyword is nothing, this way we prevent to look it up.
 
                 End If
 
