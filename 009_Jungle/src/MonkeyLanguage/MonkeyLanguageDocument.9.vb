@@ -163,7 +163,7 @@ Namespace MonkeyLanguage
         ''' <summary>
         ''' Up to 20 attempts are made to delete the database file, each followed by about one
         ''' second of message pumping, so the worst case is roughly 20 seconds. When every attempt
-        ''' fails, cheated is set and the rebuild is skipped.
+        ''' fails, gaveUp is set and the rebuild is skipped.
         ''' </summary>
         Friend Shared Sub RefreshMonkeyDatabase() Handles MnuRefreshMonkeyDatabase.Activate
 
@@ -176,7 +176,7 @@ Namespace MonkeyLanguage
 
             Dim completed As Boolean = False
             Dim attempts As Integer = 0
-            Dim cheated As Boolean = False
+            Dim gaveUp As Boolean = False
 
             While (Not completed)
                 Try
@@ -194,7 +194,7 @@ Namespace MonkeyLanguage
                         Application.DoEvents()
                     End While
                     If (attempts >= 20) Then
-                        cheated = True
+                        gaveUp = True
                         completed = True
                     End If
                 End Try
@@ -202,7 +202,7 @@ Namespace MonkeyLanguage
 
             If (showingRuntimePopup.Visible) Then showingRuntimePopup.Close()
 
-            If (Not cheated) Then
+            If (Not gaveUp) Then
 
                 If (Instanceless IsNot Nothing) Then
                     ' Clearing MonkModsFramework makes StartLanguage build it again instead of
