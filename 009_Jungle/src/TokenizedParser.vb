@@ -32,7 +32,7 @@ Friend Class TokenizedParser
     Private Shared InsideDecl As Boolean = False
 
 
-    Public Shared Function Tokenize2(source As String) As LinkedList(Of Token)
+    Public Shared Function TokenizeIdentifiers(source As String) As LinkedList(Of Token)
 
         ' With =, Nothing compares equal to an empty string, so an empty source throws as well.
         If source = Nothing Then Throw New Exception("Tried to arrange a null string!")
@@ -96,8 +96,8 @@ Friend Class TokenizedParser
     End Sub
 
     ''' <summary>
-    ''' Tokenize2 keeps all scan state in shared fields; this resets them at the start of every
-    ''' call.
+    ''' TokenizeIdentifiers keeps all scan state in shared fields; this resets them at the start of
+    ''' every call.
     ''' </summary>
     Private Shared Sub Init(source As String)
         Tokens = New LinkedList(Of Token)
@@ -124,43 +124,43 @@ Friend Class TokenizedParser
             Select Case txtStream.Chars(x)
                 Case "a"c To "z"c, "A"c To "Z"c, "_"c
 
-                    Dim iis_decl As Boolean = False
-                    Dim lll As String = ""
+                    Dim identEnded As Boolean = False
+                    Dim typeSuffix As String = ""
                     Dim oldsx As Integer = x
-                    ' iis_decl only ends the scan. It is set on the first character that is not a
+                    ' identEnded only ends the scan. It is set on the first character that is not a
                     ' letter, digit or underscore.
-                    While x < txtStream.Length AndAlso Not iis_decl
+                    While x < txtStream.Length AndAlso Not identEnded
                         If Not IsAValidIdentifierChar(txtStream.Chars(x)) Then
-                            iis_decl = True
+                            identEnded = True
                             ' Only $ % # ? count as type suffixes; any other stopping character
-                            ' leaves lll empty.
+                            ' leaves typeSuffix empty.
                             If txtStream.Chars(x) = "$"c Then
                                 'String
                                 If CBool(Preferences.Prefs.Page("Monkey").Value("ConvertTypes", True)) Then
-                                    lll = ":String"
+                                    typeSuffix = ":String"
                                 Else
-                                    lll = "$"
+                                    typeSuffix = "$"
                                 End If
                             ElseIf txtStream.Chars(x) = "%"c Then
                                 'Integer
                                 If CBool(Preferences.Prefs.Page("Monkey").Value("ConvertTypes", True)) Then
-                                    lll = ":Int"
+                                    typeSuffix = ":Int"
                                 Else
-                                    lll = "%"
+                                    typeSuffix = "%"
                                 End If
                             ElseIf txtStream.Chars(x) = "#"c Then
                                 'Float
                                 If CBool(Preferences.Prefs.Page("Monkey").Value("ConvertTypes", True)) Then
-                                    lll = ":Float"
+                                    typeSuffix = ":Float"
                                 Else
-                                    lll = "#"
+                                    typeSuffix = "#"
                                 End If
                             ElseIf txtStream.Chars(x) = "?"c Then
                                 'Bool
                                 If CBool(Preferences.Prefs.Page("Monkey").Value("ConvertTypes", True)) Then
-                                    lll = ":Bool"
+                                    typeSuffix = ":Bool"
                                 Else
-                                    lll = "?"
+                                    typeSuffix = "?"
                                 End If
                             End If
                         Else
@@ -169,7 +169,7 @@ Friend Class TokenizedParser
                     End While
                     ' Mid is 1-based, hence oldsx + 1. With ConvertTypes on, "a$" yields the
                     ' single identifier "a:String"; with it off, "a$".
-                    Dim lbl As String = Mid(txtStream, oldsx + 1, x - oldsx) & lll
+                    Dim lbl As String = Mid(txtStream, oldsx + 1, x - oldsx) & typeSuffix
 
                     Dim add As New Token(lbl, TokenKind.Identifier)
 
@@ -188,7 +188,7 @@ Friend Class TokenizedParser
                     ' With no suffix, x sits on the first non-identifier character; stepping back
                     ' lets the x += 1 at the loop end land on it again, so it gets its own token.
                     ' A consumed suffix is skipped instead.
-                    If lll = "" Then
+                    If typeSuffix = "" Then
                         x -= 1
                     End If
                 Case "0"c To "9"c, "%"c
@@ -253,8 +253,8 @@ Friend Class TokenizedParser
                         inside_decl = False
                     End While
 
-                    Dim qq As New Token(txtStream.Substring(start, x - start).ToUpperInvariant, TokenKind.Number)
-                    tkns.AddLast(qq)
+                    Dim numberToken As New Token(txtStream.Substring(start, x - start).ToUpperInvariant, TokenKind.Number)
+                    tkns.AddLast(numberToken)
                     x -= 1
                 Case "$"c 'Hex Numbers
                     Dim brk As Boolean = False
@@ -369,7 +369,7 @@ Friend Class TokenizedParser
                 Case " "c, vbTab 'whitespaces
                     Dim brk As Boolean = False
                     Dim start As Integer = x
-                    Dim submecArameditas As TokenKind = TokenKind.WhiteSpace
+                    Dim spaceKind As TokenKind = TokenKind.WhiteSpace
                     While Not brk And x < txtStream.Length
                         Select Case txtStream.Chars(x)
                             Case vbTab, " "c
@@ -381,25 +381,25 @@ Friend Class TokenizedParser
                                 'Monkey comment... Man! Inside Whitespaces?!
                                 x = txtStream.IndexOfAny(New Char() {ControlChars.Cr, ControlChars.Lf}, x)
                                 If x < 0 Then x = txtStream.Length
-                                submecArameditas = TokenKind.Comment
+                                spaceKind = TokenKind.Comment
                                 brk = True
                             Case Else
                                 x -= 1
                                 brk = True
                         End Select
                     End While
-                    Dim tkn As New Token(txtStream.Substring(start, x - start), submecArameditas)
-                    If submecArameditas = TokenKind.Comment Then tkn.text = RTrim(tkn.text)
+                    Dim tkn As New Token(txtStream.Substring(start, x - start), spaceKind)
+                    If spaceKind = TokenKind.Comment Then tkn.text = RTrim(tkn.text)
                     tkns.AddLast(tkn)
                 Case "'"c
-                    Dim loko As Boolean = False
+                    Dim lineEnded As Boolean = False
                     Dim start As Integer = x
                     x += 1
-                    While x < txtStream.Length AndAlso Not loko
+                    While x < txtStream.Length AndAlso Not lineEnded
                         ' The comment stops before the line break, and the loop-end increment then
                         ' skips the break itself.
                         If txtStream.Chars(x) = vbCr OrElse txtStream.Chars(x) = vbLf Then
-                            loko = True
+                            lineEnded = True
                         Else
                             x += 1
                         End If
