@@ -219,9 +219,9 @@ Friend Class Intellisenser
 
         Dim result As New Dictionary(Of String, KeyWord)
 
-        For Each muhdoc In DocCollection.Files.OfType(Of MonkeyLanguageDocument)
-            If result.ContainsKey(muhdoc.FileName) = False Then
-                result.Add(muhdoc.FileName, muhdoc.DocKeywords)
+        For Each doc In DocCollection.Files.OfType(Of MonkeyLanguageDocument)
+            If result.ContainsKey(doc.FileName) = False Then
+                result.Add(doc.FileName, doc.DocKeywords)
             End If
         Next
 
