@@ -32,7 +32,7 @@ Public Module UltraStrings
 
 #End Region
 
-    Public Function InStr2(FUENTE As String, BUSCAR As String) As Integer
+    Public Function InStrOutsideQuotes(FUENTE As String, BUSCAR As String) As Integer
 
 
         Dim IS_Entrecomillada As Boolean = True
@@ -40,11 +40,11 @@ Public Module UltraStrings
 
         If InStr(FUENTE, BUSCAR) = 0 Then
 
-            InStr2 = 0
+            InStrOutsideQuotes = 0
 
         ElseIf InStr(FUENTE, """") = 0 Then
 
-            InStr2 = InStr(FUENTE, BUSCAR)
+            InStrOutsideQuotes = InStr(FUENTE, BUSCAR)
 
         Else
 
@@ -79,7 +79,7 @@ Public Module UltraStrings
             Next
 
 
-            InStr2 = InStr(SB.ToString, BUSCAR)
+            InStrOutsideQuotes = InStr(SB.ToString, BUSCAR)
 
 
         End If

@@ -183,7 +183,7 @@ Friend Class DebugFrontEnd
         End If
         ' "=@" followed by an address marks an object reference. A lone "..." child makes the node
         ' expandable, so its contents are fetched only when the user opens it.
-        If ((UltraStrings.InStr2(line, "=@") > 0) And Not line.EndsWith("=@00000000")) Then
+        If ((UltraStrings.InStrOutsideQuotes(line, "=@") > 0) And Not line.EndsWith("=@00000000")) Then
             Dim newn As New SuperTreeNode()
             newn.DisplayName = LoadingObjectText
             n.Nodes.Add(newn)

@@ -168,13 +168,13 @@ Class KeywordFromTextPositionSolver
             Dim IsArray As Boolean = False
             currentParamCount = 0
             'detect parameters
-            If JungleCore.UltraStrings.InStr2(Params(g1), "(") > 0 Then
+            If JungleCore.UltraStrings.InStrOutsideQuotes(Params(g1), "(") > 0 Then
                 currentParamCount = GetCurrentParamCount(Params(g1))
                 Params(g1) = Left(Params(g1), InStr(Params(g1), "(") - 1)
             End If
 
             ' An index on this segment means its element, not the array, is accessed.
-            If JungleCore.UltraStrings.InStr2(Params(g1), "[") > 0 Then
+            If JungleCore.UltraStrings.InStrOutsideQuotes(Params(g1), "[") > 0 Then
                 Params(g1) = Left(Params(g1), InStr(Params(g1), "[") - 1)
                 IsArray = True
             End If

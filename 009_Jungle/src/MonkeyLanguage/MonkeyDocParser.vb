@@ -78,7 +78,7 @@ Namespace MonkeyLanguage
 			' still set Summary, IsHidden or add a note.
 			Dim CodeLineReader = Function() As String
 									 Dim CommentStripper = Function(ByVal CodeLine As String) As String
-															   Dim commentPos As Integer = UltraStrings.InStr2(CodeLine, "'")
+															   Dim commentPos As Integer = UltraStrings.InStrOutsideQuotes(CodeLine, "'")
 															   If Not commentPos = 0 Then
 																   Dim comment As String = Mid(CodeLine, commentPos)
 																   ' The offsets skip the marker: "'summary:" is 9
@@ -394,15 +394,15 @@ Namespace MonkeyLanguage
 				' only for that word alone.
 				LowerSentence = currentLine & " "
 				Dim sentence2 As String = LowerSentence
-				While UltraStrings.InStr2(sentence2, ";") > 0
+				While UltraStrings.InStrOutsideQuotes(sentence2, ";") > 0
 					' Each ';' becomes ChrW(3) first and then " ; ", because replacing ";"
 					' directly with " ; " would leave a ';' behind and this loop would never end.
 					sentence2 = UltraStrings.ReplaceB(sentence2, ";", ChrW(3))
 				End While
-				While UltraStrings.InStr2(sentence2, ChrW(3)) > 0
+				While UltraStrings.InStrOutsideQuotes(sentence2, ChrW(3)) > 0
 					sentence2 = UltraStrings.ReplaceB(sentence2, ChrW(3), " ; ")
 				End While
-				While UltraStrings.InStr2(sentence2, "  ") > 0
+				While UltraStrings.InStrOutsideQuotes(sentence2, "  ") > 0
 					sentence2 = UltraStrings.ReplaceB(sentence2, "  ", " ")
 				End While
 
@@ -497,7 +497,7 @@ Namespace MonkeyLanguage
 					If lastPushedWasExtern Or (lastItem IsNot Nothing AndAlso lastItem.Kind = eKeywordType.Interface) Then
 						PopKeyWord()
 					Else
-						If UltraStrings.InStr2(sentence2, " abstract ") > 0 Or UltraStrings.InStr2(sentence2, " Abstract ") > 0 Then
+						If UltraStrings.InStrOutsideQuotes(sentence2, " abstract ") > 0 Or UltraStrings.InStrOutsideQuotes(sentence2, " Abstract ") > 0 Then
 							PopKeyWord()
 							KW.Abstract = True
 						End If
@@ -513,7 +513,7 @@ Namespace MonkeyLanguage
 					If lastPushedWasExtern Then
 						PopKeyWord()
 					Else
-						If UltraStrings.InStr2(sentence2, " abstract ") > 0 Or UltraStrings.InStr2(sentence2, " Abstract ") > 0 Then
+						If UltraStrings.InStrOutsideQuotes(sentence2, " abstract ") > 0 Or UltraStrings.InStrOutsideQuotes(sentence2, " Abstract ") > 0 Then
 							PopKeyWord()
 							KW.Abstract = True
 						End If
@@ -938,17 +938,17 @@ Namespace MonkeyLanguage
 			' Modifiers are matched as whole words; sentence2 ends with a space, so a modifier at
 			' the end still matches.
 			Dim nSentence As String = Sentence.ToLowerInvariant()
-			If UltraStrings.InStr2(nSentence, " abstract ") > 0 Then
+			If UltraStrings.InStrOutsideQuotes(nSentence, " abstract ") > 0 Then
 				KW.Abstract = True
 			Else
 				KW.Abstract = False
 			End If
-			If UltraStrings.InStr2(nSentence, " final ") > 0 Then
+			If UltraStrings.InStrOutsideQuotes(nSentence, " final ") > 0 Then
 				KW.Final = True
 			Else
 				KW.Final = False
 			End If
-			If UltraStrings.InStr2(nSentence, " extends ") > 0 Then
+			If UltraStrings.InStrOutsideQuotes(nSentence, " extends ") > 0 Then
 				' " extends " is 9 characters, so adding 9 to its 1-based position gives the first
 				' character after it.
 				Dim extensions As String = UltraStrings.MTrim(Mid(Sentence, InStr(nSentence, " extends ") + 9))

@@ -3154,10 +3154,10 @@ L0:
         Public Function CheckExponentialNotation(ByVal SLin As String) As String
             Dim index As Integer = 0
 
-            index = UltraStrings.InStr2(SLin.ToLowerInvariant(), "e-")
+            index = UltraStrings.InStrOutsideQuotes(SLin.ToLowerInvariant(), "e-")
 
-            ' InStr2 returns 0 when there is no match. The search is case-insensitive here because
-            ' it runs on a lowered copy.
+            ' InStrOutsideQuotes returns 0 when there is no match. The search is case-insensitive
+            ' here because it runs on a lowered copy.
             If (index = 0) Then Return SLin
 
 
@@ -3210,8 +3210,8 @@ L0:
             ' Both sides must be numeric. Example: "1.5e-3" has "e-" replaced by Chr(5), while
             ' "size-1" has "e-" replaced by Chr(2) because "z" comes before it.
             If (casi And casi2) Then
-                Dim SearchE1 As Integer = UltraStrings.InStr2(SLin, "e-")
-                Dim SearchE2 As Integer = UltraStrings.InStr2(SLin, "E-")
+                Dim SearchE1 As Integer = UltraStrings.InStrOutsideQuotes(SLin, "e-")
+                Dim SearchE2 As Integer = UltraStrings.InStrOutsideQuotes(SLin, "E-")
                 Dim EString As String
                 ' The replaced pair uses the casing of whichever spelling, "e-" or "E-", occurs
                 ' first in the line.
@@ -3232,8 +3232,8 @@ L0:
 
             Else
 
-                Dim SearchE1 As Integer = UltraStrings.InStr2(SLin, "e-")
-                Dim SearchE2 As Integer = UltraStrings.InStr2(SLin, "E-")
+                Dim SearchE1 As Integer = UltraStrings.InStrOutsideQuotes(SLin, "e-")
+                Dim SearchE2 As Integer = UltraStrings.InStrOutsideQuotes(SLin, "E-")
                 Dim EString As String
                 If (SearchE1 = 0) And (SearchE2 <> 0) Then
 

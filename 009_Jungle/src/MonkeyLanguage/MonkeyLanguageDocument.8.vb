@@ -31,7 +31,7 @@ Partial Class MonkeyLanguageDocument
         Dim E_Pos As Integer = 0
         ' Positions are treated as 1-based to match Mid. A result of 0 means the line has no "e-"
         ' in either case, and the line is returned unchanged.
-        E_Pos = UltraStrings.InStr2(SLin.ToLowerInvariant(), "e-")
+        E_Pos = UltraStrings.InStrOutsideQuotes(SLin.ToLowerInvariant(), "e-")
         If E_Pos = 0 Then
             Return SLin
         Else
@@ -67,8 +67,8 @@ Partial Class MonkeyLanguageDocument
             If Numbers_Before And Number_After Then
                 ' Picks the spelling that occurs first, which is the one E_Pos found on the
                 ' lower-cased text. Both positions can't be 0 here, because E_Pos was not 0.
-                Dim E_Case1 As Integer = UltraStrings.InStr2(SLin, "e-")
-                Dim E_Case2 As Integer = UltraStrings.InStr2(SLin, "E-")
+                Dim E_Case1 As Integer = UltraStrings.InStrOutsideQuotes(SLin, "e-")
+                Dim E_Case2 As Integer = UltraStrings.InStrOutsideQuotes(SLin, "E-")
                 Dim Correct_Case As String = Nothing
                 If E_Case1 = 0 And E_Case2 <> 0 Then
                     Correct_Case = "E-"
@@ -82,8 +82,8 @@ Partial Class MonkeyLanguageDocument
                 SLin = UltraStrings.ReplaceB(SLin, Correct_Case, Chr(5))
             Else
                 ' Same choice of spelling as above; only the marker character differs.
-                Dim E_Case1 As Integer = UltraStrings.InStr2(SLin, "e-")
-                Dim E_Case2 As Integer = UltraStrings.InStr2(SLin, "E-")
+                Dim E_Case1 As Integer = UltraStrings.InStrOutsideQuotes(SLin, "e-")
+                Dim E_Case2 As Integer = UltraStrings.InStrOutsideQuotes(SLin, "E-")
                 Dim Correct_Case As String = Nothing
                 If E_Case1 = 0 And E_Case2 <> 0 Then
                     Correct_Case = "E-"
