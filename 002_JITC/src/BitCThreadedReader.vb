@@ -165,7 +165,7 @@ Friend NotInheritable Class BitCThreadedReader
         Dim th1 As New Thread(AddressOf Readoutput)
         Dim th2 As New Thread(AddressOf readerror)
         ' The extension test is case-insensitive. .blpi targets get lowest-priority readers.
-        If ends(Process.StartInfo.FileName, ".blpi") Then
+        If EndsWithIgnoreCase(Process.StartInfo.FileName, ".blpi") Then
             th1.Priority = ThreadPriority.Lowest
             th2.Priority = ThreadPriority.Lowest
         Else
@@ -181,7 +181,6 @@ Friend NotInheritable Class BitCThreadedReader
         Dim B As Long
         Dim buffer(4096) As Byte
         Dim Ar As IAsyncResult
-        Dim hinome As Object = Nothing
         Dim Read As String = ""
         Try
             Do Until Process.HasExited
@@ -191,7 +190,7 @@ Friend NotInheritable Class BitCThreadedReader
                     ' BeginRead followed by EndRead is a blocking read of up to 4095 bytes. The 10
                     ' ms pause lets more output collect into one event.
                     Ar = Process.StandardOutput.BaseStream.BeginRead(buffer, 0, 4095, Nothing, Nothing)
-                    If ends(Process.StartInfo.FileName, ".blpi") = False Then
+                    If EndsWithIgnoreCase(Process.StartInfo.FileName, ".blpi") = False Then
 
                         System.Threading.Thread.Sleep(10)
                     End If

@@ -100,7 +100,7 @@ Class KeywordFromTextPositionSolver
             Call MonkeyDocParser.ParseVariable(TempKeyword, Params(0), False)
 
             If UpdateStatus Then
-                CType(StartUp.Padre.Status, TD.SandBar.LabelItem).Text = "Could not determine intelliprompt for " & Params(0)
+                StartUp.Padre.Status.Text = "Could not determine intelliprompt for " & Params(0)
             End If
 
 
@@ -168,13 +168,13 @@ Class KeywordFromTextPositionSolver
             Dim IsArray As Boolean = False
             currentParamCount = 0
             'detect parameters
-            If JungleCore.UltraStrings.InStr2(Params(g1), "(") > 0 Then
+            If JungleCore.UltraStrings.InStrOutsideQuotes(Params(g1), "(") > 0 Then
                 currentParamCount = GetCurrentParamCount(Params(g1))
                 Params(g1) = Left(Params(g1), InStr(Params(g1), "(") - 1)
             End If
 
             ' An index on this segment means its element, not the array, is accessed.
-            If JungleCore.UltraStrings.InStr2(Params(g1), "[") > 0 Then
+            If JungleCore.UltraStrings.InStrOutsideQuotes(Params(g1), "[") > 0 Then
                 Params(g1) = Left(Params(g1), InStr(Params(g1), "[") - 1)
                 IsArray = True
             End If
@@ -313,9 +313,9 @@ Class KeywordFromTextPositionSolver
             Dim elem As ElementRequest = ResultList.First.Value
             If ((elem.RequestedItem IsNot Nothing) And elem.TemplateProvider IsNot Nothing AndAlso elem.RequestedItem.DataKind.SemantedMembers IsNot Nothing) Then
                 Dim Desc As String = "Data provider for " & elem.RequestedItem.Shortname & " is " & elem.RequestedItem.DataKind.SemantedMembers.Shortname
-                CType(StartUp.Padre.Status, TD.SandBar.LabelItem).Text = Desc
+                StartUp.Padre.Status.Text = Desc
             Else
-                CType(StartUp.Padre.Status, TD.SandBar.LabelItem).Text = "Could not determine data provider."
+                StartUp.Padre.Status.Text = "Could not determine data provider."
             End If
 
         End If
