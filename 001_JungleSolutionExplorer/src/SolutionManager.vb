@@ -587,13 +587,8 @@ Public Class SolutionManager
         ReDim Preserve MyExplorer.ProjectsList(UBound(MyExplorer.ProjectsList) + 1)
         MyExplorer.ProjectsList(UBound(MyExplorer.ProjectsList)) = GetNodeLocationInDisk(nd) & nd.Text & ".jiproj"
         RaiseEvent RefreshCompiler()
-        For Each n As TreeNode In GenerateProjectNodesList(nd)
-            If n.SelectedImageIndex = CustomImageList.ImageType.MainSourceFile Then
-                Dim nc As String = GetNodeLocationInDisk(n)
-                If nc.EndsWith("\") Then nc = Microsoft.VisualBasic.Left(nc, Len(nc) - 1)
-                RaiseEvent NewCompilationCluster(nc)
-            End If
-        Next
+        ' Keyed by the main file's absolute path, as LoadSolution announces and ClearAll removes it.
+        RaiseEvent NewCompilationCluster(GetNodeLocationInDisk(nd) & Project.MainFile)
         Modified = True
     End Sub
 

@@ -456,7 +456,6 @@ Public Class ImagePreview
             Using Img As Image = Image.FromStream(F)
                 Image = New Bitmap(Img)
             End Using
-            F.Close()
         End Using
     End Sub
 

@@ -270,8 +270,7 @@ Partial Friend Class MainForm
         Dim prin As EditorControl = GetCodeControl()
         If prin Is Nothing Then IOUtils.Msg("There's no active document to print.") : Exit Sub
 
-        Dim printResult As Windows.Forms.DialogResult = Windows.Forms.DialogResult.None
-        printResult = prin.Codigo2.Printing.ExecutePrintDialog
+        Dim printResult As Windows.Forms.DialogResult = prin.Codigo2.Printing.ExecutePrintDialog
         If printResult = Windows.Forms.DialogResult.OK Then
             prin.Codigo2.Printing.Print()
         End If
