@@ -35,4 +35,24 @@ Public Class JungleTests009
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A keyword whose members lead back to itself (a local that holds Self) is cloned down to the
+    ''' depth limit with no empty entries, and as deep each time.
+    ''' </summary>
+    <Fact>
+    Public Sub AKeywordThatLeadsBackToItselfIsClonedWithNoEmptyEntries()
+        Dim node As New KeyWord With {.Shortname = "Node", .Children = New List(Of KeyWord)}
+        node.Children.Add(node)
+        Dim depths As New List(Of Integer)
+        For i = 1 To 2
+            Dim clone = node.SemiClone(True), depth = 1
+            While clone.Children.Any
+                clone = clone.Children.Single()
+                depth += 1
+            End While
+            depths.Add(depth)
+        Next
+        Assert.Equal({100, 100}, depths)
+    End Sub
+
 End Class

@@ -22,7 +22,8 @@ Public Class LoaderTests
         Dim source As String = Path.Combine(compiler, "modules", "game", "shapes.monkey")
         Directory.CreateDirectory(Path.GetDirectoryName(source))
         File.WriteAllText(source, "Strict" & vbLf & "Class Circle" & vbLf & vbTab & "Field radius:Float" & vbLf & "End" & vbLf &
-                                  "Function Area:Float(c:Circle)" & vbLf & vbTab & "Return 0" & vbLf & "End" & vbLf)
+                                  "Function Area:Float(c:Circle)" & vbLf & vbTab & "Return 0" & vbLf & "End" & vbLf &
+                                  "Global sizes:Int[]" & vbLf & "Interface Container<T>" & vbLf & "End" & vbLf)
         Preferences.Prefs = New AppProperties
         Preferences.Prefs.Page("Monkey") = New SettingsPage
         Preferences.Prefs.Page("Monkey").Value("MONKEYFOLDER", "f") = compiler
@@ -38,9 +39,22 @@ Public Class LoaderTests
         MonkeyLoader.LoadMonkey()
         Assert.Contains(shapes().Children, Function(k) k.Kind = eKeywordType.Class AndAlso k.Shortname = "Circle")
         Assert.Contains(shapes().Children, Function(k) k.Kind = eKeywordType.Function AndAlso k.Shortname = "Area")
+        Assert.True(shapes().Children.Single(Function(k) k.Shortname = "sizes").Array)
+        Assert.Equal("T", shapes().Children.Single(Function(k) k.Shortname = "Container").GenericsTemplate.Single().Shortname)
 
         ' A module newer than the database: it is built again.
         File.SetLastWriteTime(source, Now.AddHours(1))
+        MonkeyLoader.LoadMonkey()
+        Assert.Equal({"Square"}, shapes().Children.Select(Function(k) k.Shortname))
+
+        ' A database cut short is built again, and the database saved then is read back.
+        Dim db As String = JungleCore.Persistence.Folders.Settings() & "\MonkeyDB.dat"
+        Dim bytes = File.ReadAllBytes(db)
+        File.WriteAllBytes(db, bytes.Take(bytes.Length \ 2).ToArray)
+        File.SetLastWriteTime(source, Now.AddHours(-1))
+        MonkeyLoader.LoadMonkey()
+        File.WriteAllText(source, "Strict" & vbLf & "Class Triangle" & vbLf & "End" & vbLf)
+        File.SetLastWriteTime(source, Now.AddHours(-1))
         MonkeyLoader.LoadMonkey()
         Assert.Equal({"Square"}, shapes().Children.Select(Function(k) k.Shortname))
     End Sub

@@ -72,6 +72,7 @@ Namespace MonkeyLanguage
                 ' The field order from here on must match ReadNewKWFromStream exactly; the stream
                 ' has no field names or version marker.
                 bw.Write([Abstract])
+                bw.Write(Array)
                 WriteToStream(Children, wStream)
 
                 bw.Write(ClosureLine)
@@ -143,12 +144,14 @@ Namespace MonkeyLanguage
 
         ''' <summary>
         ''' Ids only hold within one outermost write or read. When the nesting count returns to
-        ''' zero, every cached entry gets serializedAs 0, the id counter restarts and the cache is
-        ''' emptied.
+        ''' zero, or drops below it because a failed write or read had already set it to zero, the
+        ''' count is left at zero, every cached entry gets serializedAs 0, the id counter restarts
+        ''' and the cache is emptied.
         ''' </summary>
         Private Sub DecreaseRecursivity()
             RecursivityCounter -= 1
-            If RecursivityCounter = 0 Then
+            If RecursivityCounter <= 0 Then
+                RecursivityCounter = 0
                 Parallel.ForEach(binaryCache, Sub(item) item.Value.serializedAs = 0)
                 kwCount = 0
                 binaryCache.Clear()
@@ -205,6 +208,7 @@ Namespace MonkeyLanguage
                 ' Dictionary.Add throw, which ends up as the generic load error below.
                 binaryCache.Add(serializedAs, Me)
                 [Abstract] = br.ReadBoolean
+                Array = br.ReadBoolean
                 Children = ReadList(rStream)
 
                 ClosureLine = br.ReadInt32
@@ -284,7 +288,7 @@ Namespace MonkeyLanguage
 
         Public Sub SolveInfer()
             If InferRequired() Then
-                Dim IsEachin As Boolean = False, test As String = ""
+                Dim IsEachin As Boolean = False, test As String = "", ItemOfArray As Boolean = False
                 ' "eachin" plus a space or tab is 7 characters, so Mid from position 8 keeps the
                 ' expression after it. For example "eachin list" gives "list".
                 If UltraStrings.Begins(Infer, "eachin ") Or UltraStrings.Begins(Infer, "eachin" & ChrW(9)) Then IsEachin = True : Infer = UltraStrings.MTrim(Mid(Infer, 8)) : test = Infer
@@ -296,17 +300,16 @@ Namespace MonkeyLanguage
                 If myDoc Is Nothing Then Return
                 Dim lst = Intellisenser.GetKeywordAtTextPos(myDoc, Nothing, sI, New Point(sI.Length, DefinitionLine), True, False)
                 ' If the enumerator path resolves to nothing, the collection expression itself is
-                ' resolved. Array is then cleared on the resolved entry itself, so everything
-                ' holding that entry sees the change.
+                ' resolved, and the loop variable is one item of it, not an array.
                 If lst Is Nothing And IsEachin Then
                     lst = Intellisenser.GetKeywordAtTextPos(myDoc, Nothing, test, New Point(test.Length, DefinitionLine), True, False)
-                    If lst IsNot Nothing Then lst.First.Value.RequestedItem.Array = False
+                    ItemOfArray = lst IsNot Nothing
                 End If
                 ' These copies share the resolved entry's lists and DataKind by reference; nothing
                 ' here is cloned.
                 If lst IsNot Nothing AndAlso lst.First IsNot Nothing Then
                     [Abstract] = lst.First.Value.RequestedItem.Abstract
-                    Array = lst.First.Value.RequestedItem.Array
+                    Array = lst.First.Value.RequestedItem.Array AndAlso Not ItemOfArray
                     Children = lst.First.Value.RequestedItem.Children
                     [Imports] = lst.First.Value.RequestedItem.Imports
                     Parameters = lst.First.Value.RequestedItem.Parameters
@@ -471,12 +474,12 @@ Namespace MonkeyLanguage
 
         Public Function SemiClone(Recursive As Boolean) As KeyWord
             ' This Static counter is per entry, so it counts nested clones of this same entry.
-            ' Past 100 the call logs and returns Nothing, and CloneListWithItems adds that Nothing
-            ' to the list.
+            ' Past 100 the call logs and returns Nothing, which CloneListWithItems leaves out of the
+            ' list.
             Static RecursivityLimiter As Integer = 0
             RecursivityLimiter += 1
             If RecursivityLimiter > 100 Then
-                StartUp.WriteInConsole("Recursivity maximum raised " & Me.Shortname & " " & Me.DefinitionFile & " at " & Me.DefinitionLine, True) : Return Nothing
+                RecursivityLimiter -= 1 : StartUp.WriteInConsole("Recursivity maximum raised " & Me.Shortname & " " & Me.DefinitionFile & " at " & Me.DefinitionLine, True) : Return Nothing
             End If
             Dim kw As New KeyWord
 
@@ -508,7 +511,7 @@ Namespace MonkeyLanguage
             kw.ModPrefix = ModPrefix
             kw.Public = [Public]
             kw._ModulesScope = _ModulesScope
-            kw.DataKind.DataKindTemplate = kw.DataKind.DataKindTemplate
+            kw.DataKind.DataKindTemplate = DataKind.DataKindTemplate
             kw._extensionProviderCache = _extensionProviderCache
             kw._fullfillTemplateProviderCache = _fullfillTemplateProviderCache
             kw._ModulesScope = Me._ModulesScope
@@ -528,7 +531,8 @@ Namespace MonkeyLanguage
                 If Not Recursive Then
                     lst.Add(item)
                 Else
-                    lst.Add(item.SemiClone(True))
+                    Dim clone = item.SemiClone(True)
+                    If clone IsNot Nothing Then lst.Add(clone)
                 End If
 
             Next
