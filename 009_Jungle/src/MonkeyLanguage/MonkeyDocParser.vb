@@ -899,7 +899,7 @@ Namespace MonkeyLanguage
 					NameEnd = 6
 				Case eKeywordType.Interface
 					Name = UltraStrings.MTrim(Mid(Sentence, 11))
-					NameEnd = 11
+					NameEnd = 10
 				Case Else
 					Throw New Exception("Wrong kind for process class or interface")
 			End Select
