@@ -76,7 +76,7 @@ Public Class FrmDownloading
         Dim sb As New System.Text.StringBuilder
         Dim la As Date = Now.AddSeconds(0.25)
         ' Reads one character at a time and yields to the message loop at most every 0.25 s.
-        While response.Peek <> -1
+        While Not response.EndOfStream
             Dim buffer(0) As Char
             response.Read(buffer, 0, 1)
             sb.Append(buffer)
@@ -227,15 +227,15 @@ Public Class FrmDownloading
 
         ' The file is only created once the whole body is in memory, so a failed or cancelled
         ' download leaves an existing file untouched. FileMode.Create overwrites it on success.
-        Dim fs As New System.IO.FileStream(FileDestination, IO.FileMode.Create, IO.FileAccess.Write)
+        Dim fs As System.IO.FileStream = Nothing
         Try
-
+            fs = New System.IO.FileStream(FileDestination, IO.FileMode.Create, IO.FileAccess.Write)
             ' GetBuffer can be longer than the data, so only pos bytes are written.
             fs.Write(data.GetBuffer(), 0, pos)
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)
             wstream.Close()
-            fs.Close()
+            If fs IsNot Nothing Then fs.Close()
             Return False
         End Try
 

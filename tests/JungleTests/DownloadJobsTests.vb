@@ -104,7 +104,7 @@ Public Class DownloadJobsTests
     ''' </summary>
     <Fact>
     Public Sub WizardDemoPathDeclinedStaysThenDownloadsTheDemoItsLocationNames()
-        Dim wiz As New Wizard, declined = False, leftOpen = -1, downloaded = False
+        Dim wiz As New Wizard, declined = False, leftOpen = -1, downloaded = False, unwritable = True
         Dim zip = IO.Path.Combine(Temp, "monkey_demo.zip")
         AddHandler wiz.Shown,
             Sub()
@@ -113,6 +113,8 @@ Public Class DownloadJobsTests
                 leftOpen = Application.OpenForms.OfType(Of RunTimeMessage)().Count()
                 Dim location = Within30s(Function() wiz.Demo_Location())
                 downloaded = location.IsCompleted AndAlso FrmDownloading.Download(location.Result, "", "", zip)
+                ' A destination folder that is not there: the download ends as not done.
+                unwritable = FrmDownloading.Download(location.Result, "", "", IO.Path.Combine(Temp, "missing", "monkey_demo.zip"))
                 wiz.DialogResult = DialogResult.Cancel
             End Sub
         Using user As New User
@@ -122,6 +124,7 @@ Public Class DownloadJobsTests
         Assert.True(declined)
         Assert.Equal(0, leftOpen)
         Assert.True(downloaded)
+        Assert.False(unwritable)
         ZipUtil.UnZipFiles(zip, Temp, "", False)
         Dim monkey = IO.Path.Combine(Temp, ZipUtil.GetFirstFolder(zip, ""))
         Assert.True(IO.File.Exists(IO.Path.Combine(monkey, "Bin", "transcc_winnt.exe")))
