@@ -187,7 +187,7 @@ Partial Class EditorControl
             End Try
 
             ' Errors are always drawn red; warnings use the foreground colour of scheme style 2
-            ' when the style count check passes.
+            ' when the scheme has that style.
             If e.DrawStage = QWhale.Editor.DrawStage.After AndAlso _
              e.DrawState = QWhale.Editor.DrawState.Text AndAlso TDBackgroundCompiler.ErrorFiles.ContainsKey(Document.FileName) Then
                 Dim ErrFiles As Dictionary(Of Integer, ErrorDetails) = TDBackgroundCompiler.ErrorFiles(Document.FileName)
@@ -203,7 +203,7 @@ Partial Class EditorControl
                 ErrFiles.TryGetValue(currLine + 1, errdet)
                 If errdet IsNot Nothing Then
                     If errdet.isWarning Then
-                        If View1.Lexer.Scheme.Styles.Count >= 2 Then
+                        If View1.Lexer.Scheme.Styles.Count > 2 Then
                             e.Painter.DrawWave(e.Rect, View1.Lexer.Scheme.Styles(2).ForeColor)
                         Else
                             e.Painter.DrawWave(e.Rect, Color.Red)
