@@ -120,7 +120,7 @@ Public Class SettingsPage
         name = name.ToLowerInvariant
         For Each S As Setting In Settings
 
-            If S.Name Is Nothing Then Return Nothing
+            If S.Name Is Nothing Then Continue For
             If StrEquals(S.Name, name, -1) Then Return S
         Next
         Return Nothing
@@ -129,6 +129,7 @@ Public Class SettingsPage
         Dim S As Setting = GetSetting(Name)
         If Not S Is Nothing Then
             Settings.Remove(S)
+            SettingsDictionary.Remove(S.Name.ToLowerInvariant)
             Return True
         Else
             Return False

@@ -24,6 +24,12 @@ Public Class PersistenceTests
         Assert.Equal("ann", loaded("general")("username", ""))
         Assert.Equal("8080", loaded("General").GetSetting("ProxyPort").Value)
         Assert.Equal("none", loaded("General")("Missing", "none"))
+        Assert.Equal("8080", loaded("General")("proxyport", "")) ' read, and so kept by name
+        Assert.True(loaded("General").RemoveByName("ProxyPort"))
+        Assert.Equal("none", loaded("General")("ProxyPort", "none"))
+        ' An unnamed setting ahead of the one looked for is passed over.
+        loaded("General").Settings.Insert(0, New Setting With {.Value = "unnamed"})
+        Assert.Equal("ann", loaded("General").GetSetting("UserName").Value)
     End Sub
 
     <Fact>
