@@ -62,6 +62,7 @@ Public Class FrmDownloading
     End Property
     Shared Function DownloadText(ByVal FileUrl As String, ByVal Respond As Boolean) As String
         Dim req As WebClient = New WebClient
+        LastError = ""
         Try
             If CBool(Preferences.Prefs.Page("General").Value("UseProxy", "False")) Then
                 ' Prefixing "0" makes an empty port read as 0. "8080" becomes "08080", and Val
@@ -187,6 +188,7 @@ Public Class FrmDownloading
                 ' The flag is only seen after DoEvents has handled the click, so cancelling lags
                 ' by up to 0.1 s plus one chunk.
                 If hostform.Cancel Then
+                    myWebResponse.Close()
                     Return False
                 End If
                 If Now > old.AddSeconds(0.1) Then

@@ -176,6 +176,14 @@ Public Class DownloadJobsTests
             Function(i) Updater.CheckForUpdatesExpirationTime("TEST-0000", False, False, Nothing, 0).success).ToList())
         Assert.True(check.IsCompleted)
         Assert.Equal({False, False, False}, check.Result)
+        ' The version check with no licence: a proxy server left empty fails it, and once the
+        ' server is put in, the next check gets through.
+        Preferences.Prefs.Page("General").Value("ProxyServer", "") = ""
+        Within30s(Function() Updater.CheckUpdates(False, False))
+        Assert.Equal("Error in proxy settings", FrmDownloading.LastError)
+        Preferences.Prefs.Page("General").Value("ProxyServer", "") = "127.0.0.1"
+        Assert.True(Within30s(Function() Updater.CheckUpdates(False, False)).IsCompleted)
+        Assert.Equal("", FrmDownloading.LastError)
     End Sub
 
     ''' <summary>
